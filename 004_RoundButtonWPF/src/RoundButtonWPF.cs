@@ -46,7 +46,8 @@ namespace RoundButtonWPF
             // Must run first: it creates BtnID, which the ID setter writes to.
             InitializeComponent();
 
-            this.Resources["DynamicThickness"] = borderThickness;
+            // StrokeThickness is a double, so the resource holds one.
+            this.Resources["DynamicThickness"] = (double)borderThickness;
 
             Color borderColor = new Color();
             borderColor.A = borderColor_A;
