@@ -34,7 +34,7 @@ namespace JobManager
         private Mutex m_WorkerThreadTimeoutMutex = new Mutex();
         private MachineController m_machineController;
         private string m_currentDirectory = UtilityFunctions.cncDirectory;
-        private UtilityFunctions.CancelRequired m_cancelRequested = new UtilityFunctions.CancelRequired(false, new List<string>());
+        private UtilityFunctions.CancelRequired m_cancelRequested = UtilityFunctions.cancelRequested;
         
         public MachineWorker(List<string> blockedObjectList, MachineController machineController)
         {
@@ -431,7 +431,7 @@ namespace JobManager
                                         // The message box blocks this tick, still holding the
                                         // reader mutex, until the user dismisses it. A failed send
                                         // is then handled like a timeout.
-                                        MessageBox.Show(string.Format("{0}: {1}", Properties.Resources.Generics_UnableToSendData, fileInfo.FullName), Properties.Resources.Generics_ApplicationName);
+                                        System.Windows.Forms.MessageBox.Show(string.Format("{0}: {1}", Properties.Resources.Generics_UnableToSendData, fileInfo.FullName), Properties.Resources.Generics_ApplicationName);
                                         if (UtilityFunctions.logToFile)
                                             WriteLogFileSync(string.Format("MACHINE NAME:{0} - unable to send file: {1}", m_machineController._machineName, fileInfo));
                                     }
