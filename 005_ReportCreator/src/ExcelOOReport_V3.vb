@@ -209,8 +209,8 @@ errorHandler:
         ByVal TextToReplacement As String, _
         ByVal TextColor As Integer, _
         ByVal ValueIsNumber As Boolean, _
-        ByVal EmptyToEnd As Boolean, _
-        ByVal CarattereDiRicerca As String _
+        Optional ByVal EmptyToEnd As Boolean = False, _
+        Optional ByVal CarattereDiRicerca As String = "" _
     ) As Boolean
         Dim rngFound As Object
         Dim xSearchDescriptor As Object

@@ -151,8 +151,8 @@ ErrorHandler:
         Return varExcelReplaceTextOnWorksheet
     End Function
     Public Function varExcelReplaceTextOnWorksheetV3(ByRef CurrentWorksheet As Excel.Worksheet, ByVal TextToFind As String, _
-             ByVal TextToReplacement As String, ByVal isnum As Boolean, ByVal TextColor As Integer, ByVal EmptyToEnd As Boolean, _
-            ByVal CarattereDiRicerca As String) As Boolean
+             ByVal TextToReplacement As String, Optional ByVal isnum As Boolean = False, Optional ByVal TextColor As Integer = 0, Optional ByVal EmptyToEnd As Boolean = False, _
+            Optional ByVal CarattereDiRicerca As String = "") As Boolean
         On Error GoTo ErrorHandler
 
         ' isnum and TextColor come in the opposite order here, so they are swapped when passed on.
