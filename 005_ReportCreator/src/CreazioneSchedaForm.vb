@@ -8,6 +8,28 @@ Friend Class CreazioneSchedaForm
     Private Const WM_PASTE As Integer = 770
     Private Declare Function SendMessage Lib "user32" Alias "SendMessageA"(ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByRef lParam As Object) As Integer
 	Public Sub CaricaScheda_RTF(ByVal NomeDelFileDaCaricare As String, ByVal PathWordPad As String, ByVal loadResult As Boolean)
+		Dim NomeDelPrototipo, NomeDellaScheda As String
+		
+		On Error GoTo errore
+		
+		' The script's first two lines name the template and the output; CaricaFileEdAggiorna_RTF
+		' reads on from the third (the picture) and the code/value pairs.
+		FileOpen(1, NomeDelFileDaCaricare, OpenMode.Input)
+		NomeDelPrototipo = LineInput(1)
+		NomeDellaScheda = LineInput(1)
+		rtfData.LoadFile(NomeDelPrototipo)
+		Call CaricaFileEdAggiorna_RTF(1, NomeDelPrototipo, NomeDellaScheda)
+		FileClose(1)
+		
+		' NomeDellaScheda now names the last file written, which is shown in WordPad.
+		If loadResult Then
+			Shell("""" & PathWordPad & """ """ & NomeDellaScheda & """", AppWinStyle.NormalFocus)
+		End If
+		Exit Sub
+		
+errore: 
+		FileClose(1)
+		WriteErrorLog(CStr(Err.Number), Err.Description, CStr(Erl), "CreazioneSchedaForm.CaricaScheda_RTF")
 	End Sub
 	Public Sub CaricaFileEdAggiorna_RTF_OLD(ByVal IndiceDelFileDaCaricare As Short, ByVal NomeDellaScheda As String)
 		Dim nomefile, testoold, testonew As String
