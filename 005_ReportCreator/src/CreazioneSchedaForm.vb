@@ -220,7 +220,7 @@ errore:
 				origine = InStr(NomeDellaPrimaScheda, ".")
 				NomeDelFileDaCaricare = Strings.Left(NomeDellaPrimaScheda, origine - 1)
 				NomeDellaScheda = NomeDelFileDaCaricare & Trim(Str(N_Pagina)) & ".doc"
-				rtfData.SaveFile(NomeDellaScheda)
+				rtfData.SaveFile(NomeDellaScheda, System.Windows.Forms.RichTextBoxStreamType.RichText)
                 NomeDellaScheda = NomeDelFileDaCaricare & Trim(Str(N_Pagina + 1)) & ".doc"
 				' Reloading the template drops every replacement, so the picture and all single
 				' codes read so far are applied again.
@@ -233,7 +233,7 @@ errore:
 				EndOccur = EndOccur + PrimoDoppioni
 				DoPaginaAttiva = True
 			Else
-				rtfData.SaveFile(NomeDellaScheda)
+				rtfData.SaveFile(NomeDellaScheda, System.Windows.Forms.RichTextBoxStreamType.RichText)
 			End If
 		Loop 
 		
@@ -248,10 +248,14 @@ errore:
 	Public Sub TextReplace_RTF(ByVal textOld As String, ByVal textNew As String)
 		Dim temp, i As Short
 		
+		' An empty code (the unused slot after the last field) replaces nothing.
+		If textOld = "" Then Exit Sub
 		rtfData.SelectionStart = 0
 		i = rtfData.Find(textOld, 0, RichTextBoxFinds.WholeWord)
 
 		If i <> - 1 Then
+			' Find selects the match on Windows but not under Mono, so the match is selected here.
+			rtfData.Select(i, Len(textOld))
 			temp = rtfData.SelectionLength
 			Dim picchi As Short
 			Dim pcr As Short
@@ -286,6 +290,7 @@ errore:
 			rtfData.SelectionStart = 0
 			i = rtfData.Find(textOld, 0, RichTextBoxFinds.WholeWord)
 			If i <> - 1 Then
+				rtfData.Select(i, Len(textOld))
 				' The whole RTF of the note file replaces the code. A load error is swallowed and
 				' the code stays in place.
 				rtfData.SelectedText = rtfDataTemp.Rtf
@@ -365,6 +370,7 @@ A:
 		rtfData.SelectionStart = 0
 		i = rtfData.Find(codice, 0, RichTextBoxFinds.None)
 		If i > 0 Then
+			rtfData.Select(i, Len(codice))
 			rtfData.SelectedText = ""
 			My.Computer.Clipboard.Clear()
             My.Computer.Clipboard.SetImage(Image.FromFile(filename))
