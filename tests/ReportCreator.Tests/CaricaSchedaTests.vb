@@ -1,0 +1,41 @@
+' What every job goes through in CaricaScheda: reading the script, logging its errors, and clearing
+' old files out of the program's tmp folder.
+Public Class CaricaSchedaTests
+
+    <Fact>
+    Public Sub MissingScriptIsLogged()
+        Dim log = RunAndReadLog(Path.Combine(NewFolder(), "missing"))
+
+        Assert.Contains("[CaricaScheda] - Line 0 - 53 - ", log)
+    End Sub
+
+    <Fact>
+    Public Sub ScriptWithoutOutputLineIsLoggedAndWritesNothing()
+        Dim folder = NewFolder()
+        Dim script = WriteScript(folder, Path.Combine(folder, "template.rtf"))
+
+        Dim log = RunAndReadLog(script)
+
+        Assert.Contains("[CaricaScheda] - Line 0 - ", log)
+        Assert.Contains("Input past end of file", log)
+        Assert.Equal({script}, Directory.GetFiles(folder))
+    End Sub
+
+    <Fact>
+    Public Sub DeletesTmpFilesOlderThanSixHours()
+        Dim tmp = Path.Combine(ProgramFolder, "tmp")
+        Directory.CreateDirectory(tmp)
+        Dim oldFile = Path.Combine(tmp, "old.doc")
+        Dim newFile = Path.Combine(tmp, "new.doc")
+        File.WriteAllText(oldFile, "")
+        File.SetLastWriteTime(oldFile, Now.AddHours(-8))
+        File.WriteAllText(newFile, "")
+        Dim folder = NewFolder()
+
+        RunAndReadLog(WriteScript(folder, Path.Combine(folder, "template.rtf"), Path.Combine(folder, "report.doc")))
+
+        Assert.False(File.Exists(oldFile))
+        Assert.True(File.Exists(newFile))
+    End Sub
+
+End Class
