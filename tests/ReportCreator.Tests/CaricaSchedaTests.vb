@@ -22,6 +22,20 @@ Public Class CaricaSchedaTests
     End Sub
 
     <Fact>
+    Public Sub PdfOutputInABackslashFolderGoesOnPastTheRegistry()
+        Dim folder = NewFolder()
+        Dim template = Path.Combine(folder, "template.rtf")
+        File.WriteAllText(template, "{\rtf1\ansi Title @1@\par}")
+        ' A backslash in a .pdf output name makes the program set PDFCreator's registry keys first.
+        Dim output = Path.Combine(folder, "report.pdf").Replace("/", "\")
+
+        Dim log = RunAndReadLog(WriteScript(folder, template, output, Path.Combine(folder, "none.bmp"), "@1@", "ACME"))
+
+        Assert.DoesNotContain("[CaricaScheda] ", log)
+        Assert.Contains("Title ACME", File.ReadAllText(Path.Combine(folder, "report.pdf")))
+    End Sub
+
+    <Fact>
     Public Sub DeletesTmpFilesOlderThanSixHours()
         Dim tmp = Path.Combine(ProgramFolder, "tmp")
         Directory.CreateDirectory(tmp)
