@@ -8,6 +8,28 @@ Friend Class CreazioneSchedaForm
     Private Const WM_PASTE As Integer = 770
     Private Declare Function SendMessage Lib "user32" Alias "SendMessageA"(ByVal hWnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByRef lParam As Object) As Integer
 	Public Sub CaricaScheda_RTF(ByVal NomeDelFileDaCaricare As String, ByVal PathWordPad As String, ByVal loadResult As Boolean)
+		Dim NomeDelPrototipo, NomeDellaScheda As String
+		
+		On Error GoTo errore
+		
+		' The script's first two lines name the template and the output; CaricaFileEdAggiorna_RTF
+		' reads on from the third (the picture) and the code/value pairs.
+		FileOpen(1, NomeDelFileDaCaricare, OpenMode.Input)
+		NomeDelPrototipo = LineInput(1)
+		NomeDellaScheda = LineInput(1)
+		rtfData.LoadFile(NomeDelPrototipo)
+		Call CaricaFileEdAggiorna_RTF(1, NomeDelPrototipo, NomeDellaScheda)
+		FileClose(1)
+		
+		' NomeDellaScheda now names the last file written, which is shown in WordPad.
+		If loadResult Then
+			Shell("""" & PathWordPad & """ """ & NomeDellaScheda & """", AppWinStyle.NormalFocus)
+		End If
+		Exit Sub
+		
+errore: 
+		FileClose(1)
+		WriteErrorLog(CStr(Err.Number), Err.Description, CStr(Erl), "CreazioneSchedaForm.CaricaScheda_RTF")
 	End Sub
 	Public Sub CaricaFileEdAggiorna_RTF_OLD(ByVal IndiceDelFileDaCaricare As Short, ByVal NomeDellaScheda As String)
 		Dim nomefile, testoold, testonew As String
@@ -198,7 +220,7 @@ Friend Class CreazioneSchedaForm
 				origine = InStr(NomeDellaPrimaScheda, ".")
 				NomeDelFileDaCaricare = Strings.Left(NomeDellaPrimaScheda, origine - 1)
 				NomeDellaScheda = NomeDelFileDaCaricare & Trim(Str(N_Pagina)) & ".doc"
-				rtfData.SaveFile(NomeDellaScheda)
+				rtfData.SaveFile(NomeDellaScheda, System.Windows.Forms.RichTextBoxStreamType.RichText)
                 NomeDellaScheda = NomeDelFileDaCaricare & Trim(Str(N_Pagina + 1)) & ".doc"
 				' Reloading the template drops every replacement, so the picture and all single
 				' codes read so far are applied again.
@@ -211,7 +233,7 @@ Friend Class CreazioneSchedaForm
 				EndOccur = EndOccur + PrimoDoppioni
 				DoPaginaAttiva = True
 			Else
-				rtfData.SaveFile(NomeDellaScheda)
+				rtfData.SaveFile(NomeDellaScheda, System.Windows.Forms.RichTextBoxStreamType.RichText)
 			End If
 		Loop 
 		
@@ -226,10 +248,14 @@ errore:
 	Public Sub TextReplace_RTF(ByVal textOld As String, ByVal textNew As String)
 		Dim temp, i As Short
 		
+		' An empty code (the unused slot after the last field) replaces nothing.
+		If textOld = "" Then Exit Sub
 		rtfData.SelectionStart = 0
 		i = rtfData.Find(textOld, 0, RichTextBoxFinds.WholeWord)
 
 		If i <> - 1 Then
+			' Find selects the match on Windows but not under Mono, so the match is selected here.
+			rtfData.Select(i, Len(textOld))
 			temp = rtfData.SelectionLength
 			Dim picchi As Short
 			Dim pcr As Short
@@ -264,6 +290,7 @@ errore:
 			rtfData.SelectionStart = 0
 			i = rtfData.Find(textOld, 0, RichTextBoxFinds.WholeWord)
 			If i <> - 1 Then
+				rtfData.Select(i, Len(textOld))
 				' The whole RTF of the note file replaces the code. A load error is swallowed and
 				' the code stays in place.
 				rtfData.SelectedText = rtfDataTemp.Rtf
@@ -343,6 +370,7 @@ A:
 		rtfData.SelectionStart = 0
 		i = rtfData.Find(codice, 0, RichTextBoxFinds.None)
 		If i > 0 Then
+			rtfData.Select(i, Len(codice))
 			rtfData.SelectedText = ""
 			My.Computer.Clipboard.Clear()
             My.Computer.Clipboard.SetImage(Image.FromFile(filename))
