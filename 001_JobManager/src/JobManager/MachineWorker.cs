@@ -203,7 +203,8 @@ namespace JobManager
                     return;
 
                 //If there is not a file in the machine, let's searh for a new one
-                if (m_currentDirectory == UtilityFunctions.cncDirectory)
+                // (a claimed folder that is gone, archived by another worker's cancel pass, counts as none)
+                if (m_currentDirectory == UtilityFunctions.cncDirectory || !Directory.Exists(m_currentDirectory))
                 {
                     foreach (DirectoryInfo directory in allDirectories)
                     {
