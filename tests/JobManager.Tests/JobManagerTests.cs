@@ -1,0 +1,190 @@
+using System;
+using System.Drawing;
+using System.Drawing.Imaging;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
+using Xunit;
+
+namespace JobManager.Tests
+{
+    /// <summary>
+    /// The program as App.Start runs it behind the licence check: two simulated machines, folders made
+    /// here, the machining dialog open from the start.
+    /// </summary>
+    public sealed class RunningProgram : IDisposable
+    {
+        public readonly string Root = Path.Combine(Path.GetTempPath(), "JobManager.Tests." + Guid.NewGuid().ToString("N"));
+        public CurrentMachiningDialog Dialog;
+        private readonly Thread programThread = new Thread(App.Start);
+
+        public RunningProgram()
+        {
+            Environment.SetEnvironmentVariable("DWX_MACHINES", "DWX-52DC-1;DWX-52DCi-2");
+            UtilityFunctions.ReadIniFile();
+            UtilityFunctions.cncDirectory = Path.Combine(Root, "CNC");
+            UtilityFunctions.cncDestinationDirectory = Path.Combine(Root, "Done");
+            UtilityFunctions.showMachInfoOnStartup = true;
+            UtilityFunctions.isExitApplicationChoiceDefaultSet = true;
+            UtilityFunctions.checkFolderTimeout = 600000;
+            UtilityFunctions.WriteIniFile(false);
+            programThread.SetApartmentState(ApartmentState.STA);
+            programThread.Start();
+            WaitFor(() => (Dialog = Application.OpenForms.OfType<CurrentMachiningDialog>().FirstOrDefault()) != null);
+        }
+
+        public static void WaitFor(Func<bool> condition)
+        {
+            for (int i = 0; i < 300 && !condition(); i++)
+                Thread.Sleep(100);
+            Assert.True(condition());
+        }
+
+        public string CncFolder(string name) => Path.Combine(Root, "CNC", name);
+        public string ArchiveFolder(string name) => Path.Combine(Root, "Done", name);
+
+        /// <summary>
+        /// A job folder as the CAM side leaves it: written under a "_temp" name, then renamed.
+        /// </summary>
+        public string MakeJob(string name, string machineName, string prnFile, bool endOfSequence)
+        {
+            string temp = CncFolder(name + "_temp");
+            Directory.CreateDirectory(temp);
+            File.WriteAllText(Path.Combine(temp, prnFile), new string('G', 20000));
+            File.WriteAllLines(Path.Combine(temp, "job_data.txt"), new[] { "Blank picture: picture.png", "Blank: ZR", "Blank thickness: 14" });
+            using (Bitmap picture = new Bitmap(8, 8))
+                picture.Save(Path.Combine(temp, "picture.png"), ImageFormat.Png);
+            File.WriteAllLines(Path.Combine(temp, "machining.txt"), new[] { "Machine Name: " + machineName, prnFile + ": Crown", endOfSequence ? "EndOfSequence" : "" });
+            Directory.Move(temp, CncFolder(name));
+            return CncFolder(name);
+        }
+
+        public MachineController Machine(string name) => Enumerable.Range(0, UtilityFunctions.m_machinesManager.GetMachineWorkerCount())
+            .Select(UtilityFunctions.m_machinesManager.GetMachineControllerAt).Single(machine => machine._machineName == name);
+
+        public string[] QueuedJobs(string machineName)
+        {
+            MachineController machine = Machine(machineName);
+            uint count = 0;
+            machine.GetProcessingJobCount(ref count);
+            return Enumerable.Range(0, (int)count).Select(i =>
+            {
+                uint estimated = 0, remaining = 0;
+                machine.GetProcessingJobInfo((uint)i, out string jobName, ref estimated, ref remaining);
+                return UtilityFunctions.GetJobNameWithoutFolderSpecification(jobName);
+            }).ToArray();
+        }
+
+        public string DialogText(string controlName) => (string)Dialog.Invoke(new Func<string>(() => Dialog.Controls.Find(controlName, true)[0].Text));
+
+        public void Dispose()
+        {
+            Dialog.Invoke(new Action(() => App.ExitApplication(null, null)));
+            programThread.Join();
+            Directory.Delete(Root, true);
+        }
+    }
+
+    public class JobManagerTests : IClassFixture<RunningProgram>
+    {
+        private readonly RunningProgram program;
+
+        public JobManagerTests(RunningProgram program)
+        {
+            this.program = program;
+        }
+
+        [Fact]
+        public void JobFolder_IsSentToItsMachineAndArchived()
+        {
+            string folder = program.MakeJob("Job1", "DWX-52DC-1", "crown1.prn", true);
+
+            RunningProgram.WaitFor(() => !Directory.Exists(folder));
+            Assert.Equal(new[] { "crown1.prn", "job_data.txt", "machining.txt", "picture.png" },
+                Directory.GetFiles(program.ArchiveFolder("Job1")).Select(Path.GetFileName).OrderBy(name => name));
+            Assert.Contains("crown1.prn", program.QueuedJobs("DWX-52DC-1"));
+        }
+
+        [Fact]
+        public void FolderForAnotherMachine_IsSkippedAndSentByThatMachine()
+        {
+            string folder = program.MakeJob("Job2", "DWX-52DCi-2", "crown2.prn", true);
+
+            RunningProgram.WaitFor(() => !Directory.Exists(folder));
+            Assert.Contains("crown2.prn", program.QueuedJobs("DWX-52DCi-2"));
+            Assert.DoesNotContain("crown2.prn", program.QueuedJobs("DWX-52DC-1"));
+        }
+
+        [Fact]
+        public void DeleteJobs_CancelsTheQueueAndArchivesItsFolders()
+        {
+            program.Machine("DWX-52DC-1").CancelJob();
+            string folder = program.MakeJob("Job3", "DWX-52DC-1", "crown3.prn", false);
+            RunningProgram.WaitFor(() => program.DialogText("jobName_TextBox") == "crown3.prn");
+
+            // The dialog's Delete button, answered Yes in its confirmation box.
+            program.Dialog.BeginInvoke(new Action(() => ((Button)program.Dialog.Controls.Find("DeleteJobs_button", true)[0]).PerformClick()));
+            Form confirmation = null;
+            RunningProgram.WaitFor(() => (confirmation = Application.OpenForms.OfType<Form>().FirstOrDefault(form => !(form is CurrentMachiningDialog))) != null);
+            confirmation.Invoke(new Action(() => confirmation.DialogResult = DialogResult.Yes));
+
+            RunningProgram.WaitFor(() => !Directory.Exists(folder));
+            Assert.True(File.Exists(Path.Combine(program.ArchiveFolder("Job3"), "machining.txt")));
+            Assert.Empty(program.QueuedJobs("DWX-52DC-1"));
+        }
+
+        [Fact]
+        public void Dialog_ShowsTheCurrentJobFromTheMachinesQueue()
+        {
+            program.Machine("DWX-52DC-1").CancelJob();
+            program.MakeJob("Job4", "DWX-52DC-1", "crown4.prn", true);
+
+            // The job data reaches the archive folder, where the dialog reads it, a moment after the job is sent.
+            RunningProgram.WaitFor(() => program.DialogText("jobName_TextBox") == "crown4.prn" && program.DialogText("jobStockType_textBox") == "ZR");
+            Assert.Equal("Crown", program.DialogText("jobType_Textbox"));
+            Assert.Equal("14", program.DialogText("jobStockThickness_textBox"));
+        }
+    }
+
+    public class StartAndSettingsTests
+    {
+        [Fact]
+        public void LicenceCheck_RefusesEvenBesideALicenceFile()
+        {
+            string licenceFile = Path.Combine(Path.GetDirectoryName(typeof(Protection).Assembly.Location), "UKDF0001.lkd");
+            File.WriteAllText(licenceFile, "");
+            try
+            {
+                Assert.False(Protection.CheckLicences(1, 1, 0, 1, "JobManager"));
+                Assert.Equal(new[] { 0, 0, 0 }, new[] { Protection.LicenceDays, Protection.LicenceLevel, Protection.DongleNumber });
+            }
+            finally
+            {
+                File.Delete(licenceFile);
+            }
+        }
+
+        [Fact]
+        public void IniSettings_RoundTripAndMakeTheFolders()
+        {
+            UtilityFunctions.ReadIniFile();
+            UtilityFunctions.cncDirectory = "RoundTrip_CNC";
+            UtilityFunctions.checkFolderTimeout = 12000;
+            UtilityFunctions.exitApplicationChoice = UtilityFunctions.ExitApplicationDefaultChoice.ExitApplication;
+            UtilityFunctions.WriteIniFile(true);
+            DateTime written = UtilityFunctions.LastAccessTime;
+
+            UtilityFunctions.checkFolderTimeout = 0;
+            UtilityFunctions.exitApplicationChoice = UtilityFunctions.ExitApplicationDefaultChoice.RunInBackground;
+            UtilityFunctions.LastAccessTime = DateTime.MinValue;
+            UtilityFunctions.ReadIniFile();
+
+            Assert.Equal(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "RoundTrip_CNC"), UtilityFunctions.cncDirectory);
+            Assert.True(Directory.Exists(UtilityFunctions.cncDirectory));
+            Assert.Equal(12000, UtilityFunctions.checkFolderTimeout);
+            Assert.Equal(UtilityFunctions.ExitApplicationDefaultChoice.ExitApplication, UtilityFunctions.exitApplicationChoice);
+            Assert.Equal(written, UtilityFunctions.LastAccessTime);
+        }
+    }
+}
