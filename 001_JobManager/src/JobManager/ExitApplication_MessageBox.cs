@@ -9,7 +9,7 @@ namespace JobManager
     /// </summary>
     public class ExitApplication_MessageBox : Form
     {
-        private readonly CheckBox setAsDefault_CheckBox = new CheckBox { Text = Properties.Resources.ExitApplicationMessageBox_SetAsDefault, AutoSize = true, Left = 12, Top = 80 };
+        private readonly CheckBox setAsDefault_CheckBox = new CheckBox { Text = Properties.Resources.ExitApplicationMessageBox_SetAsDefault, AutoSize = true, Left = 12, Top = 88 };
 
         public ExitApplication_MessageBox()
         {
@@ -17,8 +17,8 @@ namespace JobManager
             FormBorderStyle = FormBorderStyle.FixedDialog;
             StartPosition = FormStartPosition.CenterParent;
             MaximizeBox = MinimizeBox = ShowInTaskbar = false;
-            ClientSize = new System.Drawing.Size(420, 115);
-            Controls.Add(new Label { Text = Properties.Resources.ExitApplicationMessageBox_MessageText, Left = 12, Top = 12, Width = 396, Height = 26 });
+            ClientSize = new System.Drawing.Size(420, 120);
+            Controls.Add(new Label { Text = Properties.Resources.ExitApplicationMessageBox_MessageText, Left = 12, Top = 12, Width = 396, Height = 32 });
             Controls.Add(ChoiceButton(Properties.Resources.ExitApplicationMessageBox_RunInBackground, UtilityFunctions.ExitApplicationDefaultChoice.RunInBackground, 12));
             Controls.Add(ChoiceButton(Properties.Resources.ExitApplicationMessageBox_ExitApplication, UtilityFunctions.ExitApplicationDefaultChoice.ExitApplication, 216));
             Controls.Add(setAsDefault_CheckBox);
@@ -26,7 +26,7 @@ namespace JobManager
 
         private Button ChoiceButton(string text, UtilityFunctions.ExitApplicationDefaultChoice choice, int left)
         {
-            Button button = new Button { Text = text, Left = left, Top = 44, Width = 192, Height = 28, DialogResult = DialogResult.OK };
+            Button button = new Button { Text = text, Left = left, Top = 52, Width = 192, Height = 28, DialogResult = DialogResult.OK };
             button.Click += (sender, e) =>
             {
                 UtilityFunctions.exitApplicationChoice = choice;

@@ -198,7 +198,9 @@ namespace JobManager
         }
         public static System.Drawing.Bitmap getBitmapImageFromFilename(string fileName)
         {
-            using (System.Drawing.Image image = System.Drawing.Image.FromFile(fileName))
+            // Read through a stream: the native image loader under Mono does not follow backslash paths.
+            using (FileStream stream = File.OpenRead(fileName))
+            using (System.Drawing.Image image = System.Drawing.Image.FromStream(stream))
                 return new System.Drawing.Bitmap(image);
         }
     }
