@@ -144,6 +144,8 @@ namespace JobManager.Tests
             RunningProgram.WaitFor(() => program.DialogText("jobName_TextBox") == "crown4.prn" && program.DialogText("jobStockType_textBox") == "ZR");
             Assert.Equal("Crown", program.DialogText("jobType_Textbox"));
             Assert.Equal("14", program.DialogText("jobStockThickness_textBox"));
+            PictureBox preview = (PictureBox)program.Dialog.Controls.Find("stockPreview_PictureBox", true)[0];
+            Assert.Equal(8, (int)program.Dialog.Invoke(new Func<int>(() => preview.Image.Width)));
         }
     }
 
