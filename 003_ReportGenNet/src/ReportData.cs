@@ -300,6 +300,24 @@ namespace ReportGenNet
 			public bool found;
 			public int target;
 			public Color color;
+
+			/// <summary>
+			/// Values of target: the text itself, or the background (of the table cell).
+			/// </summary>
+			public static class Target
+			{
+				public const int cell = 0;
+				public const int background = 1;
+			}
+		}
+
+		/// <summary>
+		/// Values of CellColor.target as the spreadsheet names them: font or cell background.
+		/// </summary>
+		public static class ColorTarget
+		{
+			public const int FONT = CellColor.Target.cell;
+			public const int BACK = CellColor.Target.background;
 		}
 
 		/// <summary>
