@@ -324,7 +324,7 @@ class ReportDoc : IReportFormatGenerator, IDisposable
          }
          else
          {
-            if (aspectRatioP > tpl.Height)
+            if (aspectRatioP < aspectRatioT)
                width = height * (float)aspectRatioP;
             else
                height = width / (float)aspectRatioP;

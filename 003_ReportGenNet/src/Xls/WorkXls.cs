@@ -249,14 +249,13 @@ namespace ReportGenNet.Xls
 					if (ReportData.EqualsRGB(cc.color, System.Drawing.Color.Black))
 						cc.color = System.Drawing.Color.FromArgb(0, 255, 0);
 
-					float tolerance = 10;
+					float tolerance = (float) (valueParseResult * 10);
 					double t1, t2;
 					if (m_data.FindToleranceRange(v, repObj, out t1, out t2))
 					{
 						double max_tolerance = Math.Max(Math.Abs(t1), Math.Abs(t2));
 						tolerance = (float) (valueParseResult / max_tolerance);
 					}
-					tolerance = (float) (valueParseResult * 10);
 					var gauge_image = ImageUtil.CreateBitmapForDeflection(width, height, tolerance, cc.color);
 
 					// The picture name holds the row and column, so each gauge on a sheet gets a
