@@ -122,11 +122,12 @@ namespace Spire.Doc.Documents
 		}
 
 		/// <summary>
-		/// A new run after position, formatted like model.
+		/// A new run at position, formatted like model (NPOI's InsertNewRun at the end writes the
+		/// run first in the file, so the end takes CreateRun).
 		/// </summary>
 		internal XWPFRun InsertRun(int position, XWPFRun model)
 		{
-			XWPFRun run = Inner.InsertNewRun(position);
+			XWPFRun run = position == Inner.Runs.Count ? Inner.CreateRun() : Inner.InsertNewRun(position);
 			CT_RPr format = model.GetCTR().rPr;
 			if (format != null)
 				run.GetCTR().rPr = (CT_RPr)typeof(object).GetMethod("MemberwiseClone", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(format, null);

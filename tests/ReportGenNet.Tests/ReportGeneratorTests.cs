@@ -1,0 +1,141 @@
+using System;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using NPOI.HSSF.UserModel;
+using NPOI.SS.UserModel;
+using NPOI.XWPF.UserModel;
+using Xunit;
+
+namespace ReportGenNet.Tests
+{
+	public class ReportGeneratorTests
+	{
+		static HSSFWorkbook Read(string path)
+		{
+			return new HSSFWorkbook(new MemoryStream(File.ReadAllBytes(path)));
+		}
+
+		static HSSFPicture[] Pictures(ISheet sheet)
+		{
+			return ((HSSFPatriarch)sheet.DrawingPatriarch).Children.OfType<HSSFPicture>().ToArray();
+		}
+
+		[Fact]
+		public void CopyPasteTemplateIsFilledFromTheDataFile()
+		{
+			using (var ws = new Workspace())
+			using (var generator = new ReportGenerator())
+			{
+				ws.XlsTemplate(copyPaste: true);
+				generator.LoadDataFromFile(ws.DataFile("template.xls", "out.xls"));
+				generator.GenerateReport(null, null);
+
+				HSSFWorkbook book = Read(ws["out.xls"]);
+				Assert.Equal(1, book.NumberOfSheets);
+				ISheet sheet = book.GetSheet("Report");
+				Func<int, string> columnA = row => sheet.GetRow(row - 1).GetCell(0).ToString();
+				Assert.Equal("Customer: ACME", columnA(1));
+				Assert.Equal(new[] { "Point", "tol -0.1..0.1", "0.05", "-0.02", "end" }, Enumerable.Range(3, 5).Select(columnA));
+				NPOI.SS.UserModel.ICell first = sheet.GetRow(4).GetCell(0), second = sheet.GetRow(5).GetCell(0);
+				Assert.Equal(CellType.Numeric, first.CellType);
+				Assert.Equal(-0.02, second.NumericCellValue);
+				Assert.Equal(new byte[] { 255, 0, 0 }, ((HSSFFont)first.CellStyle.GetFont(book)).GetHSSFColor(book).GetTriplet());
+				Assert.Null(((HSSFFont)second.CellStyle.GetFont(book)).GetHSSFColor(book));
+
+				HSSFPicture logo = Pictures(sheet).Single(p => p.ClientAnchor.Col1 == 4);
+				Assert.Equal(96, logo.GetImageDimension().Width);
+				Assert.Equal(2, Pictures(sheet).Length); // the logo and the gauge of the first point
+			}
+		}
+
+		[Fact]
+		public void EmbeddedModePlacesTheObjectGroupAsAPicture()
+		{
+			using (var ws = new Workspace())
+			using (var generator = new ReportGenerator())
+			{
+				ws.XlsTemplate(copyPaste: false);
+				generator.LoadDataFromFile(ws.DataFile("template.xls", "out.xls"));
+				generator.GenerateReport(null, null);
+
+				ISheet sheet = Read(ws["out.xls"]).GetSheet("Report");
+				Assert.Equal("Customer: ACME", sheet.GetRow(0).GetCell(0).ToString());
+				Assert.Null(sheet.GetRow(3));
+				HSSFPicture group = Pictures(sheet).Single(p => p.ClientAnchor.Col1 == 0);
+				Assert.Equal(2, group.ClientAnchor.Row1);
+				Assert.True(group.GetImageDimension().Height > 4 * 15);
+				Assert.Equal(new[] { "data.txt", "logo.png", "out.xls", "template.xls" }, Directory.GetFiles(ws.Dir).Select(Path.GetFileName).OrderBy(n => n));
+			}
+		}
+
+		[Fact]
+		public void DocxTemplateIsFilledInParagraphsAndTableCells()
+		{
+			using (var ws = new Workspace())
+			using (var generator = new ReportGenerator())
+			{
+				File.WriteAllBytes(ws["tall.png"], Workspace.Png(16, 64));
+				File.WriteAllLines(ws["data.txt"], new[] { "", "", ws["tall.png"],
+					"$1006$", "ACME", "$1007$", "one|two", "$1154$", "0.05", "$1156$", "RGB(0,0,255)", "$1144$", "1" });
+				generator.LoadDataFromFile(ws["data.txt"]);
+				generator.GenerateReport(ws.DocxTemplate(), ws["out.docx"]);
+
+				var doc = new XWPFDocument(new MemoryStream(File.ReadAllBytes(ws["out.docx"])));
+				Assert.Equal("Customer: ACME ok", doc.Paragraphs[0].Text);
+				Assert.Equal("Notes: one\ntwo", doc.Paragraphs[1].Text);
+				XWPFTableCell cell = doc.Tables[0].GetRow(0).GetCell(1);
+				Assert.Equal("0.05", cell.GetText());
+				Assert.Equal("0000FF", cell.GetColor());
+
+				XWPFRun run = doc.Paragraphs.SelectMany(p => p.Runs).Single(r => r.GetEmbeddedPictures().Count > 0);
+				using (var image = Image.FromStream(new MemoryStream(run.GetEmbeddedPictures()[0].GetPictureData().Data)))
+					Assert.Equal(new Size(16, 64), image.Size);
+				var extent = run.GetCTR().GetDrawingList()[0].inline[0].extent;
+				// A 1:4 picture fitted into the 1:2 placeholder (30 x 60 pt) keeps its height.
+				Assert.Equal(new[] { 15 * 12700L, 60 * 12700L }, new[] { extent.cx, extent.cy });
+			}
+		}
+
+		[Fact]
+		public void AddVariableAfterClearDataReplacesTheLoadedData()
+		{
+			using (var ws = new Workspace())
+			using (var generator = new ReportGenerator())
+			{
+				string template = ws.XlsTemplate(copyPaste: true);
+				generator.LoadDataFromFile(ws.DataFile("template.xls", "out.xls"));
+				generator.ClearData();
+				var missing = Assert.ThrowsAny<Exception>(() => generator.GenerateReport(null, null));
+				Assert.Equal("Path of report template not specified.", missing.Message);
+
+				generator.AddVariable("$1006$", "Beta");
+				generator.GenerateReport(template, ws["out.xls"]);
+
+				ISheet sheet = Read(ws["out.xls"]).GetSheet("Report");
+				Assert.Equal("Customer: Beta", sheet.GetRow(0).GetCell(0).ToString());
+				Assert.Equal("", sheet.GetRow(2).GetCell(0).ToString());
+				Assert.Null(sheet.GetRow(3));
+			}
+		}
+
+		[Fact]
+		public void DataFileErrorsAreLogged()
+		{
+			using (var ws = new Workspace())
+			using (var generator = new ReportGenerator())
+			{
+				generator.SetLogFilePath(ws["report.log"], true);
+				Assert.Throws<FileNotFoundException>(() => generator.LoadDataFromFile(ws["none.txt"]));
+
+				File.WriteAllLines(ws["data.txt"], new[] { "t.xls", "o.xls", "", "$1006$", "ACME", "$1007$" });
+				generator.LoadDataFromFile(ws["data.txt"]);
+
+				string log = File.ReadAllText(Directory.GetFiles(ws.Dir, "report_*.log").Single());
+				Assert.Contains("[Error] FileNotFoundException", log);
+				Assert.Contains("Missing value for key $1007$", log);
+				Assert.Contains("Read 1 variables in 0 objects", log);
+			}
+		}
+	}
+}
