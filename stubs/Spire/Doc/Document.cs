@@ -234,7 +234,6 @@ namespace Spire.Doc
 		/// </summary>
 		public Color BackColor
 		{
-			get { return CharacterFormat.FromHex(m_cell.GetColor()); }
 			set { m_cell.SetColor(CharacterFormat.ToHex(value)); }
 		}
 	}

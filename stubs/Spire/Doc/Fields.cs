@@ -21,7 +21,6 @@ namespace Spire.Doc.Fields
 
 		public string Text
 		{
-			get { return Paragraph.RunText(m_run); }
 			set
 			{
 				Paragraph.SetRunText(m_run, value);

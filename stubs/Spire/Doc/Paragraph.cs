@@ -4,7 +4,6 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Imaging;
-using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -219,27 +218,17 @@ namespace Spire.Doc.Documents
 
 		public Color TextColor
 		{
-			get { return FromHex(m_run.GetColor()); }
 			set { Properties.color = new CT_Color { val = ToHex(value) }; }
 		}
 
 		public Color TextBackgroundColor
 		{
-			get { return FromHex(Properties.shd == null ? null : Properties.shd.fill); }
 			set { Properties.shd = new CT_Shd { val = ST_Shd.clear, fill = ToHex(value) }; }
 		}
 
 		internal static string ToHex(Color color)
 		{
 			return string.Format("{0:X2}{1:X2}{2:X2}", color.R, color.G, color.B);
-		}
-
-		internal static Color FromHex(string hex)
-		{
-			int rgb;
-			if (hex == null || !int.TryParse(hex, NumberStyles.HexNumber, CultureInfo.InvariantCulture, out rgb))
-				return Color.Empty;
-			return Color.FromArgb(rgb >> 16 & 255, rgb >> 8 & 255, rgb & 255);
 		}
 	}
 }

@@ -77,17 +77,10 @@ namespace Spire.Xls
 		}
 
 		/// <summary>
-		/// The value as a number, or as text for other cells.
+		/// Stores a number, or text for other values.
 		/// </summary>
 		public object Value2
 		{
-			get
-			{
-				ICell cell = FindCell();
-				if (cell != null && cell.CellType == CellType.Numeric)
-					return cell.NumericCellValue;
-				return Value;
-			}
 			set
 			{
 				if (value is double || value is int || value is float)
@@ -98,15 +91,10 @@ namespace Spire.Xls
 		}
 
 		/// <summary>
-		/// The text that the cell shows; setting it stores text.
+		/// Stores text.
 		/// </summary>
 		public string Text
 		{
-			get
-			{
-				ICell cell = FindCell();
-				return cell == null ? "" : new DataFormatter().FormatCellValue(cell);
-			}
 			set { MakeCell().SetCellValue(value); }
 		}
 
@@ -188,7 +176,6 @@ namespace Spire.Xls
 		/// </summary>
 		public Color Color
 		{
-			get { return NpoiCells.ToColor(NpoiCells.Rgb(m_cell.CellStyle.FillForegroundColorColor)); }
 			set
 			{
 				ICellStyle old = m_cell.CellStyle;
@@ -216,7 +203,6 @@ namespace Spire.Xls
 
 		public Color Color
 		{
-			get { return NpoiCells.ToColor(NpoiCells.FontRgb(m_workbook.Book, m_cell.CellStyle.GetFont(m_workbook.Book))); }
 			set
 			{
 				ICellStyle old = m_cell.CellStyle;

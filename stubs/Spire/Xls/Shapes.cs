@@ -12,10 +12,10 @@ namespace Spire.Xls.Core
 	/// </summary>
 	public interface IOleObject
 	{
-		bool DisplayAsIcon { get; set; }
-		OleObjectType ObjectType { get; set; }
-		Size Size { get; set; }
-		CellRange Location { get; set; }
+		bool DisplayAsIcon { set; }
+		OleObjectType ObjectType { set; }
+		Size Size { set; }
+		CellRange Location { set; }
 	}
 }
 

@@ -313,13 +313,11 @@ namespace Spire.Xls
 
 		public double LeftMargin
 		{
-			get { return m_sheet.GetMargin(MarginType.LeftMargin); }
 			set { m_sheet.SetMargin(MarginType.LeftMargin, value); }
 		}
 
 		public double RightMargin
 		{
-			get { return m_sheet.GetMargin(MarginType.RightMargin); }
 			set { m_sheet.SetMargin(MarginType.RightMargin, value); }
 		}
 
@@ -421,31 +419,35 @@ namespace Spire.Xls
 		/// </summary>
 		public IOleObject Add(string fileName, Image image, OleLinkType linkType)
 		{
-			return new OleObject(m_worksheet, m_worksheet.Pictures.Add(image, fileName, ImageFormatType.Png));
+			return new OleObject(m_worksheet.Pictures.Add(image, fileName, ImageFormatType.Png));
 		}
 	}
 
 	/// <summary>
-	/// The picture standing for an OLE object: Size and Location size and move it.
+	/// The picture standing for an OLE object: Size and Location size and move it; it shows as
+	/// that picture whatever DisplayAsIcon and ObjectType say.
 	/// </summary>
 	class OleObject : IOleObject
 	{
-		readonly Worksheet m_worksheet;
 		readonly ExcelPicture m_picture;
 
-		internal OleObject(Worksheet worksheet, ExcelPicture picture)
+		internal OleObject(ExcelPicture picture)
 		{
-			m_worksheet = worksheet;
 			m_picture = picture;
 		}
 
-		public bool DisplayAsIcon { get; set; }
+		public bool DisplayAsIcon
+		{
+			set { }
+		}
 
-		public OleObjectType ObjectType { get; set; }
+		public OleObjectType ObjectType
+		{
+			set { }
+		}
 
 		public Size Size
 		{
-			get { return new Size(m_picture.Width, m_picture.Height); }
 			set
 			{
 				m_picture.Width = value.Width;
@@ -455,7 +457,6 @@ namespace Spire.Xls
 
 		public CellRange Location
 		{
-			get { return m_worksheet[m_picture.TopRow, m_picture.LeftColumn]; }
 			set
 			{
 				m_picture.TopRow = value.Row;
