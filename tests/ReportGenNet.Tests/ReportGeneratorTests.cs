@@ -37,6 +37,7 @@ namespace ReportGenNet.Tests
 				Func<int, string> columnA = row => sheet.GetRow(row - 1).GetCell(0).ToString();
 				Assert.Equal("Customer: ACME", columnA(1));
 				Assert.Equal(new[] { "Point", "tol -0.1..0.1", "0.05", "-0.02", "end" }, Enumerable.Range(3, 5).Select(columnA));
+				Assert.Equal(30, sheet.GetRow(6).HeightInPoints);
 				NPOI.SS.UserModel.ICell first = sheet.GetRow(4).GetCell(0), second = sheet.GetRow(5).GetCell(0);
 				Assert.Equal(CellType.Numeric, first.CellType);
 				Assert.Equal(-0.02, second.NumericCellValue);

@@ -56,7 +56,7 @@ namespace ReportGenNet.Tests
 		/// <summary>
 		/// Master sheet "Report" (A1 customer, A3 start, a 40x40 picture on E1:G3, H1 $1228$ in
 		/// copy-paste mode) and the template sheet $PLANE$: group header, object header, three
-		/// point rows, group footer.
+		/// point rows, group footer (30 pt high).
 		/// </summary>
 		public string XlsTemplate(bool copyPaste)
 		{
@@ -75,6 +75,7 @@ namespace ReportGenNet.Tests
 			for (int r = 0; r < rows.Length; r++)
 				for (int c = 0; c < rows[r].Length; c++)
 					(type.GetRow(r) ?? type.CreateRow(r)).CreateCell(c).SetCellValue(rows[r][c]);
+			type.GetRow(5).HeightInPoints = 30;
 			using (var stream = File.Create(this["template.xls"]))
 				book.Write(stream);
 			return this["template.xls"];

@@ -128,7 +128,7 @@ namespace ReportGenNet.Xls
 
 				// Row heights are indexed from zero here, so output row r gets its height from
 				// template row r, hence the -1.
-				if (range.StartRow + row < wt.Worksheet.Rows.Count())
+				if (range.StartRow + row <= wt.Worksheet.Rows.Count())
 				{
 					double rowHeight = wt.Worksheet.Rows[range.StartRow + row - 1].RowHeight;
 					m_worksheet.Rows[m_currentRow + row1 - 1].RowHeight = rowHeight;
