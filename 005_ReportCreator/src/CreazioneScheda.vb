@@ -98,15 +98,17 @@ Err_Message:
         BitmapDaRuotare = False
 
         ' Inseriamo l'immagine nella clipboard
-        My.Computer.Clipboard.SetImage(System.Drawing.Image.FromFile(NameFile))
+        Dim picture As System.Drawing.Image = System.Drawing.Image.FromFile(NameFile)
+        My.Computer.Clipboard.SetImage(picture)
 
         ' Il codice function non viene eseguire allo stesso modo in quanto la Function non viene utilizzata solamente dallo sketchup
         ' ma anche da cad3dinspect solo che in quest'ultimo caso dipendendo dalla risoluzione l'immagine potrebbe avere anche le dimesini
         ' verticali per cui possiamo introdurre lo swap delle dimensioni e vedere se la geometria simbolica della figura allocata all'interno
         ' della tabella si puo' o meno orientare internamente alla tabella stessa.
 
-        HeightImage = My.Computer.Clipboard.GetImage().Height
-        WidthImage = My.Computer.Clipboard.GetImage().Width
+        ' The size is read from the picture itself: under Mono the clipboard gives no picture back.
+        HeightImage = picture.Height
+        WidthImage = picture.Width
 
         ' The clipboard is left empty, so anything the caller placed there before is lost; callers
         ' must fill it after this call.
@@ -1406,8 +1408,9 @@ Err_Message:
         My.Computer.Clipboard.Clear()
 
         ' The picture replaces every whole-word, case-sensitive match of codice through the
-        ' clipboard. A missing file stops here, is logged, and leaves the code in the document.
-        My.Computer.Clipboard.SetImage(System.Drawing.Image.FromFile(NameFile))
+        ' clipboard, as a file list: under Mono the clipboard hands no picture on. A missing file
+        ' is logged and leaves the code in the document.
+        My.Computer.Clipboard.SetFileDropList(New System.Collections.Specialized.StringCollection From {NameFile})
 
         findObject = CurrentRange.Find
         findObject.ClearFormatting()
