@@ -98,7 +98,8 @@ Err_Message:
         BitmapDaRuotare = False
 
         ' Inseriamo l'immagine nella clipboard
-        Dim picture As System.Drawing.Image = System.Drawing.Image.FromFile(NameFile)
+        ' (read through a file stream, which MONO_IOMAP maps for a backslash path, as GDI+ does not)
+        Dim picture As System.Drawing.Image = System.Drawing.Image.FromStream(IO.File.OpenRead(NameFile))
         My.Computer.Clipboard.SetImage(picture)
 
         ' Il codice function non viene eseguire allo stesso modo in quanto la Function non viene utilizzata solamente dallo sketchup
