@@ -584,7 +584,7 @@ mem_err:
                 Position.y = RowPosition
                 oNewImage.SetPosition(Position)
 
-                oShape.RotateAngle(-9000)
+                oNewImage.RotateAngle = -9000
 
             End If
 

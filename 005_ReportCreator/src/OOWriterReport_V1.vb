@@ -295,7 +295,7 @@ err_label:
         ListOfBmp = Nothing
 
         ' RotateAngle is in hundredths of a degree, so -9000 turns the shape by 90 degrees.
-        If BitmapDaRuotare_OOWriter_V1(NameFile, Width, Height) = True Then foundShape.RotateAngle(-9000)
+        If BitmapDaRuotare_OOWriter_V1(NameFile, Width, Height) = True Then foundShape.RotateAngle = -9000
         ListOfBmp = Nothing
         SumDrawPage = Nothing
         foundShape = Nothing
