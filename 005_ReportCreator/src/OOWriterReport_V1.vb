@@ -97,7 +97,32 @@ err_label:
     Private Sub BitmapReplace_OO(ByRef CurrentDocument As Object, ByVal codice As String, ByVal valore As String)
         On Error GoTo err_label
 
-        ' -------------------------------------------------------------------
+        ' The picture valore takes the place of every whole-word, case-sensitive match of codice, at
+        ' its own size (pixels at 96 dpi, in 1/100 mm), as BitmapReplace_WORD does in Word.
+        Dim SearchDescriptor As Object, SearchItem As Object, ListOfBmp As Object, Picture As Object, PictureSize As Object
+
+        varOOReadImageInfoWriterV1(valore)
+        ListOfBmp = CurrentDocument.createInstance("com.sun.star.drawing.BitmapTable")
+        ListOfBmp.insertByName("CODEPICTURE", "file:///" & Replace(valore, "\", "/"))
+        SearchDescriptor = CurrentDocument.createSearchDescriptor
+        With SearchDescriptor
+            .SearchString = codice
+            .SearchWords = True
+            .SearchCaseSensitive = True
+        End With
+        SearchItem = CurrentDocument.findFirst(SearchDescriptor)
+        Do While Not SearchItem Is Nothing
+            Picture = CurrentDocument.createInstance("com.sun.star.drawing.GraphicObjectShape")
+            Picture.graphicurl = ListOfBmp.getByName("CODEPICTURE")
+            SearchItem.getText().insertTextContent(SearchItem, Picture, True)
+            PictureSize = Picture.Size
+            PictureSize.Width = m_Width * 2540 / 96
+            PictureSize.Height = m_Height * 2540 / 96
+            Picture.setSize(PictureSize)
+            SearchItem = CurrentDocument.findFirst(SearchDescriptor)
+        Loop
+        ' The name is free again for the next call, as in ReplaceShape.
+        ListOfBmp.removeByName("CODEPICTURE")
         Exit Sub
 
 err_label:
