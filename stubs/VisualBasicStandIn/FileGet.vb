@@ -1,6 +1,6 @@
 ' Stand-in for Microsoft.VisualBasic's FileGet of an array, for the one case that fails under Mono:
-' Mono throws when the file ends before the array is full, where the array should keep the rest as it
-' was. ReportCreator reads picture headers into 64 KB buffers this way, so a smaller picture failed.
+' Mono throws when the file ends before the array is full. ReportCreator reads picture headers into
+' 64 KB buffers this way and counts on the rest staying as it was, so a smaller picture failed.
 ' ReportCreator.vbproj compiles this file into the program: there the program's FileGet calls bind to
 ' it first, and it shares the program's file numbers, which Visual Basic keeps for each assembly.
 Public Module FileGetStandIn
