@@ -3,9 +3,6 @@
 ' content.xml is changed in place with System.Xml and written back by storeAsURL, or written as plain
 ' HTML with an "HTML (StarCalc)" or "HTML (StarWriter)" filter. Draw pages, shapes and the bitmap
 ' table put pictures into the package.
-Imports System.IO.Compression
-Imports System.Net
-Imports System.Text
 
 Namespace OpenOfficeStandIn
 

@@ -3,7 +3,6 @@
 ' desktop, frames, controllers, windows and the dispatch helper that ReportCreator's Calc and Writer
 ' reports call. The documents are real OpenDocument files (OfficeDocument.vb, Spreadsheet.vb,
 ' TextDocument.vb). Windows and printing are plain stand-ins that keep what is set.
-Imports System.Runtime.InteropServices
 
 Namespace OpenOfficeStandIn
 

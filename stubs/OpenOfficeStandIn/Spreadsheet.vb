@@ -1,7 +1,6 @@
 ' Stand-in for the OpenOffice/LibreOffice UNO automation bridge: Calc's spreadsheet document, its
 ' sheets, cells, cell ranges and cursors, over the table:table elements of a real .ods file's
 ' content.xml. Row and column numbers count from 0, as in UNO.
-Imports System.Text
 
 Namespace OpenOfficeStandIn
 

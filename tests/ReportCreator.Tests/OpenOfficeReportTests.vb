@@ -1,7 +1,5 @@
 ' The Calc (.ods template) and Writer (.odt template) reports, through the OpenOffice stand-in, on
 ' OpenDocument templates made here and read back from the files the program writes.
-Imports System.IO.Compression
-Imports System.Xml.Linq
 
 Public Class OpenOfficeReportTests
 
