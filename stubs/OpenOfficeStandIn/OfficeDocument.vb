@@ -21,7 +21,7 @@ Namespace OpenOfficeStandIn
         Friend ReadOnly Content As XmlDocument
         Friend ReadOnly Names As New XmlNamespaceManager(New NameTable())
         Friend ReadOnly Controller As New Controller()
-        ' The package's parts as read, content.xml aside, and the pictures added.
+        ' The package's parts as read (content.xml is written anew from Content) and the pictures added.
         Private ReadOnly parts As Dictionary(Of String, Byte())
         ' The bitmap table: a name and the URL of its picture.
         Private ReadOnly bitmaps As New Dictionary(Of String, String)
