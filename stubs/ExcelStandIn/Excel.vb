@@ -202,14 +202,14 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ' By 1-based index or by name, whatever its case.
+        ' By 1-based index or by name, whatever its case; a missing name is error 9, as in Excel.
         Default Public ReadOnly Property Item(ByVal Index As Object) As Object
             Get
                 If TypeOf Index Is String Then
                     For Each sheet As Worksheet In Me
                         If String.Equals(sheet.Name, CStr(Index), StringComparison.OrdinalIgnoreCase) Then Return sheet
                     Next
-                    Throw New ArgumentException("Subscript out of range: no sheet named """ & CStr(Index) & """")
+                    Throw New IndexOutOfRangeException("Subscript out of range: no sheet named """ & CStr(Index) & """")
                 End If
                 Return owner.Wrap(owner.Book.GetSheetAt(CInt(Index) - 1))
             End Get
