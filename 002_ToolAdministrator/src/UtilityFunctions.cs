@@ -289,6 +289,7 @@ namespace ToolAdministrator
                 }
                 else if (fileName.IndexOf(".arl") != -1)
                 {
+                    numberOfTools = 0;
                     StreamReader reader = new StreamReader(fileName, Program.encoding);
                     while (!reader.EndOfStream)
                     {
