@@ -460,7 +460,7 @@ namespace ToolAdministrator
                         double n;
                         // The life field is parsed invariantly with only a decimal point allowed,
                         // so "12.5" passes and "12,5" or "-1" fail.
-                        if (separatorPosition > strLine.Length)
+                        if (strLine.IndexOf("|") == -1)
                         {
                             if (!Double.TryParse(strLine.Substring(0, strLine.Length), System.Globalization.NumberStyles.AllowDecimalPoint, System.Globalization.CultureInfo.InvariantCulture, out n))
                             {
