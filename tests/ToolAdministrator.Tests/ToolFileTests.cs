@@ -1,0 +1,112 @@
+using System;
+using System.IO;
+using System.Linq;
+using Xunit;
+
+namespace ToolAdministrator.Tests
+{
+    /// <summary>
+    /// The SUM3D .tmp and .arl tool files, read into a ToolInformationList and written back. The
+    /// program finds tool files by names relative to its own folder, so the files are made there.
+    /// </summary>
+    public class ToolFileTests
+    {
+        public ToolFileTests()
+        {
+            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+        }
+
+        private static ToolInformationList ReadTmp(string name, string content, out string machineName)
+        {
+            File.WriteAllText(name, content);
+            ToolInformationList tools = new ToolInformationList();
+            machineName = "";
+            UtilityFunctions.FileVersion = 1.0;
+            Assert.True(UtilityFunctions.readFileFromSUM3D(ref name, ref tools, ref machineName));
+            return tools;
+        }
+
+        [Fact]
+        public void EachTmpVersionIsRead()
+        {
+            string machineName;
+            ToolInformationList v10 = ReadTmp("v10.tmp", "2\n11|1|Drill|Zirconium|10\n12|2|Mill|Pmma|2.7\n", out machineName);
+            Assert.Equal(new[] { "1 Drill Zirconium 10", "2 Mill Pmma 2" },
+                         v10.Cast<ToolInformationItem>().Select(t => $"{t.Position} {t.Name} {t.Material} {t.ProgrammedLife.Hours}"));
+            Assert.Equal("DWX-52DC", UtilityFunctions.m_machineController._machineName);
+
+            // 1.1: the last field is the used share of the life.
+            ToolInformationItem v11 = ReadTmp("v11.tmp", "1\n21|3|Drill|Zirconium|10|0|25\n", out machineName).At(0);
+            Assert.Equal(1.1, UtilityFunctions.FileVersion);
+            Assert.Equal(9000, v11.WorkTime.TotalSeconds);
+
+            // 1.2: the remaining share, then the diameter; the header names the machine.
+            ToolInformationItem v12 = ReadTmp("v12.tmp", "DWX-52DCi|1\n31|4|Drill|Zirconium|10|0|75|2.5\n", out machineName).At(0);
+            Assert.Equal(1.2, UtilityFunctions.FileVersion);
+            Assert.Equal("DWX-52DCi", machineName);
+            Assert.Equal(9000, v12.WorkTime.TotalSeconds);
+            Assert.Equal(2.5, v12.Diameter);
+        }
+
+        [Fact]
+        public void TmpIsWrittenBackFromTheTemplate()
+        {
+            string name = "write.tmp", machineName;
+            ToolInformationList tools = ReadTmp(name, "DWX-52DC|2\n41|1|Drill|Zirconium|10|0|100|2.5\n42.7|2|Mill|Pmma|8|0|100|1\n", out machineName);
+            foreach (ToolInformationItem tool in tools)
+            {
+                tool.Name += "X";
+                tool.WorkTime = new ToolLife(0, 0, tool.ProgrammedLife.Hours / 2);
+                tool.IsChanged = true;
+            }
+
+            Assert.True(UtilityFunctions.WriteFileForSum3D(name, tools));
+
+            Assert.Equal(new[] { "2", "41|1|DrillX|Zirconium|10|0|50|2.5", "42.7|2|MillX|Pmma|8|0|50|1" }, File.ReadAllLines(name));
+            Assert.Equal(new[] { "DrillX", "MillX" }, ReadTmp(name, File.ReadAllText(name), out machineName).Cast<ToolInformationItem>().Select(t => t.Name));
+        }
+
+        [Fact]
+        public void TmpWithAPositionOutsideTheMagazineIsRefused()
+        {
+            File.WriteAllText("bad.tmp", "1\n51|17|Drill|Zirconium|10\n");
+            Assert.False(UtilityFunctions.ValidateFileFromSum3D("bad.tmp"));
+        }
+
+        internal static string ArlBlock(int id, string machine, int toolNumber, string description, int life)
+        {
+            return $"<TOOLSTART>\n  ID={id}\n  Machine={machine}\n  ToolNumber={toolNumber}\n  Description={description}\n  MaxProgrammed={life}\n<TOOLEND>\n";
+        }
+
+        [Fact]
+        public void ArlIsReadForOneMachineAndTwinsAreWrittenTogether()
+        {
+            string name = "tools.arl";
+            File.WriteAllText(name, ArlBlock(1, "DWX-52DC", 1, "Drill/A1-zr", 10) + ArlBlock(2, "DWX-52DC", 2, "Drill/A1-zr", 10)
+                                    + ArlBlock(3, "DWX-52D", 3, "Mill/B2-pmma", 5) + ArlBlock(4, "DWX-52DC", 4, "Mill/B2-pmma", 5));
+            ToolInformationList tools = new ToolInformationList();
+
+            Assert.True(UtilityFunctions.readFileArl(ref name, ref tools, "DWX-52DC #1", UtilityFunctions.aliasFunction.Zirconium));
+
+            Assert.Equal(new[] { "1 1 Drill 10 2", "2 2 Drill 10 1" }, tools.Cast<ToolInformationItem>()
+                .Select(t => $"{t.ID} {t.Position} {t.Name} {t.ProgrammedLife.Hours} {string.Join(",", t.SameToolIDs)}"));
+
+            // Twins keep one name and life, as the table edit sets them; each keeps its position.
+            foreach (ToolInformationItem tool in tools)
+            {
+                tool.Name = "Bur";
+                tool.ProgrammedLife = new ToolLife(0, 0, 20);
+            }
+            tools.At(0).Position = 5;
+            Assert.True(UtilityFunctions.WriteFileArl(name, tools));
+
+            string[] lines = File.ReadAllLines(name);
+            Assert.Equal(new[] { "5", "2", "3", "4" }, lines.Where(l => l.Contains("ToolNumber=")).Select(l => l.Split('=')[1]));
+            Assert.Equal(new[] { "Bur/A1-zr", "Bur/A1-zr", "Mill/B2-pmma", "Mill/B2-pmma" }, lines.Where(l => l.Contains("Description=")).Select(l => l.Split('=')[1]));
+            Assert.Equal(new[] { "20", "20", "5", "5" }, lines.Where(l => l.Contains("MaxProgrammed=")).Select(l => l.Split('=')[1]));
+            tools = new ToolInformationList();
+            Assert.True(UtilityFunctions.readFileArl(ref name, ref tools, "DWX-52DC", UtilityFunctions.aliasFunction.Zirconium));
+            Assert.Equal(new[] { "5 Bur 20", "2 Bur 20" }, tools.Cast<ToolInformationItem>().Select(t => $"{t.Position} {t.Name} {t.ProgrammedLife.Hours}"));
+        }
+    }
+}
