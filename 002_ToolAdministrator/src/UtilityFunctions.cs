@@ -1888,7 +1888,9 @@ namespace ToolAdministrator
         {
             // Copying into a new Bitmap lets the using block dispose the loaded image, so the file
             // is not kept locked.
-            using (System.Drawing.Image img = System.Drawing.Image.FromFile(in_filename))
+            // Read through a stream: the native image loader under Mono does not follow backslash paths.
+            using (FileStream stream = File.OpenRead(in_filename))
+            using (System.Drawing.Image img = System.Drawing.Image.FromStream(stream))
             {
                 return new System.Drawing.Bitmap(img);
             }

@@ -67,7 +67,11 @@ namespace JobManager
         /// <summary>
         /// The job-data file name is the one ToolAdministrator's job-data readers use.
         /// </summary>
-        public static string jobDataFilename;
+        public static string jobDataFilename
+        {
+            get => ToolAdministrator.UtilityFunctions.m_jobDataDefaultFilename;
+            set => ToolAdministrator.UtilityFunctions.m_jobDataDefaultFilename = value;
+        }
 
         public static void ReadIniFile()
         {
@@ -169,39 +173,13 @@ namespace JobManager
             if (!File.Exists(fileName))
                 return "";
             using (StreamReader file = new StreamReader(fileName))
-                return GetValueInFile(file, jobName + ":");
+                return ToolAdministrator.UtilityFunctions.GetValueInFile(file, jobName + ":");
         }
 
-        public static string GetTimeFromSeconds(uint seconds)
-        {
-            TimeSpan t = TimeSpan.FromSeconds(seconds);
-            return string.Format("{0:D2}h:{1:D2}m:{2:D2}s", t.Hours, t.Minutes, t.Seconds);
-        }
-        public static string GetStockTypeInFile(string machiningDirectory) => GetValueInJobData(machiningDirectory, "Blank:");
-        public static string GetStockThicknessInFile(string machiningDirectory) => GetValueInJobData(machiningDirectory, "Blank thickness:");
-        public static string GetPictureNameInFile(string machiningDirectory) => GetValueInJobData(machiningDirectory, "Blank picture:");
-        private static string GetValueInJobData(string machiningDirectory, string key)
-        {
-            string fileName = machiningDirectory + "\\" + jobDataFilename;
-            if (!File.Exists(fileName))
-                return "";
-            using (StreamReader file = new StreamReader(fileName))
-                return GetValueInFile(file, key);
-        }
-        private static string GetValueInFile(StreamReader file, string key)
-        {
-            string line;
-            while ((line = file.ReadLine()) != null)
-                if (line.IndexOf(key, StringComparison.OrdinalIgnoreCase) > -1)
-                    return line.Substring(key.Length + 1);
-            return "";
-        }
-        public static System.Drawing.Bitmap getBitmapImageFromFilename(string fileName)
-        {
-            // Read through a stream: the native image loader under Mono does not follow backslash paths.
-            using (FileStream stream = File.OpenRead(fileName))
-            using (System.Drawing.Image image = System.Drawing.Image.FromStream(stream))
-                return new System.Drawing.Bitmap(image);
-        }
+        public static string GetTimeFromSeconds(uint seconds) => ToolAdministrator.UtilityFunctions.GetTimeFromSeconds(seconds);
+        public static string GetStockTypeInFile(string machiningDirectory) => ToolAdministrator.UtilityFunctions.GetStockTypeInFile(machiningDirectory);
+        public static string GetStockThicknessInFile(string machiningDirectory) => ToolAdministrator.UtilityFunctions.GetStockThicknessInFile(machiningDirectory);
+        public static string GetPictureNameInFile(string machiningDirectory) => ToolAdministrator.UtilityFunctions.GetPictureNameInFile(machiningDirectory);
+        public static System.Drawing.Bitmap getBitmapImageFromFilename(string fileName) => ToolAdministrator.UtilityFunctions.getBitmapImageFromFilename(fileName);
     }
 }
