@@ -41,11 +41,11 @@ namespace ToolAdministrator
         }
 
         /// <summary>
-        /// The chosen slot, or -1 when none is offered.
+        /// The chosen slot; read after the dialog gave OK, which needs one.
         /// </summary>
         public int Slot
         {
-            get { return Slot_comboBox.SelectedItem == null ? -1 : (int)Slot_comboBox.SelectedItem; }
+            get { return (int)Slot_comboBox.SelectedItem; }
         }
 
         private void Confirm_Button_Click(object sender, EventArgs e)
