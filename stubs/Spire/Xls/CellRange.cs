@@ -8,8 +8,7 @@ using NPOI.SS.UserModel;
 namespace Spire.Xls
 {
 	/// <summary>
-	/// A block of cells, 1-based; values and styles are those of its first cell, heights and
-	/// widths set go to all its rows and columns.
+	/// A block of cells, 1-based; values, styles, heights and widths are those of its first cell.
 	/// </summary>
 	public class CellRange
 	{
@@ -77,17 +76,11 @@ namespace Spire.Xls
 		}
 
 		/// <summary>
-		/// Stores a number, or text for other values.
+		/// Stores a number.
 		/// </summary>
 		public object Value2
 		{
-			set
-			{
-				if (value is double || value is int || value is float)
-					MakeCell().SetCellValue(Convert.ToDouble(value, CultureInfo.InvariantCulture));
-				else
-					MakeCell().SetCellValue(Convert.ToString(value, CultureInfo.InvariantCulture));
-			}
+			set { MakeCell().SetCellValue(Convert.ToDouble(value, CultureInfo.InvariantCulture)); }
 		}
 
 		/// <summary>
@@ -99,20 +92,13 @@ namespace Spire.Xls
 		}
 
 		/// <summary>
-		/// Empties the cells of the range; their styles stay.
+		/// Empties the cell; its style stays.
 		/// </summary>
 		public void Clear(ExcelClearOptions options)
 		{
-			for (int r = Row; r < Row + RowCount; r++)
-			{
-				IRow row = Sheet.GetRow(r - 1);
-				for (int c = Column; row != null && c < Column + ColumnCount; c++)
-				{
-					ICell cell = row.GetCell(c - 1);
-					if (cell != null)
-						cell.SetBlank();
-				}
-			}
+			ICell cell = FindCell();
+			if (cell != null)
+				cell.SetBlank();
 		}
 
 		public CellStyle Style
@@ -130,11 +116,7 @@ namespace Spire.Xls
 				IRow row = Sheet.GetRow(Row - 1);
 				return row == null ? Sheet.DefaultRowHeightInPoints : row.HeightInPoints;
 			}
-			set
-			{
-				for (int r = Row; r < Row + RowCount; r++)
-					(Sheet.GetRow(r - 1) ?? Sheet.CreateRow(r - 1)).HeightInPoints = (float)value;
-			}
+			set { (Sheet.GetRow(Row - 1) ?? Sheet.CreateRow(Row - 1)).HeightInPoints = (float)value; }
 		}
 
 		/// <summary>
@@ -143,11 +125,7 @@ namespace Spire.Xls
 		public double ColumnWidth
 		{
 			get { return Sheet.GetColumnWidth(Column - 1) / 256.0; }
-			set
-			{
-				for (int c = Column; c < Column + ColumnCount; c++)
-					Sheet.SetColumnWidth(c - 1, (int)Math.Round(Math.Min(value, 255) * 256));
-			}
+			set { Sheet.SetColumnWidth(Column - 1, (int)Math.Round(Math.Min(value, 255) * 256)); }
 		}
 	}
 
@@ -176,17 +154,7 @@ namespace Spire.Xls
 		/// </summary>
 		public Color Color
 		{
-			set
-			{
-				ICellStyle old = m_cell.CellStyle;
-				m_cell.CellStyle = m_workbook.DerivedStyle("fill" + old.Index + ":" + value.ToArgb(), () =>
-				{
-					ICellStyle style = m_workbook.Book.CreateCellStyle();
-					style.CloneStyleFrom(old);
-					NpoiCells.SetFill(m_workbook.Book, style, value);
-					return style;
-				});
-			}
+			set { m_workbook.Restyle(m_cell, "fill" + value.ToArgb(), style => NpoiCells.SetFill(m_workbook.Book, style, value)); }
 		}
 	}
 
@@ -205,16 +173,12 @@ namespace Spire.Xls
 		{
 			set
 			{
-				ICellStyle old = m_cell.CellStyle;
-				m_cell.CellStyle = m_workbook.DerivedStyle("font" + old.Index + ":" + value.ToArgb(), () =>
+				m_workbook.Restyle(m_cell, "font" + value.ToArgb(), style =>
 				{
-					ICellStyle style = m_workbook.Book.CreateCellStyle();
-					style.CloneStyleFrom(old);
 					IFont font = m_workbook.Book.CreateFont();
-					NpoiCells.CopyFont(old.GetFont(m_workbook.Book), font);
+					NpoiCells.CopyFont(style.GetFont(m_workbook.Book), font);
 					NpoiCells.SetFontColor(m_workbook.Book, font, value);
 					style.SetFont(font);
-					return style;
 				});
 			}
 		}

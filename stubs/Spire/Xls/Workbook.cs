@@ -109,6 +109,21 @@ namespace Spire.Xls
 		}
 
 		/// <summary>
+		/// Gives the cell a copy of its style with one change; the key names the change.
+		/// </summary>
+		internal void Restyle(ICell cell, string key, Action<ICellStyle> change)
+		{
+			ICellStyle old = cell.CellStyle;
+			cell.CellStyle = DerivedStyle(key + ":" + old.Index, () =>
+			{
+				ICellStyle style = Book.CreateCellStyle();
+				style.CloneStyleFrom(old);
+				change(style);
+				return style;
+			});
+		}
+
+		/// <summary>
 		/// A copy of the workbook in the other file kind: cells, styles, sizes, pictures, breaks and margins.
 		/// </summary>
 		IWorkbook ConvertTo(bool xlsx)
