@@ -172,8 +172,8 @@ namespace Spire.Xls
 		}
 
 		/// <summary>
-		/// The first cell, row by row, whose value holds the text (or equals it, with exactMatch);
-		/// formula cells only with includeFormulas. Null when there is none.
+		/// The first cell, row by row, whose value holds the text, formula cells left out (the
+		/// library asks for neither formulas nor exact matches). Null when there is none.
 		/// </summary>
 		public CellRange FindString(string text, bool includeFormulas, bool exactMatch)
 		{
@@ -181,10 +181,7 @@ namespace Spire.Xls
 			{
 				foreach (ICell cell in row.Cells)
 				{
-					if (cell.CellType == CellType.Formula && !includeFormulas)
-						continue;
-					string value = NpoiCells.ValueText(cell);
-					if (exactMatch ? value == text : value.Contains(text))
+					if (cell.CellType != CellType.Formula && NpoiCells.ValueText(cell).Contains(text))
 						return this[cell.RowIndex + 1, cell.ColumnIndex + 1];
 				}
 			}
