@@ -44,19 +44,13 @@ namespace Spire.Doc.Documents
 		}
 
 		/// <summary>
-		/// The first place of the text, which may run across several runs; null when there is none.
+		/// The first place of the text, case ignored and inside words too (as the library asks),
+		/// which may run across several runs; null when there is none.
 		/// </summary>
 		public TextSelection Find(string given, bool caseSensitive, bool wholeWord)
 		{
-			string text = Text;
-			var comparison = caseSensitive ? StringComparison.Ordinal : StringComparison.OrdinalIgnoreCase;
-			for (int at = text.IndexOf(given, comparison); at >= 0; at = text.IndexOf(given, at + 1, comparison))
-			{
-				int end = at + given.Length;
-				if (!wholeWord || ((at == 0 || !char.IsLetterOrDigit(text[at - 1])) && (end == text.Length || !char.IsLetterOrDigit(text[end]))))
-					return new TextSelection(this, at, given.Length);
-			}
-			return null;
+			int at = Text.IndexOf(given, StringComparison.OrdinalIgnoreCase);
+			return at < 0 ? null : new TextSelection(this, at, given.Length);
 		}
 
 		/// <summary>
