@@ -47,6 +47,12 @@ namespace ReportGenNet.Tests
 				HSSFPicture logo = Pictures(sheet).Single(p => p.ClientAnchor.Col1 == 4);
 				Assert.Equal(96, logo.GetImageDimension().Width);
 				Assert.Equal(2, Pictures(sheet).Length); // the logo and the gauge of the first point
+				// The gauge's bar runs from the middle (75 px) a quarter of the width to the right: 0.05 of 0.2.
+				using (var gauge = new Bitmap(new MemoryStream(Pictures(sheet).Single(p => p.ClientAnchor.Col1 == 1).PictureData.Data)))
+				{
+					Assert.Equal(Color.Red.ToArgb(), gauge.GetPixel(85, gauge.Height / 2).ToArgb());
+					Assert.Equal(Color.White.ToArgb(), gauge.GetPixel(100, gauge.Height / 2).ToArgb());
+				}
 			}
 		}
 

@@ -41,14 +41,14 @@ namespace ReportGenNet.Tests
 		}
 
 		/// <summary>
-		/// The data file of two points of one PLANE object; the first point is red.
+		/// The data file of two points of one PLANE object; the first point is red, its tolerance -0.2..0.2.
 		/// </summary>
 		public string DataFile(string template, string output)
 		{
 			File.WriteAllBytes(this["logo.png"], Png(96, 32));
 			File.WriteAllLines(this["data.txt"], new[] { this[template], this[output], this["logo.png"],
 				"$1006$", "ACME", "$1121$", "PLANE", "$1120$", "S001", "$1125$", "-0.1", "$1126$", "0.1",
-				"$1121$", "PLANE", "$1120$", "S001", "$1154$", "0.05", "$1156$", "RGB(255,0,0)",
+				"$1121$", "PLANE", "$1120$", "S001", "$1154$", "0.05", "$1156$", "RGB(255,0,0)", "$1158$", "-0.2", "$1159$", "0.2",
 				"@1121@", "PLANE", "$1120$", "S001", "$1154$", "-0.02" });
 			return this["data.txt"];
 		}
