@@ -1,8 +1,8 @@
 ' Stand-in for Microsoft Excel's automation object model: the Range object (cells, rows and
 ' columns of a sheet) with its Font, Interior and Borders, only as ReportCreator calls them, over
 ' NPOI's cells and cell styles. Find and Replace work as Excel's do on displayed values: * and ?
-' wildcards (~ escapes), a part match unless LookAt says otherwise, case ignored, by rows or by
-' columns, next or previous, starting after the After cell and wrapping round.
+' wildcards (~ escapes), a part match (the only LookAt the report asks for), case ignored, by rows or
+' by columns, next or previous, starting after the After cell and wrapping round.
 Imports System.Globalization
 
 Namespace Microsoft.Office.Interop.Excel
@@ -13,17 +13,16 @@ Namespace Microsoft.Office.Interop.Excel
 
         Friend ReadOnly Sheet As Worksheet
         Friend ReadOnly Row1, Col1, Row2, Col2 As Integer
-        ' Rows and Columns give the same cells, counted and indexed as rows or as columns.
-        Private ReadOnly kind As Integer
-        Private Const Cells_ = 0, Rows_ = 1, Columns_ = 2
+        ' Rows gives the same cells, counted and indexed as rows; other ranges count columns.
+        Private ReadOnly asRows As Boolean
 
-        Friend Sub New(ByVal sheet As Worksheet, ByVal row1 As Integer, ByVal col1 As Integer, ByVal row2 As Integer, ByVal col2 As Integer, Optional ByVal kind As Integer = Cells_)
+        Friend Sub New(ByVal sheet As Worksheet, ByVal row1 As Integer, ByVal col1 As Integer, ByVal row2 As Integer, ByVal col2 As Integer, Optional ByVal asRows As Boolean = False)
             Me.Sheet = sheet
             Me.Row1 = row1
             Me.Col1 = col1
             Me.Row2 = row2
             Me.Col2 = col2
-            Me.kind = kind
+            Me.asRows = asRows
         End Sub
 
         Public ReadOnly Property Row As Integer
@@ -38,23 +37,22 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
+        ' The report counts only Rows and Columns.
         Public ReadOnly Property Count As Integer
             Get
-                If kind = Rows_ Then Return Row2 - Row1 + 1
-                If kind = Columns_ Then Return Col2 - Col1 + 1
-                Return (Row2 - Row1 + 1) * (Col2 - Col1 + 1)
+                Return If(asRows, Row2 - Row1 + 1, Col2 - Col1 + 1)
             End Get
         End Property
 
         Public ReadOnly Property Rows As Range
             Get
-                Return New Range(Sheet, Row1, Col1, Row2, Col2, Rows_)
+                Return New Range(Sheet, Row1, Col1, Row2, Col2, True)
             End Get
         End Property
 
         Public ReadOnly Property Columns As Range
             Get
-                Return New Range(Sheet, Row1, Col1, Row2, Col2, Columns_)
+                Return New Range(Sheet, Row1, Col1, Row2, Col2)
             End Get
         End Property
 
@@ -72,18 +70,13 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         ' Cells(row, column) counts from the range's top-left cell, the column also by letters;
-        ' Rows(i), Columns(i) and Cells(i) take the i-th row, column or cell; Rows("3:5") and
+        ' Rows(i) takes the i-th row (the only single index the report gives); Rows("3:5") and
         ' Columns("A:C") name them on the sheet. Cells(row, column) = value sets the cell's value.
         Default Public Property Item(ByVal RowIndex As Object, Optional ByVal ColumnIndex As Object = Nothing) As Object
             Get
                 If TypeOf RowIndex Is String AndAlso ColumnIndex Is Nothing Then Return Sheet.Range(RowIndex)
                 Dim i = CInt(RowIndex)
-                If ColumnIndex Is Nothing Then
-                    If kind = Rows_ Then Return New Range(Sheet, Row1 + i - 1, Col1, Row1 + i - 1, Col2)
-                    If kind = Columns_ Then Return New Range(Sheet, Row1, Col1 + i - 1, Row2, Col1 + i - 1)
-                    Dim width = Col2 - Col1 + 1
-                    Return Item((i - 1) \ width + 1, (i - 1) Mod width + 1)
-                End If
+                If ColumnIndex Is Nothing Then Return New Range(Sheet, Row1 + i - 1, Col1, Row1 + i - 1, Col2)
                 Dim c = If(TypeOf ColumnIndex Is String, Address(CStr(ColumnIndex).ToUpper())(1), CInt(ColumnIndex))
                 Return New Range(Sheet, Row1 + i - 1, Col1 + c - 1, Row1 + i - 1, Col1 + c - 1)
             End Get
@@ -92,8 +85,9 @@ Namespace Microsoft.Office.Interop.Excel
             End Set
         End Property
 
-        ' The top-left cell's number, text or truth value; Nothing when empty. Setting it sets every
-        ' cell of the range; "" or Nothing empties them and keeps their format.
+        ' The top-left cell's number, text or truth value; Nothing when empty. Setting a number (the
+        ' report sets numbers or "") sets every cell of the range; "" or Nothing empties them and
+        ' keeps their format.
         Public Property Value As Object
             Get
                 Dim cell = Sheet.GetCell(Row1, Col1, False)
@@ -111,10 +105,6 @@ Namespace Microsoft.Office.Interop.Excel
                         Dim cell = Sheet.GetCell(r, c, True)
                         If value Is Nothing OrElse TypeOf value Is String AndAlso CStr(value) = "" Then
                             cell.SetCellType(CellType.Blank)
-                        ElseIf TypeOf value Is String Then
-                            cell.SetCellValue(CStr(value))
-                        ElseIf TypeOf value Is Boolean Then
-                            cell.SetCellValue(CBool(value))
                         Else
                             cell.SetCellValue(CDbl(value))
                         End If
@@ -168,7 +158,7 @@ Namespace Microsoft.Office.Interop.Excel
             Return found
         End Function
 
-        Private Shared Function Pattern(ByVal what As String, ByVal whole As Boolean) As Regex
+        Private Shared Function Pattern(ByVal what As String) As Regex
             Dim expression As New System.Text.StringBuilder()
             Dim i = 0
             While i < what.Length
@@ -184,7 +174,7 @@ Namespace Microsoft.Office.Interop.Excel
                 End If
                 i += 1
             End While
-            Return New Regex(If(whole, "^(?:" & expression.ToString() & ")$", expression.ToString()), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+            Return New Regex(expression.ToString(), RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         End Function
 
         ' The next (or previous) cell whose displayed value matches What, after the After cell (the
@@ -193,9 +183,8 @@ Namespace Microsoft.Office.Interop.Excel
         Public Function Find(Optional ByVal What As Object = Nothing, Optional ByVal After As Object = Nothing, _
                              Optional ByVal LookIn As Object = Nothing, Optional ByVal LookAt As Object = Nothing, _
                              Optional ByVal SearchOrder As Object = Nothing, Optional ByVal SearchDirection As Object = Nothing, _
-                             Optional ByVal MatchCase As Object = Nothing, Optional ByVal MatchByte As Object = Nothing, _
-                             Optional ByVal SearchFormat As Object = Nothing) As Range
-            Dim expression = Pattern(CStr(What), LookAt IsNot Nothing AndAlso CInt(LookAt) <> XlLookAt.xlPart)
+                             Optional ByVal MatchCase As Object = Nothing, Optional ByVal SearchFormat As Object = Nothing) As Range
+            Dim expression = Pattern(CStr(What))
             Dim byColumns = SearchOrder IsNot Nothing AndAlso CInt(SearchOrder) = XlSearchOrder.xlByColumns
             Dim previous = SearchDirection IsNot Nothing AndAlso CInt(SearchDirection) = XlSearchDirection.xlPrevious
             Dim start = If(After Is Nothing, Me, CType(After, Range))
@@ -227,7 +216,7 @@ Namespace Microsoft.Office.Interop.Excel
         ' formula of a formula cell; True when a cell changed. The result is kept as text, and a
         ' cell that the replacement leaves as it was is not touched.
         Public Function Replace(ByVal What As Object, ByVal Replacement As Object) As Boolean
-            Dim expression = Pattern(CStr(What), False)
+            Dim expression = Pattern(CStr(What))
             Dim changed = False
             Dim literal As MatchEvaluator = Function(m) CStr(If(Replacement, ""))
             For Each cell In ExistingCells()
