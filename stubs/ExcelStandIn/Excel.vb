@@ -4,7 +4,6 @@
 ' NPOI (.xls and .xlsx); windows and the screen are plain state that the report reads back. Enum
 ' values are Excel's own constants. Ranges are in ExcelRange.vb, shapes and embedded objects in
 ' ExcelShapes.vb.
-Imports System.Runtime.InteropServices
 
 Namespace Microsoft.Office.Interop.Excel
 

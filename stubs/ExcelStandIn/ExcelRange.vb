@@ -3,7 +3,6 @@
 ' NPOI's cells and cell styles. Find and Replace work as Excel's do on displayed values: * and ?
 ' wildcards (~ escapes), a part match (the only LookAt the report asks for), case ignored, by rows or
 ' by columns, next or previous, starting after the After cell and wrapping round.
-Imports System.Globalization
 
 Namespace Microsoft.Office.Interop.Excel
 
