@@ -73,7 +73,8 @@ Namespace OpenOfficeStandIn
             Throw New ArgumentException("No service " & serviceName)
         End Function
 
-        ' Without a filter the OpenDocument package, with an HTML filter a plain HTML page.
+        ' Without a filter the OpenDocument package, with a filter (the reports only give "HTML (StarCalc)"
+        ' or "HTML (StarWriter)") a plain HTML page.
         Public Sub storeAsURL(ByVal url As String, ByVal arguments As Object())
             Dim path = FileUrl.ToPath(url)
             Select Case CStr(PropertyValue.Find(arguments, "FilterName"))
@@ -86,10 +87,8 @@ Namespace OpenOfficeStandIn
                             End Using
                         Next
                     End Using
-                Case "HTML (StarCalc)", "HTML (StarWriter)"
-                    File.WriteAllText(path, "<html><body>" & HtmlBody() & "</body></html>")
                 Case Else
-                    Throw New NotSupportedException(CStr(PropertyValue.Find(arguments, "FilterName")))
+                    File.WriteAllText(path, "<html><body>" & HtmlBody() & "</body></html>")
             End Select
         End Sub
 

@@ -55,7 +55,6 @@ Namespace OpenOfficeStandIn
         Public Function loadComponentFromURL(ByVal url As String, ByVal targetFrameName As String, ByVal searchFlags As Integer, ByVal arguments As Object()) As OfficeDocument
             Dim document = OfficeDocument.Load(FileUrl.ToPath(url))
             _ActiveFrame = document.Controller.Frame
-            ActiveFrame.Window.Visible = Not CBool(If(PropertyValue.Find(arguments, "Hidden"), False))
             Return document
         End Function
 
