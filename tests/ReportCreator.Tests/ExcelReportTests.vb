@@ -43,7 +43,6 @@ Public Class ExcelReportTests
     Public Sub V1FillsGlobalAndPagedCodesOverTwoFilesAndPlacesThePicture()
         Dim folder = NewFolder()
         Dim template = WriteTemplate(Path.Combine(folder, "template.xls"), True, V1Sheet)
-        ' Over 64 KiB: Mono's FileGet fails on a shorter picture file.
         Dim picture = Path.Combine(folder, "picture.bmp")
         Using bitmap As New System.Drawing.Bitmap(200, 120)
             bitmap.Save(picture, System.Drawing.Imaging.ImageFormat.Bmp)
