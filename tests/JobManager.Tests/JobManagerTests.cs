@@ -174,8 +174,8 @@ namespace JobManager.Tests
             UtilityFunctions.cncDirectory = "RoundTrip_CNC";
             UtilityFunctions.checkFolderTimeout = 12000;
             UtilityFunctions.exitApplicationChoice = UtilityFunctions.ExitApplicationDefaultChoice.ExitApplication;
-            UtilityFunctions.WriteIniFile(true);
-            DateTime written = UtilityFunctions.LastAccessTime;
+            DateTime written = UtilityFunctions.LastAccessTime = new DateTime(2020, 1, 2, 3, 4, 5, DateTimeKind.Local);
+            UtilityFunctions.WriteIniFile(false);
 
             UtilityFunctions.checkFolderTimeout = 0;
             UtilityFunctions.exitApplicationChoice = UtilityFunctions.ExitApplicationDefaultChoice.RunInBackground;

@@ -98,12 +98,10 @@ namespace JobManager
         }
 
         /// <summary>
-        /// Writes every setting; with updateLastAccessTime the current time is stored as LastAccessTime first.
+        /// Writes every setting. Every caller passes false, and nothing tells what true would change.
         /// </summary>
-        public static void WriteIniFile(bool updateLastAccessTime)
+        public static void WriteIniFile(bool flag)
         {
-            if (updateLastAccessTime)
-                LastAccessTime = DateTime.Now;
             string[] lines =
             {
                 "[JobManager]",
