@@ -117,7 +117,7 @@ namespace JobManager.Tests
         }
 
         [Fact]
-        public void DeleteJobs_CancelsTheQueueAndArchivesItsFolders()
+        public void DeleteJobs_CancelsTheQueueArchivesItsFoldersAndTheMachineGoesOn()
         {
             program.Machine("DWX-52DC-1").CancelJob();
             string folder = program.MakeJob("Job3", "DWX-52DC-1", "crown3.prn", false);
@@ -132,6 +132,11 @@ namespace JobManager.Tests
             RunningProgram.WaitFor(() => !Directory.Exists(folder));
             Assert.True(File.Exists(Path.Combine(program.ArchiveFolder("Job3"), "machining.txt")));
             Assert.Empty(program.QueuedJobs("DWX-52DC-1"));
+
+            // Whichever worker archived the cancelled folder, the machine's own worker takes the next job.
+            string next = program.MakeJob("Job5", "DWX-52DC-1", "crown5.prn", true);
+            RunningProgram.WaitFor(() => !Directory.Exists(next));
+            Assert.Contains("crown5.prn", program.QueuedJobs("DWX-52DC-1"));
         }
 
         [Fact]
