@@ -290,7 +290,7 @@ public abstract class DWXSimulation
     // ---- Jobs ----
 
     /// <summary>Queues one job per path of the ';'-separated list, named by the path, with an
-    /// estimated time of one second per 100 bytes of the file (at least one). Fails, queueing
+    /// estimated time of one second plus one per whole 100 bytes of the file. Fails, queueing
     /// nothing, when a file is missing.</summary>
     public static Byte OutputFile(char[] paths, UInt32 c)
     {
