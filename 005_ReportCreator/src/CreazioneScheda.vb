@@ -1409,9 +1409,11 @@ Err_Message:
         My.Computer.Clipboard.Clear()
 
         ' The picture replaces every whole-word, case-sensitive match of codice through the
-        ' clipboard, as a file list: under Mono the clipboard hands no picture on. A missing file
-        ' is logged and leaves the code in the document.
-        My.Computer.Clipboard.SetFileDropList(New System.Collections.Specialized.StringCollection From {NameFile})
+        ' clipboard. A missing file stops here, is logged, and leaves the code in the document.
+        ' The picture goes with its file list, which is what Mono's clipboard hands on.
+        Dim picture As New System.Windows.Forms.DataObject(System.Windows.Forms.DataFormats.Bitmap, System.Drawing.Image.FromStream(IO.File.OpenRead(NameFile)))
+        picture.SetFileDropList(New System.Collections.Specialized.StringCollection From {NameFile})
+        My.Computer.Clipboard.SetDataObject(picture)
 
         findObject = CurrentRange.Find
         findObject.ClearFormatting()
