@@ -1,8 +1,6 @@
 ' Stand-in for the Visual Basic Power Packs' VB6 printer compatibility
 ' (Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6), which is not to be had here: the
 ' Printers collection and Printer.DeviceName, listing this machine's printers.
-Imports System.Collections.Generic
-Imports System.Drawing.Printing
 
 Namespace Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
 

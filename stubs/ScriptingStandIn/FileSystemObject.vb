@@ -1,8 +1,5 @@
 ' Stand-in for the Windows Script Runtime's Scripting.FileSystemObject (COM), which CreateObject
 ' finds by its ProgId: the folder and file members ReportCreator calls, over System.IO.
-Imports System.Collections.Generic
-Imports System.IO
-Imports System.Runtime.InteropServices
 
 Namespace Scripting
 

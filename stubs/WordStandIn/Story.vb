@@ -1,9 +1,6 @@
 ' Part of the stand-in for Microsoft Word's automation object model (Word.vb): the work on a document's
 ' main text (the body's paragraphs, table cells' included) through NPOI's XWPF, and its output as
 ' .docx or as plain HTML. Text is the runs' w:t text; a match may span runs.
-Imports System.IO.Compression
-Imports System.Runtime.Serialization.Formatters.Binary
-Imports System.Text.RegularExpressions
 Imports NPOI.OpenXmlFormats.Dml.WordProcessing
 Imports NPOI.OpenXmlFormats.Wordprocessing
 Imports NPOI.XWPF.UserModel

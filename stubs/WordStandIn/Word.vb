@@ -3,7 +3,6 @@
 ' calls. Documents are real .docx files, read, changed and written through NPOI's XWPF (Story.vb); a
 ' file that XWPF cannot read (a binary .doc, an .rtf) makes Documents.Open raise. Word's window,
 ' printer and alert members only keep what is set. Enum values are Word's own constants.
-Imports System.Runtime.InteropServices
 Imports NPOI.OpenXmlFormats.Dml.WordProcessing
 Imports NPOI.XWPF.UserModel
 
