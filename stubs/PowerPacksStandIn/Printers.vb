@@ -7,7 +7,7 @@ Namespace Microsoft.VisualBasic.PowerPacks.Printing.Compatibility.VB6
     Public Class Printer
         Private ReadOnly name As String
 
-        Public Sub New(ByVal deviceName As String)
+        Friend Sub New(ByVal deviceName As String)
             name = deviceName
         End Sub
 

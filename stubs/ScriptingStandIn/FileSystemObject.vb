@@ -19,8 +19,7 @@ Namespace Scripting
     Public Class Folder
         Private ReadOnly folderPath As String
 
-        Public Sub New(ByVal path As String)
-            If Not Directory.Exists(path) Then Throw New DirectoryNotFoundException(path)
+        Friend Sub New(ByVal path As String)
             folderPath = path
         End Sub
 
@@ -39,7 +38,7 @@ Namespace Scripting
     Public Class File
         Private ReadOnly filePath As String
 
-        Public Sub New(ByVal path As String)
+        Friend Sub New(ByVal path As String)
             filePath = path
         End Sub
 

@@ -6,7 +6,6 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
 
         ' A new array with the same elements (a shallow copy), as VB6's array assignment gave.
         Public Function CopyArray(ByVal SourceArray As Array) As Array
-            If SourceArray Is Nothing Then Return Nothing
             Return CType(SourceArray.Clone(), Array)
         End Function
 
