@@ -4,7 +4,7 @@ Public Class CaricaSchedaTests
 
     <Fact>
     Public Sub MissingScriptIsLogged()
-        Dim log = RunAndReadLog(Path.Combine(NewFolder(), "missing"))
+        Dim log = RunAndReadLog(Path.Combine(ProgramFolder, "missing"))
 
         Assert.Contains("[CaricaScheda] - Line 0 - 53 - ", log)
     End Sub
@@ -19,6 +19,7 @@ Public Class CaricaSchedaTests
         Assert.Contains("[CaricaScheda] - Line 0 - ", log)
         Assert.Contains("Input past end of file", log)
         Assert.Equal({script}, Directory.GetFiles(folder))
+        Directory.Delete(folder, True)
     End Sub
 
     <Fact>
@@ -33,6 +34,7 @@ Public Class CaricaSchedaTests
 
         Assert.DoesNotContain("[CaricaScheda] ", log)
         Assert.Contains("Title ACME", File.ReadAllText(Path.Combine(folder, "report.pdf")))
+        Directory.Delete(folder, True)
     End Sub
 
     <Fact>
@@ -50,6 +52,7 @@ Public Class CaricaSchedaTests
 
         Assert.False(File.Exists(oldFile))
         Assert.True(File.Exists(newFile))
+        Directory.Delete(folder, True)
     End Sub
 
 End Class

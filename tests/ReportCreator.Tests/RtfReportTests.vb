@@ -37,6 +37,7 @@ Public Class RtfReportTests
         Assert.Contains("Item        price       ", second)
         Assert.Contains("Code Z9 ", second)
         Assert.DoesNotContain("@", first & second)
+        Directory.Delete(folder, True)
     End Sub
 
 End Class

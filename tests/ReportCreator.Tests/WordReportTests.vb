@@ -32,6 +32,7 @@ Public Class WordReportTests
         Assert.Equal({"picture.png 100x50", "placeholder.png 100x20"}, Pictures(first))
         Assert.Equal({"picture.png 100x50", "placeholder.png 100x20"}, Pictures(second))
         Assert.DoesNotContain("[BitmapDaRuotare]", log)
+        Directory.Delete(folder, True)
     End Sub
 
     <Fact>
@@ -53,6 +54,7 @@ Public Class WordReportTests
         Assert.Contains("<p>Note First line<br>Second line", html)
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(html, "<img src=""data:image/png;base64,").Count)
         Assert.DoesNotContain("@", html)
+        Directory.Delete(folder, True)
     End Sub
 
     ' One paragraph a line, "|" starting a new run, then one paragraph for each placeholder picture,
