@@ -1,8 +1,5 @@
 ' Stand-in for the Windows Script Runtime's Scripting.FileSystemObject (COM), which CreateObject
 ' finds by its ProgId: the folder and file members ReportCreator calls, over System.IO.
-Imports System.Collections.Generic
-Imports System.IO
-Imports System.Runtime.InteropServices
 
 Namespace Scripting
 
@@ -22,8 +19,7 @@ Namespace Scripting
     Public Class Folder
         Private ReadOnly folderPath As String
 
-        Public Sub New(ByVal path As String)
-            If Not Directory.Exists(path) Then Throw New DirectoryNotFoundException(path)
+        Friend Sub New(ByVal path As String)
             folderPath = path
         End Sub
 
@@ -42,7 +38,7 @@ Namespace Scripting
     Public Class File
         Private ReadOnly filePath As String
 
-        Public Sub New(ByVal path As String)
+        Friend Sub New(ByVal path As String)
             filePath = path
         End Sub
 
