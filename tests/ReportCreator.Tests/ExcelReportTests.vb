@@ -67,6 +67,7 @@ Public Class ExcelReportTests
         For Each sheet In {first, second}
             Assert.IsType(Of HSSFPicture)(CType(sheet.DrawingPatriarch, HSSFPatriarch).Children.Single())
         Next
+        Directory.Delete(folder, True)
     End Sub
 
     <Fact>
@@ -81,6 +82,7 @@ Public Class ExcelReportTests
         Assert.Contains("<tr><td>Title ACME</td><td>42</td></tr>", html)
         Assert.Contains("<tr><td>Bolt</td><td>1.5</td></tr>", html)
         Assert.Contains("<tr><td></td><td></td></tr>", html)
+        Directory.Delete(folder, True)
     End Sub
 
     ' $1220$ makes a V3 template; $1221$ marks the row where the objects start. Each object ($1121$ =
@@ -112,6 +114,7 @@ Public Class ExcelReportTests
         For Each row As IRow In page
             Assert.All(row.Cells, Sub(c) Assert.DoesNotContain("$", c.ToString()))
         Next
+        Directory.Delete(folder, True)
     End Sub
 
 End Class

@@ -71,6 +71,7 @@ Public Class OpenOfficeReportTests
 
         Assert.Equal({"[Report]", "Title;ACME", "Item;Bolt;#1.5", "Item;Nut;#0.2", "Total;#42"}, SheetRows(Path.Combine(folder, "report.ods")))
         Assert.Equal({"[Report]", "Title;ACME", "Item;Gear;#9.99", "Item", "Total;#42"}, SheetRows(Path.Combine(folder, "report2.ods")))
+        Directory.Delete(folder, True)
     End Sub
 
     <Fact>
@@ -85,6 +86,7 @@ Public Class OpenOfficeReportTests
         Assert.Contains("<tr><td>Total</td><td>42</td></tr>", first)
         Assert.Contains("<tr><td>Item</td><td>Gear</td><td>9.99</td></tr>", File.ReadAllText(Path.Combine(folder, "report2.html")))
         Assert.False(File.Exists(Path.Combine(folder, "report.ods")))
+        Directory.Delete(folder, True)
     End Sub
 
     <Fact>
@@ -102,6 +104,7 @@ Public Class OpenOfficeReportTests
         ' One file, numbered, that keeps only the page: the markers are gone, the sub-template sheets too.
         Assert.Equal({"[Page 1]", ";Title;ACME", "", "Bolt;#1.5", "Nut;#0.2", "", ""}, SheetRows(Path.Combine(folder, "report1.ods")))
         Assert.False(File.Exists(Path.Combine(folder, "report2.ods")))
+        Directory.Delete(folder, True)
     End Sub
 
     <Fact>
@@ -135,6 +138,7 @@ Public Class OpenOfficeReportTests
         Assert.Equal(pictures.Last(), text.Last().Element(DrawNs + "frame").Element(DrawNs + "image").Attribute(XlinkNs + "href").Value)
         Assert.All(pictures, Sub(picture) Assert.Contains(picture, PartNames(report)))
         Assert.False(File.Exists(mainPicture))
+        Directory.Delete(folder, True)
     End Sub
 
 End Class
