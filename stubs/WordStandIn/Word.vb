@@ -162,17 +162,15 @@ Namespace Microsoft.Office.Interop.Word
         End Function
     End Class
 
-    Public Class InlineShapes
-        Private ReadOnly document As Document
+    ' The document's pictures of one kind (inline or floating), counted and numbered from 1.
+    Public MustInherit Class ShapeList(Of T)
+        Protected ReadOnly document As Document
 
         Friend Sub New(ByVal owner As Document)
             document = owner
         End Sub
 
-        Private Function List() As List(Of InlineShape)
-            Return Drawings(document).Where(Function(d) If(d.Item3.inline?.Count, 0) > 0).
-                Select(Function(d) New InlineShape(document, d.Item1, d.Item2, d.Item3)).ToList()
-        End Function
+        Friend MustOverride Function List() As List(Of T)
 
         Public ReadOnly Property Count As Integer
             Get
@@ -180,11 +178,24 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal Index As Object) As InlineShape
+        Default Public ReadOnly Property Item(ByVal Index As Object) As T
             Get
                 Return List()(CInt(Index) - 1)
             End Get
         End Property
+    End Class
+
+    Public Class InlineShapes
+        Inherits ShapeList(Of InlineShape)
+
+        Friend Sub New(ByVal owner As Document)
+            MyBase.New(owner)
+        End Sub
+
+        Friend Overrides Function List() As List(Of InlineShape)
+            Return Drawings(document).Where(Function(d) If(d.Item3.inline?.Count, 0) > 0).
+                Select(Function(d) New InlineShape(document, d.Item1, d.Item2, d.Item3)).ToList()
+        End Function
 
         ' The picture at its own size, just before the range's run.
         Public Function AddPicture(ByVal FileName As String, ByVal LinkToFile As Object, ByVal SaveWithDocument As Object,
@@ -195,28 +206,16 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class Shapes
-        Private ReadOnly document As Document
+        Inherits ShapeList(Of Shape)
 
         Friend Sub New(ByVal owner As Document)
-            document = owner
+            MyBase.New(owner)
         End Sub
 
-        Private Function List() As List(Of Shape)
+        Friend Overrides Function List() As List(Of Shape)
             Return Drawings(document).Where(Function(d) If(d.Item3.anchor?.Count, 0) > 0).
                 Select(Function(d) New Shape(document, d.Item1, d.Item2, d.Item3)).ToList()
         End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List().Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Shape
-            Get
-                Return List()(CInt(Index) - 1)
-            End Get
-        End Property
 
         ' A floating picture of the given box (points), anchored just before the anchor's run.
         Public Function AddPicture(ByVal FileName As String, ByVal LinkToFile As Object, ByVal SaveWithDocument As Object,
@@ -229,18 +228,31 @@ Namespace Microsoft.Office.Interop.Word
         End Function
     End Class
 
-    ' A picture in the text's flow. Sizes are in points.
-    Public Class InlineShape
-        Private ReadOnly document As Document
-        Private ReadOnly paragraph As XWPFParagraph
-        Private ReadOnly run As XWPFRun
-        Private ReadOnly drawing As CT_Drawing
+    ' A picture of the document: its drawing, in its run of its paragraph.
+    Public MustInherit Class Picture
+        Protected ReadOnly document As Document
+        Protected ReadOnly paragraph As XWPFParagraph
+        Protected ReadOnly run As XWPFRun
+        Protected ReadOnly drawing As CT_Drawing
 
         Friend Sub New(ByVal owner As Document, ByVal paragraph As XWPFParagraph, ByVal run As XWPFRun, ByVal drawing As CT_Drawing)
             document = owner
             Me.paragraph = paragraph
             Me.run = run
             Me.drawing = drawing
+        End Sub
+
+        Public Sub Delete()
+            RemoveDrawing(run, drawing)
+        End Sub
+    End Class
+
+    ' A picture in the text's flow. Sizes are in points.
+    Public Class InlineShape
+        Inherits Picture
+
+        Friend Sub New(ByVal owner As Document, ByVal paragraph As XWPFParagraph, ByVal run As XWPFRun, ByVal drawing As CT_Drawing)
+            MyBase.New(owner, paragraph, run, drawing)
         End Sub
 
         Public Property Height As Single
@@ -273,23 +285,14 @@ Namespace Microsoft.Office.Interop.Word
             Return New Shape(document, paragraph, run, drawing)
         End Function
 
-        Public Sub Delete()
-            RemoveDrawing(run, drawing)
-        End Sub
     End Class
 
     ' A floating picture, placed from its paragraph's column (Left) and top (Top). Sizes are in points.
     Public Class Shape
-        Private ReadOnly document As Document
-        Private ReadOnly paragraph As XWPFParagraph
-        Private ReadOnly run As XWPFRun
-        Private ReadOnly drawing As CT_Drawing
+        Inherits Picture
 
         Friend Sub New(ByVal owner As Document, ByVal paragraph As XWPFParagraph, ByVal run As XWPFRun, ByVal drawing As CT_Drawing)
-            document = owner
-            Me.paragraph = paragraph
-            Me.run = run
-            Me.drawing = drawing
+            MyBase.New(owner, paragraph, run, drawing)
         End Sub
 
         Public ReadOnly Property Height As Single
@@ -335,9 +338,6 @@ Namespace Microsoft.Office.Interop.Word
             Rotate(drawing.anchor(0).graphic, Increment)
         End Sub
 
-        Public Sub Delete()
-            RemoveDrawing(run, drawing)
-        End Sub
     End Class
 
     Public Enum WdSaveFormat
