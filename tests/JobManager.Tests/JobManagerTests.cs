@@ -3,6 +3,7 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using Xunit;
@@ -21,17 +22,27 @@ namespace JobManager.Tests
 
         public RunningProgram()
         {
+            WriteSettings(Root, 1000);
+            programThread.SetApartmentState(ApartmentState.STA);
+            programThread.Start();
+            WaitFor(() => (Dialog = Application.OpenForms.OfType<CurrentMachiningDialog>().FirstOrDefault()) != null);
+        }
+
+        /// <summary>
+        /// The settings as the options write them: the job folders under root, the folder-check
+        /// interval, no timeout within a test and no exit question.
+        /// </summary>
+        public static void WriteSettings(string root, double folderCheckInterval)
+        {
             Environment.SetEnvironmentVariable("DWX_MACHINES", "DWX-52DC-1;DWX-52DCi-2");
             UtilityFunctions.ReadIniFile();
-            UtilityFunctions.cncDirectory = Path.Combine(Root, "CNC");
-            UtilityFunctions.cncDestinationDirectory = Path.Combine(Root, "Done");
+            UtilityFunctions.cncDirectory = Path.Combine(root, "CNC");
+            UtilityFunctions.cncDestinationDirectory = Path.Combine(root, "Done");
+            UtilityFunctions.checkCncFolderTimer = folderCheckInterval;
             UtilityFunctions.showMachInfoOnStartup = true;
             UtilityFunctions.isExitApplicationChoiceDefaultSet = true;
             UtilityFunctions.checkFolderTimeout = 600000;
             UtilityFunctions.WriteIniFile(false);
-            programThread.SetApartmentState(ApartmentState.STA);
-            programThread.Start();
-            WaitFor(() => (Dialog = Application.OpenForms.OfType<CurrentMachiningDialog>().FirstOrDefault()) != null);
         }
 
         public static void WaitFor(Func<bool> condition)
@@ -41,23 +52,24 @@ namespace JobManager.Tests
             Assert.True(condition());
         }
 
-        public string CncFolder(string name) => Path.Combine(Root, "CNC", name);
         public string ArchiveFolder(string name) => Path.Combine(Root, "Done", name);
 
         /// <summary>
         /// A job folder as the CAM side leaves it: written under a "_temp" name, then renamed.
         /// </summary>
-        public string MakeJob(string name, string machineName, string prnFile, bool endOfSequence)
+        public static string MakeJob(string name, string machineName, bool endOfSequence, params string[] prnFiles)
         {
-            string temp = CncFolder(name + "_temp");
+            string folder = Path.Combine(UtilityFunctions.cncDirectory, name), temp = folder + "_temp";
             Directory.CreateDirectory(temp);
-            File.WriteAllText(Path.Combine(temp, prnFile), new string('G', 20000));
+            foreach (string prnFile in prnFiles)
+                File.WriteAllText(Path.Combine(temp, prnFile), new string('G', 20000));
             File.WriteAllLines(Path.Combine(temp, "job_data.txt"), new[] { "Blank picture: picture.png", "Blank: ZR", "Blank thickness: 14" });
             using (Bitmap picture = new Bitmap(8, 8))
                 picture.Save(Path.Combine(temp, "picture.png"), ImageFormat.Png);
-            File.WriteAllLines(Path.Combine(temp, "machining.txt"), new[] { "Machine Name: " + machineName, prnFile + ": Crown", endOfSequence ? "EndOfSequence" : "" });
-            Directory.Move(temp, CncFolder(name));
-            return CncFolder(name);
+            File.WriteAllLines(Path.Combine(temp, "machining.txt"), new[] { "Machine Name: " + machineName }
+                .Concat(prnFiles.Select(prnFile => prnFile + ": Crown")).Concat(new[] { endOfSequence ? "EndOfSequence" : "" }));
+            Directory.Move(temp, folder);
+            return folder;
         }
 
         public MachineController Machine(string name) => Enumerable.Range(0, UtilityFunctions.m_machinesManager.GetMachineWorkerCount())
@@ -77,6 +89,17 @@ namespace JobManager.Tests
         }
 
         public string DialogText(string controlName) => (string)Dialog.Invoke(new Func<string>(() => Dialog.Controls.Find(controlName, true)[0].Text));
+
+        /// <summary>
+        /// The message box that an action run on the program's thread opens (under Mono it is a form).
+        /// </summary>
+        public Form OpenMessageBox(Action action)
+        {
+            Dialog.BeginInvoke(action);
+            Form box = null;
+            WaitFor(() => (box = Application.OpenForms.OfType<Form>().FirstOrDefault(form => !(form is CurrentMachiningDialog))) != null);
+            return box;
+        }
 
         public void Dispose()
         {
@@ -98,7 +121,7 @@ namespace JobManager.Tests
         [Fact]
         public void JobFolder_IsSentToItsMachineAndArchived()
         {
-            string folder = program.MakeJob("Job1", "DWX-52DC-1", "crown1.prn", true);
+            string folder = RunningProgram.MakeJob("Job1", "DWX-52DC-1", true, "crown1.prn");
 
             RunningProgram.WaitFor(() => !Directory.Exists(folder));
             Assert.Equal(new[] { "crown1.prn", "job_data.txt", "machining.txt", "picture.png" },
@@ -109,7 +132,7 @@ namespace JobManager.Tests
         [Fact]
         public void FolderForAnotherMachine_IsSkippedAndSentByThatMachine()
         {
-            string folder = program.MakeJob("Job2", "DWX-52DCi-2", "crown2.prn", true);
+            string folder = RunningProgram.MakeJob("Job2", "DWX-52DCi-2", true, "crown2.prn");
 
             RunningProgram.WaitFor(() => !Directory.Exists(folder));
             Assert.Contains("crown2.prn", program.QueuedJobs("DWX-52DCi-2"));
@@ -120,30 +143,48 @@ namespace JobManager.Tests
         public void DeleteJobs_CancelsTheQueueArchivesItsFoldersAndTheMachineGoesOn()
         {
             program.Machine("DWX-52DC-1").CancelJob();
-            string folder = program.MakeJob("Job3", "DWX-52DC-1", "crown3.prn", false);
-            RunningProgram.WaitFor(() => program.DialogText("jobName_TextBox") == "crown3.prn");
+            string folder = RunningProgram.MakeJob("Job3", "DWX-52DC-1", false, "crown3a.prn", "crown3b.prn");
+            // Meanwhile the other machine works on a folder of its own, which is not cancelled.
+            string other = RunningProgram.MakeJob("Job7", "DWX-52DCi-2", false, "crown7.prn");
+            RunningProgram.WaitFor(() => program.QueuedJobs("DWX-52DCi-2").Contains("crown7.prn"));
+            // The dialog shows the first job and lists the folder once for each of its two queued jobs.
+            RunningProgram.WaitFor(() => program.DialogText("jobName_TextBox").StartsWith("crown3") && UtilityFunctions.machList.Count == 2);
 
             // The dialog's Delete button, answered Yes in its confirmation box.
-            program.Dialog.BeginInvoke(new Action(() => ((Button)program.Dialog.Controls.Find("DeleteJobs_button", true)[0]).PerformClick()));
-            Form confirmation = null;
-            RunningProgram.WaitFor(() => (confirmation = Application.OpenForms.OfType<Form>().FirstOrDefault(form => !(form is CurrentMachiningDialog))) != null);
+            Form confirmation = program.OpenMessageBox(() => ((Button)program.Dialog.Controls.Find("DeleteJobs_button", true)[0]).PerformClick());
             confirmation.Invoke(new Action(() => confirmation.DialogResult = DialogResult.Yes));
 
             RunningProgram.WaitFor(() => !Directory.Exists(folder));
             Assert.True(File.Exists(Path.Combine(program.ArchiveFolder("Job3"), "machining.txt")));
             Assert.Empty(program.QueuedJobs("DWX-52DC-1"));
 
-            // Whichever worker archived the cancelled folder, the machine's own worker takes the next job.
-            string next = program.MakeJob("Job5", "DWX-52DC-1", "crown5.prn", true);
-            RunningProgram.WaitFor(() => !Directory.Exists(next));
-            Assert.Contains("crown5.prn", program.QueuedJobs("DWX-52DC-1"));
+            // Whichever worker ran the cancel, a folder made after it, even under the cancelled one's
+            // name, is still sent and archived, and the other machine's folder is finished.
+            RunningProgram.MakeJob("Job3", "DWX-52DC-1", true, "crown3c.prn");
+            File.AppendAllLines(Path.Combine(other, "machining.txt"), new[] { "EndOfSequence" });
+            RunningProgram.WaitFor(() => !Directory.Exists(folder) && !Directory.Exists(other));
+            Assert.Contains("crown3c.prn", program.QueuedJobs("DWX-52DC-1"));
+        }
+
+        [Fact]
+        public void TrayMenuAbout_ShowsTheProgramAndTheLicenceThatWasRead()
+        {
+            NotifyIcon trayIcon = (NotifyIcon)typeof(App).GetField("trayIcon", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+            ToolStripItem about = trayIcon.ContextMenuStrip.Items.Cast<ToolStripItem>().Single(item => item.Text == "About");
+
+            Form box = program.OpenMessageBox(about.PerformClick);
+            // Mono's message box keeps its text in this field; the refusing licence stand-in left zeros.
+            string text = (string)box.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(box);
+            box.Invoke(new Action(() => box.DialogResult = DialogResult.OK));
+            RunningProgram.WaitFor(() => !Application.OpenForms.OfType<Form>().Contains(box));
+            Assert.Equal(Properties.Resources.Generics_ApplicationName + Environment.NewLine + "Temporary-0", text);
         }
 
         [Fact]
         public void Dialog_ShowsTheCurrentJobFromTheMachinesQueue()
         {
             program.Machine("DWX-52DC-1").CancelJob();
-            program.MakeJob("Job4", "DWX-52DC-1", "crown4.prn", true);
+            RunningProgram.MakeJob("Job4", "DWX-52DC-1", true, "crown4.prn");
 
             // The job data reaches the archive folder, where the dialog reads it, a moment after the job is sent.
             RunningProgram.WaitFor(() => program.DialogText("jobName_TextBox") == "crown4.prn" && program.DialogText("jobStockType_textBox") == "ZR");
@@ -156,6 +197,29 @@ namespace JobManager.Tests
 
     public class StartAndSettingsTests
     {
+        [Fact]
+        public void JobFolders_AreCheckedAtTheIntervalOfTheOptions()
+        {
+            string root = Path.Combine(Path.GetTempPath(), "JobManager.Tests." + Guid.NewGuid().ToString("N"));
+            RunningProgram.WriteSettings(root, 4000);
+            // The machines as App.Start makes them, after reading the settings.
+            UtilityFunctions.ReadIniFile();
+            MachinesManager machines = new MachinesManager();
+            try
+            {
+                string folder = RunningProgram.MakeJob("Job6", "DWX-52DC-1", true, "crown6.prn");
+                // Checked every second, the folder would be sent and archived by now.
+                Thread.Sleep(2500);
+                Assert.True(Directory.Exists(folder));
+                RunningProgram.WaitFor(() => !Directory.Exists(folder));
+            }
+            finally
+            {
+                machines.Destroy();
+                Directory.Delete(root, true);
+            }
+        }
+
         [Fact]
         public void LicenceCheck_RefusesEvenBesideALicenceFile()
         {

@@ -32,6 +32,7 @@ namespace JobManager
             trayIcon = new NotifyIcon { Icon = Properties.Resources.TrayIcon, Text = Properties.Resources.Generics_ApplicationName, ContextMenuStrip = new ContextMenuStrip() };
             trayIcon.ContextMenuStrip.Items.Add(Properties.Resources.TrayIconMenu_MachiningInformation, null, ShowMachiningInformation);
             trayIcon.ContextMenuStrip.Items.Add(Properties.Resources.TrayIconMenu_Options, null, ShowOptions);
+            trayIcon.ContextMenuStrip.Items.Add(Properties.Resources.TrayIconMenu_About, null, ShowAbout);
             trayIcon.ContextMenuStrip.Items.Add(Properties.Resources.TrayIconMenu_Exit, null, ExitApplication);
             trayIcon.Visible = true;
 
@@ -74,6 +75,17 @@ namespace JobManager
             UtilityFunctions.exitApplicationChoice = optionsPage.ExitApplicationChoice;
             UtilityFunctions.isExitApplicationChoiceDefaultSet = optionsPage.isDefaultExitValue;
             UtilityFunctions.WriteIniFile(false);
+        }
+
+        /// <summary>
+        /// The program's name and the licence that Protection read: the dongle where there is one,
+        /// else the temporary licence with its days.
+        /// </summary>
+        private static void ShowAbout(object sender, EventArgs e)
+        {
+            string licence = Protection.DongleNumber != 0 ? string.Format(Properties.Resources.AboutWindow_DongleLicence, Protection.DongleNumber)
+                : string.Format(Properties.Resources.AboutWindow_TemporaryLicence, Protection.LicenceDays);
+            MessageBox.Show(Properties.Resources.Generics_ApplicationName + Environment.NewLine + licence, Properties.Resources.Generics_ApplicationName);
         }
 
         public static void ExitApplication(object sender, EventArgs e)

@@ -94,7 +94,7 @@ namespace JobManager
 
         private void StartWorkerReaderFolder()
         {
-            m_WorkerTimer = new System.Timers.Timer(1000);
+            m_WorkerTimer = new System.Timers.Timer(UtilityFunctions.checkCncFolderTimer);
             m_WorkerTimer.Elapsed += WorkerReaderFunction;
             m_WorkerTimer.Enabled = true;
             m_WorkerTimer.AutoReset = true;
@@ -203,9 +203,15 @@ namespace JobManager
                     return;
 
                 //If there is not a file in the machine, let's searh for a new one
-                // (a claimed folder that is gone, archived by another worker's cancel pass, counts as none)
+                // (a claimed folder that is gone, archived by another worker's cancel pass, counts as
+                // none, and its claim is let go, so a folder made again under its name is claimed)
                 if (m_currentDirectory == UtilityFunctions.cncDirectory || !Directory.Exists(m_currentDirectory))
                 {
+                    lock (m_blockedObjectList)
+                    {
+                        m_blockedObjectList.Remove(m_currentDirectory);
+                    }
+                    m_currentDirectory = UtilityFunctions.cncDirectory;
                     foreach (DirectoryInfo directory in allDirectories)
                     {
                         lock (m_blockedObjectList)
@@ -246,13 +252,21 @@ namespace JobManager
                     if (UtilityFunctions.logToFile)
                         WriteLogFileSync(string.Format("MACHINE NAME:{0} - Cancel required", m_machineController._machineName));
 
-                    // A cancel drops the current claim without removing it from the blocked list.
-                    // The folders named by UtilityFunctions.cancelRequested, relative to the job
-                    // folder, are moved into the archive and then deleted.
+                    // A cancel drops the current claim and takes it out of the blocked list, so a
+                    // folder that is not cancelled is claimed again. The folders named by
+                    // UtilityFunctions.cancelRequested, relative to the job folder, are moved into
+                    // the archive and then deleted; one that is gone (listed once for each of its
+                    // queued jobs, or archived already) is skipped.
+                    lock (m_blockedObjectList)
+                    {
+                        m_blockedObjectList.Remove(m_currentDirectory);
+                    }
                     m_currentDirectory = UtilityFunctions.cncDirectory;
                     for (int i = 0; i < UtilityFunctions.cancelRequested.FolderCount(); i++)
                     {
                         string directoryToCancel = UtilityFunctions.cncDirectory + "\\" + UtilityFunctions.cancelRequested.GetFolder(i);
+                        if (!Directory.Exists(directoryToCancel))
+                            continue;
                         DirectoryInfo actualFolder = new DirectoryInfo(directoryToCancel);
                         FileInfo[] allFiles = actualFolder.GetFiles();
 
