@@ -2,6 +2,8 @@ using System;
 using System.Drawing;
 using System.IO;
 using System.Linq;
+using System.Xml.Linq;
+using ICSharpCode.SharpZipLib.Zip;
 using NPOI.HSSF.UserModel;
 using NPOI.SS.UserModel;
 using NPOI.XWPF.UserModel;
@@ -52,6 +54,26 @@ namespace ReportGenNet.Tests
 				{
 					Assert.Equal(Color.Red.ToArgb(), gauge.GetPixel(85, gauge.Height / 2).ToArgb());
 					Assert.Equal(Color.White.ToArgb(), gauge.GetPixel(100, gauge.Height / 2).ToArgb());
+				}
+			}
+		}
+
+		[Fact]
+		public void OdsReportIsConvertedFromTheFilledWorkbook()
+		{
+			using (var ws = new Workspace())
+			using (var generator = new ReportGenerator())
+			{
+				ws.XlsTemplate(copyPaste: true);
+				generator.LoadDataFromFile(ws.DataFile("template.xls", "out.ods"));
+				generator.GenerateReport(null, null);
+
+				using (var ods = new ZipFile(ws["out.ods"]))
+				{
+					XDocument content = XDocument.Load(ods.GetInputStream(ods.GetEntry("content.xml")));
+					XNamespace text = "urn:oasis:names:tc:opendocument:xmlns:text:1.0";
+					Assert.Equal(new[] { "Customer: ACME", "Point", "Value", "tol -0.1..0.1", "0.05", "-0.02", "end" },
+						content.Descendants(text + "p").Select(p => p.Value).Where(value => value != ""));
 				}
 			}
 		}

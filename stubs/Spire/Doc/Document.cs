@@ -1,6 +1,7 @@
 // Stand-in for the commercial Spire.Doc library (Document and its object tree): only the members
-// that ReportGenNet calls, doing the work through NPOI's XWPF. NPOI reads and writes .docx only;
-// loading or saving .doc, .rtf, .xps or .pdf throws NotSupportedException.
+// that ReportGenNet calls, doing the work through NPOI's XWPF. NPOI reads and writes .docx only:
+// .doc is read, and .doc and .pdf are written, through LibreOffice; .rtf, .xps and reading .pdf
+// throw NotSupportedException.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -14,7 +15,7 @@ namespace Spire.Doc
 	public enum FileFormat { Doc, Docx, Rtf, Xps, PDF }
 
 	/// <summary>
-	/// Options of a PDF output, which this stand-in cannot write.
+	/// Options of a PDF output; this stand-in takes none.
 	/// </summary>
 	public class ToPdfParameterList
 	{
@@ -117,24 +118,29 @@ namespace Spire.Doc
 
 		public void LoadFromFileInReadMode(string path, FileFormat format)
 		{
-			if (format != FileFormat.Docx)
-				throw new NotSupportedException(string.Format("Reading {0} files ({1}) is not supported: NPOI reads only .docx.", format, path));
-			using (var stream = new MemoryStream(File.ReadAllBytes(path)))
+			if (format != FileFormat.Docx && format != FileFormat.Doc)
+				throw new NotSupportedException(string.Format("Reading {0} files ({1}) is not supported: only .docx and .doc are read.", format, path));
+			byte[] docx = format == FileFormat.Docx ? File.ReadAllBytes(path)
+				: Soffice.Convert("doc", stream => { using (var file = File.OpenRead(path)) file.CopyTo(stream); }, "docx");
+			using (var stream = new MemoryStream(docx))
 				m_document = new XWPFDocument(stream);
 			Changed();
 		}
 
 		public void SaveToFile(string path, FileFormat format)
 		{
-			if (format != FileFormat.Docx)
-				throw new NotSupportedException(string.Format("Saving a document as {0} ({1}) is not supported: NPOI writes only .docx.", format, path));
-			using (var stream = new FileStream(path, FileMode.Create, FileAccess.Write))
-				m_document.Write(stream);
+			if (format != FileFormat.Docx && format != FileFormat.Doc && format != FileFormat.PDF)
+				throw new NotSupportedException(string.Format("Saving a document as {0} ({1}) is not supported: only .docx, .doc and .pdf are written.", format, path));
+			if (format == FileFormat.Docx)
+				using (var stream = new FileStream(path, FileMode.Create, FileAccess.Write))
+					m_document.Write(stream);
+			else
+				File.WriteAllBytes(path, Soffice.Convert("docx", m_document.Write, format.ToString().ToLower()));
 		}
 
 		public void SaveToFile(string path, ToPdfParameterList parameters)
 		{
-			throw new NotSupportedException(string.Format("Saving a document as PDF ({0}) is not supported: NPOI writes only .docx.", path));
+			SaveToFile(path, FileFormat.PDF);
 		}
 
 		public void Close()

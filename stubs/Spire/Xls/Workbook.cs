@@ -1,6 +1,6 @@
 // Stand-in for the commercial Spire.Xls library (Workbook and its enums): only the members that
 // ReportGenNet calls, doing the work through NPOI. NPOI writes .xls and .xlsx only; saving as
-// .ods or .pdf throws NotSupportedException.
+// .ods or .pdf writes the workbook as NPOI holds it and has LibreOffice convert it.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -69,7 +69,7 @@ namespace Spire.Xls
 
 		public void SaveToFile(string path, FileFormat format)
 		{
-			throw new NotSupportedException(string.Format("Saving a workbook as {0} ({1}) is not supported: NPOI writes only .xls and .xlsx.", format, path));
+			File.WriteAllBytes(path, Soffice.Convert(Book is XSSFWorkbook ? "xlsx" : "xls", stream => Book.Write(stream), format.ToString().ToLower()));
 		}
 
 		public void Dispose()
