@@ -155,7 +155,7 @@ namespace ReportGenNet
       /// </summary>
       public static void RemoveOldLogs(string logPath)
       {
-         string dir = Path.GetDirectoryName(logPath);
+         string dir = Path.GetDirectoryName(Path.GetFullPath(logPath));
          string nam = Path.GetFileNameWithoutExtension(logPath);
          string ext = Path.GetExtension(logPath);
          if (ext.StartsWith(".")) ext = ext.Substring(1);

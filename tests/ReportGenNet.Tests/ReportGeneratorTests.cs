@@ -149,22 +149,31 @@ namespace ReportGenNet.Tests
 		}
 
 		[Fact]
-		public void DataFileErrorsAreLogged()
+		public void ErrorsAreLoggedAndOldLogsRemoved()
 		{
+			string folder = Environment.CurrentDirectory;
 			using (var ws = new Workspace())
 			using (var generator = new ReportGenerator())
-			{
-				generator.SetLogFilePath(ws["report.log"], true);
-				Assert.Throws<FileNotFoundException>(() => generator.LoadDataFromFile(ws["none.txt"]));
+				try
+				{
+					Environment.CurrentDirectory = ws.Dir;
+					File.WriteAllText(ws["report_2020-01-01.log"], "old");
+					generator.SetLogFilePath("report.log", true);
+					Assert.Throws<FileNotFoundException>(() => generator.LoadDataFromFile(ws["none.txt"]));
 
-				File.WriteAllLines(ws["data.txt"], new[] { "t.xls", "o.xls", "", "$1006$", "ACME", "$1007$" });
-				generator.LoadDataFromFile(ws["data.txt"]);
+					File.WriteAllLines(ws["data.txt"], new[] { "t.xls", "o.xls", "", "$1006$", "ACME", "$1007$" });
+					generator.LoadDataFromFile(ws["data.txt"]);
+					Assert.ThrowsAny<Exception>(() => generator.GenerateReport(null, null));
 
-				string log = File.ReadAllText(Directory.GetFiles(ws.Dir, "report_*.log").Single());
-				Assert.Contains("[Error] FileNotFoundException", log);
-				Assert.Contains("Missing value for key $1007$", log);
-				Assert.Contains("Read 1 variables in 0 objects", log);
-			}
+					string log = File.ReadAllText(Directory.GetFiles(ws.Dir, "report_*.log").Single());
+					Assert.Contains("[Error] FileNotFoundException", log);
+					Assert.Contains("Missing value for key $1007$", log);
+					Assert.Contains("Read 1 variables in 0 objects", log);
+				}
+				finally
+				{
+					Environment.CurrentDirectory = folder;
+				}
 		}
 	}
 }
