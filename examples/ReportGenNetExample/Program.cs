@@ -13,11 +13,11 @@ namespace ReportGenNetExample
 		static int Main(string[] args)
 		{
 			string dataPath = Path.GetFullPath(args.Length > 0 ? args[0] : Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "report.txt"));
-			Directory.SetCurrentDirectory(Path.GetDirectoryName(dataPath));
 			using (var generator = new ReportGenerator())
 			{
 				try
 				{
+					Directory.SetCurrentDirectory(Path.GetDirectoryName(dataPath));
 					generator.SetLogFilePath("report.log", true);
 					generator.LoadDataFromFile(dataPath);
 					generator.GenerateReport(null, null);
