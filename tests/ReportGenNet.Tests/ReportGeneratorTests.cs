@@ -2,6 +2,8 @@ using System;
 using System.Drawing;
 using System.IO;
 using System.Linq;
+using System.Xml.Linq;
+using ICSharpCode.SharpZipLib.Zip;
 using NPOI.HSSF.UserModel;
 using NPOI.SS.UserModel;
 using NPOI.XWPF.UserModel;
@@ -52,6 +54,26 @@ namespace ReportGenNet.Tests
 				{
 					Assert.Equal(Color.Red.ToArgb(), gauge.GetPixel(85, gauge.Height / 2).ToArgb());
 					Assert.Equal(Color.White.ToArgb(), gauge.GetPixel(100, gauge.Height / 2).ToArgb());
+				}
+			}
+		}
+
+		[Fact]
+		public void OdsReportIsConvertedFromTheFilledWorkbook()
+		{
+			using (var ws = new Workspace())
+			using (var generator = new ReportGenerator())
+			{
+				ws.XlsTemplate(copyPaste: true);
+				generator.LoadDataFromFile(ws.DataFile("template.xls", "out.ods"));
+				generator.GenerateReport(null, null);
+
+				using (var ods = new ZipFile(ws["out.ods"]))
+				{
+					XDocument content = XDocument.Load(ods.GetInputStream(ods.GetEntry("content.xml")));
+					XNamespace text = "urn:oasis:names:tc:opendocument:xmlns:text:1.0";
+					Assert.Equal(new[] { "Customer: ACME", "Point", "Value", "tol -0.1..0.1", "0.05", "-0.02", "end" },
+						content.Descendants(text + "p").Select(p => p.Value).Where(value => value != ""));
 				}
 			}
 		}
@@ -127,22 +149,31 @@ namespace ReportGenNet.Tests
 		}
 
 		[Fact]
-		public void DataFileErrorsAreLogged()
+		public void ErrorsAreLoggedAndOldLogsRemoved()
 		{
+			string folder = Environment.CurrentDirectory;
 			using (var ws = new Workspace())
 			using (var generator = new ReportGenerator())
-			{
-				generator.SetLogFilePath(ws["report.log"], true);
-				Assert.Throws<FileNotFoundException>(() => generator.LoadDataFromFile(ws["none.txt"]));
+				try
+				{
+					Environment.CurrentDirectory = ws.Dir;
+					File.WriteAllText(ws["report_2020-01-01.log"], "old");
+					generator.SetLogFilePath("report.log", true);
+					Assert.Throws<FileNotFoundException>(() => generator.LoadDataFromFile(ws["none.txt"]));
 
-				File.WriteAllLines(ws["data.txt"], new[] { "t.xls", "o.xls", "", "$1006$", "ACME", "$1007$" });
-				generator.LoadDataFromFile(ws["data.txt"]);
+					File.WriteAllLines(ws["data.txt"], new[] { "t.xls", "o.xls", "", "$1006$", "ACME", "$1007$" });
+					generator.LoadDataFromFile(ws["data.txt"]);
+					Assert.ThrowsAny<Exception>(() => generator.GenerateReport(null, null));
 
-				string log = File.ReadAllText(Directory.GetFiles(ws.Dir, "report_*.log").Single());
-				Assert.Contains("[Error] FileNotFoundException", log);
-				Assert.Contains("Missing value for key $1007$", log);
-				Assert.Contains("Read 1 variables in 0 objects", log);
-			}
+					string log = File.ReadAllText(Directory.GetFiles(ws.Dir, "report_*.log").Single());
+					Assert.Contains("[Error] FileNotFoundException", log);
+					Assert.Contains("Missing value for key $1007$", log);
+					Assert.Contains("Read 1 variables in 0 objects", log);
+				}
+				finally
+				{
+					Environment.CurrentDirectory = folder;
+				}
 		}
 	}
 }
