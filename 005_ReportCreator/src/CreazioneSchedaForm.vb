@@ -217,7 +217,7 @@ errore:
 			If bNuovaScheda = True Then
 				' "Report.doc" gives Report1.doc saved now and Report2.doc for the next sheet. A
 				' name with no dot makes Left raise, which jumps to errore.
-				origine = InStr(NomeDellaPrimaScheda, ".")
+				origine = InStrRev(NomeDellaPrimaScheda, ".")
 				NomeDelFileDaCaricare = Strings.Left(NomeDellaPrimaScheda, origine - 1)
 				NomeDellaScheda = NomeDelFileDaCaricare & Trim(Str(N_Pagina)) & ".doc"
 				rtfData.SaveFile(NomeDellaScheda, System.Windows.Forms.RichTextBoxStreamType.RichText)
@@ -293,7 +293,7 @@ errore:
 				rtfData.Select(i, Len(textOld))
 				' The whole RTF of the note file replaces the code. A load error is swallowed and
 				' the code stays in place.
-				rtfData.SelectedText = rtfDataTemp.Rtf
+				rtfData.SelectedRtf = rtfDataTemp.Rtf
 			End If
 		Else
 			Call TextReplace_RTF(textOld, "")
