@@ -98,8 +98,8 @@ Err_Message:
         BitmapDaRuotare = False
 
         ' Inseriamo l'immagine nella clipboard
-        ' (read through a file stream, which MONO_IOMAP maps for a backslash path, as GDI+ does not)
-        Dim picture As System.Drawing.Image = System.Drawing.Image.FromStream(IO.File.OpenRead(NameFile))
+        ' (read from the file's bytes, which MONO_IOMAP maps for a backslash path, as GDI+ does not)
+        Dim picture As System.Drawing.Image = System.Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(NameFile)))
         My.Computer.Clipboard.SetImage(picture)
 
         ' Il codice function non viene eseguire allo stesso modo in quanto la Function non viene utilizzata solamente dallo sketchup
@@ -1411,7 +1411,7 @@ Err_Message:
         ' The picture replaces every whole-word, case-sensitive match of codice through the
         ' clipboard. A missing file stops here, is logged, and leaves the code in the document.
         ' The picture goes with its file list, which is what Mono's clipboard hands on.
-        Dim picture As New System.Windows.Forms.DataObject(System.Windows.Forms.DataFormats.Bitmap, System.Drawing.Image.FromStream(IO.File.OpenRead(NameFile)))
+        Dim picture As New System.Windows.Forms.DataObject(System.Windows.Forms.DataFormats.Bitmap, System.Drawing.Image.FromStream(New IO.MemoryStream(IO.File.ReadAllBytes(NameFile))))
         picture.SetFileDropList(New System.Collections.Specialized.StringCollection From {NameFile})
         My.Computer.Clipboard.SetDataObject(picture)
 
