@@ -1,8 +1,9 @@
 ' Stand-in for Microsoft Word's automation object model (Microsoft.Office.Interop.Word, and the
 ' "Word.Application" that CreateObject starts): only the members that ReportCreator's Word report
 ' calls. Documents are real .docx files, read, changed and written through NPOI's XWPF (Story.vb); a
-' file that XWPF cannot read (a binary .doc, an .rtf) makes Documents.Open raise. Word's window,
-' printer and alert members only keep what is set. Enum values are Word's own constants.
+' binary .doc is first converted to .docx by LibreOffice (soffice), and a file that XWPF cannot read
+' (an .rtf) makes Documents.Open raise. Word's window, printer and alert members only keep what is
+' set. Enum values are Word's own constants.
 Imports NPOI.OpenXmlFormats.Dml.WordProcessing
 Imports NPOI.XWPF.UserModel
 
@@ -38,11 +39,33 @@ Namespace Microsoft.Office.Interop.Word
         Friend ReadOnly Opened As New List(Of Document)
 
         ' The file is read whole, so it stays untouched whatever ReadOnly says; SaveAs writes elsewhere.
+        ' A binary Word 97-2003 file (an OLE2 compound file) is read as LibreOffice's .docx of it.
         Public Function Open(ByVal FileName As Object, Optional ByVal ConfirmConversions As Object = Nothing,
                              Optional ByVal [ReadOnly] As Object = Nothing) As Document
-            Dim opening As New Document(Me, New XWPFDocument(New MemoryStream(File.ReadAllBytes(CStr(FileName)))))
+            Dim data = File.ReadAllBytes(CStr(FileName))
+            If data.Length >= 4 AndAlso BitConverter.ToUInt32(data, 0) = &HE011CFD0UI Then data = ConvertedDoc(data)
+            Dim opening As New Document(Me, New XWPFDocument(New MemoryStream(data)))
             Opened.Add(opening)
             Return opening
+        End Function
+
+        ' soffice converts a copy in a folder of its own, with a profile of its own there (two conversions
+        ' at once cannot share one); the folder goes afterwards. No .docx out makes Open raise.
+        Private Shared Function ConvertedDoc(ByVal doc As Byte()) As Byte()
+            Dim folder = Path.Combine(Path.GetTempPath(), "wordstandin" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(folder)
+            Try
+                File.WriteAllBytes(Path.Combine(folder, "template.doc"), doc)
+                Dim start As New Diagnostics.ProcessStartInfo("soffice", String.Format("--headless ""-env:UserInstallation={0}"" --convert-to docx --outdir ""{1}"" ""{2}""",
+                    New Uri(Path.Combine(folder, "profile")).AbsoluteUri, folder, Path.Combine(folder, "template.doc")))
+                start.UseShellExecute = False
+                Using office = Diagnostics.Process.Start(start)
+                    office.WaitForExit()
+                End Using
+                Return File.ReadAllBytes(Path.Combine(folder, "template.docx"))
+            Finally
+                Directory.Delete(folder, True)
+            End Try
         End Function
     End Class
 
