@@ -1,7 +1,7 @@
 ' Stand-in for Microsoft Excel's automation object model: a sheet's Shapes (drawn shapes and
 ' pictures) and OLEObjects (embedded workbooks), only as ReportCreator calls them. Drawn shapes
-' and pictures are NPOI's shapes of an .xls sheet (an .xlsx sheet shows none here), placed in
-' points as Excel gives them. There is no OLE: an embedded workbook is placed as its cells (see
+' and pictures are NPOI's shapes of the sheet's drawing (.xls or .xlsx), placed in points as Excel
+' gives them. There is no OLE: an embedded workbook is placed as its cells (see
 ' OLEObjects.Add), and its object only keeps the position and size that the report reads back.
 
 Namespace Microsoft.Office.Interop.Excel
@@ -16,8 +16,9 @@ Namespace Microsoft.Office.Interop.Excel
         ' The sheet's drawn shapes in drawing order, then its embedded objects.
         Private Function List() As List(Of Shape)
             Dim found As New List(Of Shape)
-            Dim drawing = TryCast(sheet.Sheet.DrawingPatriarch, HSSFPatriarch)
-            If drawing IsNot Nothing Then found.AddRange(drawing.Children.Select(Function(drawn) New Shape(sheet, drawn)))
+            Dim drawing = sheet.Sheet.DrawingPatriarch
+            If TypeOf drawing Is HSSFPatriarch Then found.AddRange(CType(drawing, HSSFPatriarch).Children.Select(Function(drawn) New Shape(sheet, drawn)))
+            If TypeOf drawing Is XSSFDrawing Then found.AddRange(CType(drawing, XSSFDrawing).GetShapes().Select(Function(drawn) New Shape(sheet, drawn)))
             found.AddRange(sheet.Embedded)
             Return found
         End Function
@@ -48,8 +49,8 @@ Namespace Microsoft.Office.Interop.Excel
                     data = png.ToArray()
                 End Using
             End If
-            Dim drawing = CType(If(sheet.Sheet.DrawingPatriarch, sheet.Sheet.CreateDrawingPatriarch()), HSSFPatriarch)
-            Dim picture As New Shape(sheet, drawing.CreatePicture(New HSSFClientAnchor(), sheet.Book.Book.AddPicture(data, type)))
+            Dim drawing = If(sheet.Sheet.DrawingPatriarch, sheet.Sheet.CreateDrawingPatriarch())
+            Dim picture As New Shape(sheet, CType(drawing.CreatePicture(drawing.CreateAnchor(0, 0, 0, 0, 0, 0, 0, 0), sheet.Book.Book.AddPicture(data, type)), IShape))
             picture.Place(Left, Top, Width, Height)
             Return picture
         End Function
@@ -57,13 +58,15 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class Shape
         Private ReadOnly sheet As Worksheet
-        ' The drawn shape; Nothing for an embedded object, which keeps its box itself.
-        Private ReadOnly drawn As HSSFShape
+        ' The drawn shape (HSSF or XSSF) and its anchor; Nothing for an embedded object, which keeps its box itself.
+        Private ReadOnly drawn As IShape
+        Private ReadOnly anchor As IClientAnchor
         Private kept As Double()
 
-        Friend Sub New(ByVal sheet As Worksheet, ByVal drawn As HSSFShape)
+        Friend Sub New(ByVal sheet As Worksheet, ByVal drawn As IShape)
             Me.sheet = sheet
             Me.drawn = drawn
+            anchor = CType(If(TypeOf drawn Is XSSFShape, CType(drawn, XSSFShape).GetAnchor(), drawn.Anchor), IClientAnchor)
         End Sub
 
         Friend Sub New(ByVal sheet As Worksheet, ByVal name As String, ByVal box As Double())
@@ -122,12 +125,18 @@ Namespace Microsoft.Office.Interop.Excel
         ' Left, top, width and height in points, from the cells that the shape's anchor names.
         Private Function Box() As Double()
             If drawn Is Nothing Then Return kept
-            Dim a = CType(drawn.Anchor, HSSFClientAnchor)
-            Dim x1 = sheet.ColumnLeft(a.Col1 + 1) + a.Dx1 / 1024 * sheet.ColumnWidthPoints(a.Col1 + 1)
-            Dim y1 = sheet.RowTop(a.Row1 + 1) + a.Dy1 / 256 * sheet.RowHeightPoints(a.Row1 + 1)
-            Dim x2 = sheet.ColumnLeft(a.Col2 + 1) + a.Dx2 / 1024 * sheet.ColumnWidthPoints(a.Col2 + 1)
-            Dim y2 = sheet.RowTop(a.Row2 + 1) + a.Dy2 / 256 * sheet.RowHeightPoints(a.Row2 + 1)
+            Dim a = anchor
+            Dim x1 = sheet.ColumnLeft(a.Col1 + 1) + a.Dx1 / Units(1024, sheet.ColumnWidthPoints(a.Col1 + 1)) * sheet.ColumnWidthPoints(a.Col1 + 1)
+            Dim y1 = sheet.RowTop(a.Row1 + 1) + a.Dy1 / Units(256, sheet.RowHeightPoints(a.Row1 + 1)) * sheet.RowHeightPoints(a.Row1 + 1)
+            Dim x2 = sheet.ColumnLeft(a.Col2 + 1) + a.Dx2 / Units(1024, sheet.ColumnWidthPoints(a.Col2 + 1)) * sheet.ColumnWidthPoints(a.Col2 + 1)
+            Dim y2 = sheet.RowTop(a.Row2 + 1) + a.Dy2 / Units(256, sheet.RowHeightPoints(a.Row2 + 1)) * sheet.RowHeightPoints(a.Row2 + 1)
             Return {x1, y1, x2 - x1, y2 - y1}
+        End Function
+
+        ' The anchor units across a cell of that size (points): an .xls anchor cuts its cell into parts
+        ' (1024 across, 256 down), an .xlsx one counts EMU, 12700 a point.
+        Private Function Units(ByVal parts As Integer, ByVal size As Double) As Double
+            Return If(TypeOf drawn Is HSSFShape, parts, size * 12700)
         End Function
 
         Friend Sub Place(ByVal x As Double, ByVal y As Double, ByVal w As Double, ByVal h As Double)
@@ -135,24 +144,36 @@ Namespace Microsoft.Office.Interop.Excel
                 kept = {x, y, w, h}
                 Return
             End If
-            Dim a = CType(drawn.Anchor, HSSFClientAnchor)
+            Dim a = anchor
             Dim f As Double
-            a.Col1 = sheet.ColumnAt(x, f) - 1 : a.Dx1 = CInt(f * 1023)
-            a.Row1 = sheet.RowAt(y, f) - 1 : a.Dy1 = CInt(f * 255)
-            a.Col2 = sheet.ColumnAt(x + w, f) - 1 : a.Dx2 = CInt(f * 1023)
-            a.Row2 = sheet.RowAt(y + h, f) - 1 : a.Dy2 = CInt(f * 255)
+            a.Col1 = sheet.ColumnAt(x, f) - 1 : a.Dx1 = CInt(f * Units(1023, sheet.ColumnWidthPoints(a.Col1 + 1)))
+            a.Row1 = sheet.RowAt(y, f) - 1 : a.Dy1 = CInt(f * Units(255, sheet.RowHeightPoints(a.Row1 + 1)))
+            a.Col2 = sheet.ColumnAt(x + w, f) - 1 : a.Dx2 = CInt(f * Units(1023, sheet.ColumnWidthPoints(a.Col2 + 1)))
+            a.Row2 = sheet.RowAt(y + h, f) - 1 : a.Dy2 = CInt(f * Units(255, sheet.RowHeightPoints(a.Row2 + 1)))
         End Sub
 
         Public Sub [Select]()
             sheet.Activate()
         End Sub
 
+        ' An .xlsx shape goes with its anchor from the drawing's XML.
         Public Sub Delete()
-            If drawn Is Nothing Then sheet.Embedded.Remove(Me) Else CType(sheet.Sheet.DrawingPatriarch, HSSFPatriarch).RemoveShape(drawn)
+            If drawn Is Nothing Then
+                sheet.Embedded.Remove(Me)
+            ElseIf TypeOf drawn Is HSSFShape Then
+                CType(sheet.Sheet.DrawingPatriarch, HSSFPatriarch).RemoveShape(CType(drawn, HSSFShape))
+            Else
+                CType(drawn, XSSFShape).GetDrawing().GetCTDrawing().CellAnchors.Remove(CType(drawn, XSSFShape).cellanchor)
+            End If
         End Sub
 
+        ' Only pictures turn on an .xlsx sheet (the report turns no other shape), by 60000ths of a degree.
         Public Sub IncrementRotation(ByVal Increment As Double)
-            If drawn IsNot Nothing Then drawn.RotationDegree = CShort(drawn.RotationDegree + Increment)
+            If TypeOf drawn Is HSSFShape Then
+                CType(drawn, HSSFShape).RotationDegree = CShort(CType(drawn, HSSFShape).RotationDegree + Increment)
+            ElseIf TypeOf drawn Is XSSFPicture Then
+                CType(drawn, XSSFPicture).GetCTPicture().spPr.xfrm.rot += CInt(Increment * 60000)
+            End If
         End Sub
     End Class
 
