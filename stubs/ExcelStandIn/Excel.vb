@@ -181,6 +181,10 @@ Namespace Microsoft.Office.Interop.Excel
             Return page.Append("</body></html>" & vbLf).ToString()
         End Function
 
+        ' There is no printer here: nothing is printed.
+        Public Sub PrintOut(Optional ByVal Preview As Object = Nothing, Optional ByVal ActivePrinter As Object = Nothing)
+        End Sub
+
         Public Sub Close()
             App.Workbooks.Books.Remove(Me)
         End Sub
