@@ -10,7 +10,6 @@ Friend Module ScriptRun
         End Get
     End Property
 
-    ' No dot in the path: the program cuts an output name at its first ".".
     Friend Function NewFolder() As String
         Dim folder = Path.Combine(Path.GetTempPath(), "reportcreator" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
