@@ -1,6 +1,6 @@
 Imports NPOI.XWPF.UserModel
 
-' The Word job: a .docx template filled through Word's object model (the Word stand-in), read back
+' The Word job: a .docx or .doc template filled through Word's object model (the Word stand-in), read back
 ' with NPOI.
 Public Class WordReportTests
 
@@ -54,6 +54,26 @@ Public Class WordReportTests
         Assert.Contains("<p>Note First line<br>Second line", html)
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(html, "<img src=""data:image/png;base64,").Count)
         Assert.DoesNotContain("@", html)
+        Directory.Delete(folder, True)
+    End Sub
+
+    <Fact>
+    Public Sub FillsABinaryDocTemplate()
+        Dim folder = NewFolder()
+        ' LibreOffice turns the .docx template into a Word 97-2003 template.doc, with a profile of its own.
+        Dim start As New Diagnostics.ProcessStartInfo("soffice", "--headless -env:UserInstallation=" & New Uri(Path.Combine(folder, "profile")).AbsoluteUri &
+                                                      " --convert-to doc --outdir """ & folder & """ """ & WriteTemplate(folder, {200}, "Title @1@") & """")
+        start.UseShellExecute = False
+        Using office = Diagnostics.Process.Start(start)
+            office.WaitForExit()
+        End Using
+
+        RunAndReadLog(WriteScript(folder, Path.Combine(folder, "template.doc"), Path.Combine(folder, "report.doc"), WritePicture(folder), "@1@", "ACME"))
+
+        ' Filled the Word way (a .docx, not the RTF engine's text), the picture in the placeholder's place.
+        Dim report = Read(Path.Combine(folder, "report.doc"))
+        Assert.Contains("Title ACME", report.Paragraphs.Select(Function(p) p.Text))
+        Assert.StartsWith("picture.png ", Pictures(report).Single())
         Directory.Delete(folder, True)
     End Sub
 
