@@ -1,13 +1,13 @@
 Imports NPOI.HSSF.UserModel
 Imports NPOI.SS.UserModel
 
-' The Excel job: an .xls template filled through Excel's object model (the Excel stand-in), read back
-' with NPOI. @100@ and @1301@ are text codes, @2@ and @6@ are written as numbers.
+' The Excel job: an .xls (or .xlsx) template filled through Excel's object model (the Excel stand-in),
+' read back with NPOI. @100@ and @1301@ are text codes, @2@ and @6@ are written as numbers.
 Public Class ExcelReportTests
 
-    ' Writes an .xls workbook whose sheets are given as a name followed by "A1=text" cells.
+    ' Writes an .xls (or .xlsx, by the name) workbook whose sheets are given as a name followed by "A1=text" cells.
     Private Shared Function WriteTemplate(ByVal file As String, ByVal frame As Boolean, ByVal ParamArray sheets()() As String) As String
-        Dim book As New HSSFWorkbook()
+        Dim book As IWorkbook = If(file.EndsWith(".xlsx"), New NPOI.XSSF.UserModel.XSSFWorkbook(), New HSSFWorkbook())
         For Each cells In sheets
             Dim sheet = book.CreateSheet(cells(0))
             For Each entry In cells.Skip(1)
@@ -17,7 +17,10 @@ Public Class ExcelReportTests
             Next
         Next
         ' A rectangle over D2:F8, the frame that the script's picture takes the place of.
-        If frame Then CType(book.GetSheetAt(0).CreateDrawingPatriarch(), HSSFPatriarch).CreateSimpleShape(New HSSFClientAnchor(0, 0, 0, 0, 3, 1, 6, 8))
+        If frame Then
+            Dim drawing As Object = book.GetSheetAt(0).CreateDrawingPatriarch()
+            drawing.CreateSimpleShape(drawing.CreateAnchor(0, 0, 0, 0, 3, 1, 6, 8))
+        End If
         Using output = IO.File.Create(file)
             book.Write(output)
         End Using
@@ -39,10 +42,12 @@ Public Class ExcelReportTests
 
     Private Shared ReadOnly V1Sheet As String() = {"Sheet1", "A1=Title @100@", "B1=@2@", "A3=@1301@/1@", "B3=@6@/1@", "A4=@1301@/2@", "B4=@6@/2@"}
 
-    <Fact>
-    Public Sub V1FillsGlobalAndPagedCodesOverTwoFilesAndPlacesThePicture()
+    <Theory>
+    <InlineData("xls")>
+    <InlineData("xlsx")>
+    Public Sub V1FillsGlobalAndPagedCodesOverTwoFilesAndPlacesThePicture(ByVal extension As String)
         Dim folder = NewFolder()
-        Dim template = WriteTemplate(Path.Combine(folder, "template.xls"), True, V1Sheet)
+        Dim template = WriteTemplate(Path.Combine(folder, "template." & extension), True, V1Sheet)
         Dim picture = Path.Combine(folder, "picture.bmp")
         Using bitmap As New System.Drawing.Bitmap(200, 120)
             bitmap.Save(picture, System.Drawing.Imaging.ImageFormat.Bmp)
@@ -65,7 +70,9 @@ Public Class ExcelReportTests
         Assert.Equal({"Gear", 9.99, Nothing, Nothing}, {Cell(second, "A3"), Cell(second, "B3"), Cell(second, "A4"), Cell(second, "B4")})
         ' The picture has taken the frame's place on each file.
         For Each sheet In {first, second}
-            Assert.IsType(Of HSSFPicture)(CType(sheet.DrawingPatriarch, HSSFPatriarch).Children.Single())
+            Dim shapes = CObj(sheet.DrawingPatriarch).GetShapes()
+            Assert.Equal(1, shapes.Count)
+            Assert.IsAssignableFrom(Of IPicture)(shapes(0))
         Next
         Directory.Delete(folder, True)
     End Sub
