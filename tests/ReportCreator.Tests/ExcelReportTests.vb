@@ -104,6 +104,9 @@ Public Class ExcelReportTests
         Dim template = WriteTemplate(Path.Combine(folder, "template.xls"), False,
                                      {"Report", "A1=Title $1006$", "B1=$2$", "A2=$1220$", "A3=" & If(copyPaste, "$1228$", "Objects"), "A5=$1221$", "A20=$1222$"},
                                      {"$PART$", "A1=$1231$", "B1=Item", "C1=Price", "A2=$1232$", "B2=$1301$/1$", "C2=$6$/1$"})
+        ' The embedded path writes each object's workbook to this file and embeds it from there.
+        Dim subWorkbook = Path.Combine(ProgramFolder, "tmp", "tmpsubxls0.xls")
+        If IO.File.Exists(subWorkbook) Then IO.File.Delete(subWorkbook)
 
         Dim log = RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "base.xls"), Path.Combine(folder, "none.bmp"),
                                             "@1006@", "ACME", "@2@", "42",
@@ -111,6 +114,7 @@ Public Class ExcelReportTests
                                             "@1121@", "PART", "@1120@", "S2", "@1301@", "Nut", "@6@", "0.2"))
 
         Assert.DoesNotContain("Excel", log)
+        Assert.Equal(Not copyPaste, IO.File.Exists(subWorkbook))
         ' The page is the only sheet left; the header row comes once, then one row an object.
         Dim page = ReadSheets(Path.Combine(folder, "base1.xls")).Single()
         Assert.Equal("Page 1", page.SheetName)
