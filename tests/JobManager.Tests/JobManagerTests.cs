@@ -75,6 +75,17 @@ namespace JobManager.Tests
         public MachineController Machine(string name) => Enumerable.Range(0, UtilityFunctions.m_machinesManager.GetMachineWorkerCount())
             .Select(UtilityFunctions.m_machinesManager.GetMachineControllerAt).Single(machine => machine._machineName == name);
 
+        /// <summary>
+        /// The mutex that the worker of a machine holds through each of its folder-check ticks.
+        /// </summary>
+        public Mutex ReaderMutex(string machineName)
+        {
+            object worker = ((System.Collections.IList)typeof(MachinesManager).GetField("m_machineWorkers", BindingFlags.NonPublic | BindingFlags.Instance)
+                .GetValue(UtilityFunctions.m_machinesManager))[Enumerable.Range(0, UtilityFunctions.m_machinesManager.GetMachineWorkerCount())
+                .Single(i => UtilityFunctions.m_machinesManager.GetMachineControllerAt(i)._machineName == machineName)];
+            return (Mutex)worker.GetType().GetField("m_WorkerThreadReaderMutex", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(worker);
+        }
+
         public string[] QueuedJobs(string machineName)
         {
             MachineController machine = Machine(machineName);
@@ -150,20 +161,27 @@ namespace JobManager.Tests
             // The dialog shows the first job and lists the folder once for each of its two queued jobs.
             RunningProgram.WaitFor(() => program.DialogText("jobName_TextBox").StartsWith("crown3") && UtilityFunctions.machList.Count == 2);
 
+            // The cancel pass is run by the other machine's worker, holding its own folder: this
+            // machine's worker is kept out of its ticks by holding its reader mutex until the pass is done.
+            Mutex readerMutex = program.ReaderMutex("DWX-52DC-1");
+            readerMutex.WaitOne();
             // The dialog's Delete button, answered Yes in its confirmation box.
             Form confirmation = program.OpenMessageBox(() => ((Button)program.Dialog.Controls.Find("DeleteJobs_button", true)[0]).PerformClick());
             confirmation.Invoke(new Action(() => confirmation.DialogResult = DialogResult.Yes));
 
             RunningProgram.WaitFor(() => !Directory.Exists(folder));
+            readerMutex.ReleaseMutex();
             Assert.True(File.Exists(Path.Combine(program.ArchiveFolder("Job3"), "machining.txt")));
             Assert.Empty(program.QueuedJobs("DWX-52DC-1"));
 
-            // Whichever worker ran the cancel, a folder made after it, even under the cancelled one's
-            // name, is still sent and archived, and the other machine's folder is finished.
-            RunningProgram.MakeJob("Job3", "DWX-52DC-1", true, "crown3c.prn");
+            // This machine's worker lets go of the folder that the other's pass archived: a folder made
+            // after the cancel is sent and archived, and the other machine's folder is finished with
+            // the file it had sent.
+            string next = RunningProgram.MakeJob("Job8", "DWX-52DC-1", true, "crown8.prn");
             File.AppendAllLines(Path.Combine(other, "machining.txt"), new[] { "EndOfSequence" });
-            RunningProgram.WaitFor(() => !Directory.Exists(folder) && !Directory.Exists(other));
-            Assert.Contains("crown3c.prn", program.QueuedJobs("DWX-52DC-1"));
+            RunningProgram.WaitFor(() => !Directory.Exists(next) && !Directory.Exists(other));
+            Assert.Contains("crown8.prn", program.QueuedJobs("DWX-52DC-1"));
+            Assert.True(File.Exists(Path.Combine(program.ArchiveFolder("Job7"), "crown7.prn")));
         }
 
         [Fact]

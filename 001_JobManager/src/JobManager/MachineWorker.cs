@@ -252,16 +252,11 @@ namespace JobManager
                     if (UtilityFunctions.logToFile)
                         WriteLogFileSync(string.Format("MACHINE NAME:{0} - Cancel required", m_machineController._machineName));
 
-                    // A cancel drops the current claim and takes it out of the blocked list, so a
-                    // folder that is not cancelled is claimed again. The folders named by
-                    // UtilityFunctions.cancelRequested, relative to the job folder, are moved into
-                    // the archive and then deleted; one that is gone (listed once for each of its
-                    // queued jobs, or archived already) is skipped.
-                    lock (m_blockedObjectList)
-                    {
-                        m_blockedObjectList.Remove(m_currentDirectory);
-                    }
-                    m_currentDirectory = UtilityFunctions.cncDirectory;
+                    // The folders named by UtilityFunctions.cancelRequested, relative to the job
+                    // folder, are moved into the archive and then deleted; one that is gone (listed
+                    // once for each of its queued jobs, or archived already) is skipped. The claim
+                    // is let go only when its folder was cancelled: a worker whose folder is not in
+                    // the list keeps it and goes on with it.
                     for (int i = 0; i < UtilityFunctions.cancelRequested.FolderCount(); i++)
                     {
                         string directoryToCancel = UtilityFunctions.cncDirectory + "\\" + UtilityFunctions.cancelRequested.GetFolder(i);
@@ -287,12 +282,23 @@ namespace JobManager
                         }
                         Directory.Delete(directoryToCancel, true);
                     }
+                    if (!Directory.Exists(m_currentDirectory))
+                    {
+                        lock (m_blockedObjectList)
+                        {
+                            m_blockedObjectList.Remove(m_currentDirectory);
+                        }
+                        m_currentDirectory = UtilityFunctions.cncDirectory;
+                    }
                     m_cancelRequested.ClearFolders();
                     m_cancelRequested.isRequired = false;
-                    m_WorkerReaderTimeout.Stop();
-                    // m_currentDirectory is already the idle marker here, so this direct call only
-                    // writes the timeout log line.
-                    WorkerTimeoutFunction(new object(), null);
+                    if (m_currentDirectory == UtilityFunctions.cncDirectory)
+                    {
+                        m_WorkerReaderTimeout.Stop();
+                        // m_currentDirectory is the idle marker here, so this direct call only
+                        // writes the timeout log line.
+                        WorkerTimeoutFunction(new object(), null);
+                    }
                 }
                 
                 if (m_currentDirectory != UtilityFunctions.cncDirectory)
