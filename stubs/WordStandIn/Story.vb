@@ -58,7 +58,7 @@ Namespace Microsoft.Office.Interop.Word
             For i = lines.Length - 1 To 1 Step -1
                 Dim line = NewRunAt(paragraph, paragraph.Runs.IndexOf(run) + 1)
                 line.GetCTR().rPr = CopyOf(ctr.rPr)
-                line.AddBreak()
+                line.AddBreak(BreakType.TEXTWRAPPING)
                 SetRunText(line, lines(i))
             Next
         End Sub

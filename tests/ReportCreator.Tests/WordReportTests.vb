@@ -62,18 +62,25 @@ Public Class WordReportTests
         Dim folder = NewFolder()
         ' LibreOffice turns the .docx template into a Word 97-2003 template.doc, with a profile of its own.
         Dim start As New Diagnostics.ProcessStartInfo("soffice", "--headless -env:UserInstallation=" & New Uri(Path.Combine(folder, "profile")).AbsoluteUri &
-                                                      " --convert-to doc --outdir """ & folder & """ """ & WriteTemplate(folder, {200}, "Title @1@") & """")
+                                                      " --convert-to doc --outdir """ & folder & """ """ & WriteTemplate(folder, {200}, "Title @1@", "Note @1200@") & """")
         start.UseShellExecute = False
         Using office = Diagnostics.Process.Start(start)
             office.WaitForExit()
         End Using
+        Dim note = Path.Combine(folder, "note.rtf")
+        File.WriteAllText(note, "{\rtf1\ansi First line\par Second line\par}")
 
-        RunAndReadLog(WriteScript(folder, Path.Combine(folder, "template.doc"), Path.Combine(folder, "report.doc"), WritePicture(folder), "@1@", "ACME"))
+        RunAndReadLog(WriteScript(folder, Path.Combine(folder, "template.doc"), Path.Combine(folder, "report.doc"), WritePicture(folder), "@1@", "ACME", "@1200@", note))
 
         ' Filled the Word way (a .docx, not the RTF engine's text), the picture in the placeholder's place.
         Dim report = Read(Path.Combine(folder, "report.doc"))
         Assert.Contains("Title ACME", report.Paragraphs.Select(Function(p) p.Text))
         Assert.StartsWith("picture.png ", Pictures(report).Single())
+        ' The note's lines are split by line breaks (text wrapping), not by page breaks.
+        Dim noteParagraph = report.Paragraphs.Single(Function(p) p.Text.StartsWith("Note "))
+        Assert.StartsWith("Note First line" & vbLf & "Second line", noteParagraph.Text)
+        Assert.All(noteParagraph.Runs.SelectMany(Function(r) r.GetCTR().GetBrList()),
+                   Sub(br) Assert.Equal(NPOI.OpenXmlFormats.Wordprocessing.ST_BrType.textWrapping, br.type))
         Directory.Delete(folder, True)
     End Sub
 

@@ -5,6 +5,7 @@ using System.Linq;
 using System.Xml.Linq;
 using ICSharpCode.SharpZipLib.Zip;
 using NPOI.HSSF.UserModel;
+using NPOI.OpenXmlFormats.Wordprocessing;
 using NPOI.SS.UserModel;
 using NPOI.XWPF.UserModel;
 using Xunit;
@@ -113,6 +114,8 @@ namespace ReportGenNet.Tests
 				var doc = new XWPFDocument(new MemoryStream(File.ReadAllBytes(ws["out.docx"])));
 				Assert.Equal("Customer: ACME ok", doc.Paragraphs[0].Text);
 				Assert.Equal("Notes: one\ntwo", doc.Paragraphs[1].Text);
+				// Split by a line break (text wrapping), not by a page break.
+				Assert.Equal(ST_BrType.textWrapping, doc.Paragraphs[1].Runs.SelectMany(r => r.GetCTR().GetBrList()).Single().type);
 				XWPFTableCell cell = doc.Tables[0].GetRow(0).GetCell(1);
 				Assert.Equal("0.05", cell.GetText());
 				Assert.Equal("0000FF", cell.GetColor());

@@ -109,7 +109,7 @@ namespace Spire.Doc.Documents
 			for (int i = 0; i < lines.Length; i++)
 			{
 				if (i > 0)
-					run.AddBreak();
+					run.AddBreak(BreakType.TEXTWRAPPING);
 				run.SetText(lines[i], r.SizeOfTArray());
 			}
 		}
