@@ -75,17 +75,6 @@ namespace JobManager.Tests
         public MachineController Machine(string name) => Enumerable.Range(0, UtilityFunctions.m_machinesManager.GetMachineWorkerCount())
             .Select(UtilityFunctions.m_machinesManager.GetMachineControllerAt).Single(machine => machine._machineName == name);
 
-        /// <summary>
-        /// The mutex that the worker of a machine holds through each of its folder-check ticks.
-        /// </summary>
-        public Mutex ReaderMutex(string machineName)
-        {
-            object worker = ((System.Collections.IList)typeof(MachinesManager).GetField("m_machineWorkers", BindingFlags.NonPublic | BindingFlags.Instance)
-                .GetValue(UtilityFunctions.m_machinesManager))[Enumerable.Range(0, UtilityFunctions.m_machinesManager.GetMachineWorkerCount())
-                .Single(i => UtilityFunctions.m_machinesManager.GetMachineControllerAt(i)._machineName == machineName)];
-            return (Mutex)worker.GetType().GetField("m_WorkerThreadReaderMutex", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(worker);
-        }
-
         public string[] QueuedJobs(string machineName)
         {
             MachineController machine = Machine(machineName);
@@ -155,28 +144,27 @@ namespace JobManager.Tests
         {
             program.Machine("DWX-52DC-1").CancelJob();
             string folder = RunningProgram.MakeJob("Job3", "DWX-52DC-1", false, "crown3a.prn", "crown3b.prn");
+            // The last .prn the worker sends is still held open (as by the machine reading it), so the
+            // worker waits in its tick and the cancel pass is run by the other machine's worker.
+            FileStream held = File.Open(new DirectoryInfo(folder).GetFiles("*.*").Last(file => file.Extension == ".prn").FullName, FileMode.Open, FileAccess.Read, FileShare.None);
             // Meanwhile the other machine works on a folder of its own, which is not cancelled.
             string other = RunningProgram.MakeJob("Job7", "DWX-52DCi-2", false, "crown7.prn");
             RunningProgram.WaitFor(() => program.QueuedJobs("DWX-52DCi-2").Contains("crown7.prn"));
             // The dialog shows the first job and lists the folder once for each of its two queued jobs.
             RunningProgram.WaitFor(() => program.DialogText("jobName_TextBox").StartsWith("crown3") && UtilityFunctions.machList.Count == 2);
 
-            // The cancel pass is run by the other machine's worker, holding its own folder: this
-            // machine's worker is kept out of its ticks by holding its reader mutex until the pass is done.
-            Mutex readerMutex = program.ReaderMutex("DWX-52DC-1");
-            readerMutex.WaitOne();
             // The dialog's Delete button, answered Yes in its confirmation box.
             Form confirmation = program.OpenMessageBox(() => ((Button)program.Dialog.Controls.Find("DeleteJobs_button", true)[0]).PerformClick());
             confirmation.Invoke(new Action(() => confirmation.DialogResult = DialogResult.Yes));
 
             RunningProgram.WaitFor(() => !Directory.Exists(folder));
-            readerMutex.ReleaseMutex();
+            held.Dispose();
             Assert.True(File.Exists(Path.Combine(program.ArchiveFolder("Job3"), "machining.txt")));
             Assert.Empty(program.QueuedJobs("DWX-52DC-1"));
 
-            // This machine's worker lets go of the folder that the other's pass archived: a folder made
-            // after the cancel is sent and archived, and the other machine's folder is finished with
-            // the file it had sent.
+            // This machine's worker stops waiting for the moved file and lets go of the folder that the
+            // other's pass archived: a folder made after the cancel is sent and archived, and the other
+            // machine's folder is finished with the file it had sent.
             string next = RunningProgram.MakeJob("Job8", "DWX-52DC-1", true, "crown8.prn");
             File.AppendAllLines(Path.Combine(other, "machining.txt"), new[] { "EndOfSequence" });
             RunningProgram.WaitFor(() => !Directory.Exists(next) && !Directory.Exists(other));

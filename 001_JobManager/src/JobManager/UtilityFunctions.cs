@@ -127,7 +127,7 @@ namespace JobManager
         public static void WriteLogFileSync(string whatToWrite) => MachineWorker.WriteLogFileSync(whatToWrite);
 
         /// <summary>
-        /// True while another process holds the file open.
+        /// True while another process holds the file open; a file that is gone (moved by a cancel) is not.
         /// </summary>
         public static bool IsFileLocked(FileInfo file)
         {
@@ -138,7 +138,7 @@ namespace JobManager
             }
             catch (IOException)
             {
-                return true;
+                return File.Exists(file.FullName);
             }
         }
 
