@@ -926,6 +926,10 @@ namespace JobManager
 
         private void CurrentMachiningDialog_FormClosed(object sender, FormClosedEventArgs e)
         {
+            m_currentJobRemainingTimer.Elapsed -= UpdateDataEvent;
+            m_currentJobRemainingTimer.Dispose();
+            m_currentJobRemainingTimer = null;
+
             // The application exits only after the form has closed, when the user or the stored
             // default chose to exit.
             if (needToExitApplication)
@@ -985,11 +989,21 @@ namespace JobManager
                         // working directory. The leading backslash is kept, so "C:\jobs\J1"
                         // becomes "\J1".
                         UtilityFunctions.cancelRequested.isRequired = true;
-                        foreach (MachiningInformation element in UtilityFunctions.machList)
+                        // Wait for any running tick, pumping messages so its Invoke calls can run.
+                        while (!UpdateDataMutex.WaitOne(50))
+                            Application.DoEvents();
+                        try
                         {
-                            int lastSlashPosition = element.WorkingDirectory.LastIndexOf("\\");
-                            String currentTask = String.Format("{0}", element.WorkingDirectory.Substring(lastSlashPosition, element.WorkingDirectory.Length - lastSlashPosition));
-                            UtilityFunctions.cancelRequested.AddFolder(currentTask);
+                            foreach (MachiningInformation element in UtilityFunctions.machList)
+                            {
+                                int lastSlashPosition = element.WorkingDirectory.LastIndexOf("\\");
+                                String currentTask = String.Format("{0}", element.WorkingDirectory.Substring(lastSlashPosition, element.WorkingDirectory.Length - lastSlashPosition));
+                                UtilityFunctions.cancelRequested.AddFolder(currentTask);
+                            }
+                        }
+                        finally
+                        {
+                            UpdateDataMutex.ReleaseMutex();
                         }
                         // The GUI is not cleared here. The next timer tick sees this flag and
                         // calls DeleteGUI, holding the mutex while it does so.
