@@ -55,10 +55,10 @@ namespace JobManager
                 // ApplicationException, which is counted in writerTimeouts and the entry is
                 // dropped.
                 m_readerWriterLock.AcquireWriterLock(100); // msec
-                if (!File.Exists(logFileName))
-                    File.Create(logFileName).Close();
                 try
                 {
+                    if (!File.Exists(logFileName))
+                        File.Create(logFileName).Close();
                     TextWriter tw = File.AppendText(logFileName);
                     TextWriter.Synchronized(tw).Write(string.Format("{0}#########################{0} {1} - THREAD ID: {2}: {3}", Environment.NewLine, DateTime.Now, Thread.CurrentThread.ManagedThreadId, _whatToWrite));
                     tw.Close();
@@ -127,6 +127,7 @@ namespace JobManager
 
         private void WorkerTimeoutFunction(object source, ElapsedEventArgs e)
         {
+            m_WorkerThreadReaderMutex.WaitOne();
             m_WorkerThreadTimeoutMutex.WaitOne();
             try
             {
@@ -179,6 +180,7 @@ namespace JobManager
             finally
             {
                 m_WorkerThreadTimeoutMutex.ReleaseMutex();
+                m_WorkerThreadReaderMutex.ReleaseMutex();
             }
         }
 
