@@ -76,13 +76,13 @@ namespace JobManager
         {
             // The value goes through a text round trip before conversion to milliseconds, so the
             // caller always gets a plain number of milliseconds.
-            get => TimeSpan.Parse(OptionsDialog_CheckFolderTimer_TimeSpanUpDown.Value.ToString()).TotalMilliseconds;
+            get => TimeSpan.Parse((OptionsDialog_CheckFolderTimer_TimeSpanUpDown.Value ?? TimeSpan.FromMilliseconds(UtilityFunctions.checkCncFolderTimer)).ToString()).TotalMilliseconds;
             set => OptionsDialog_CheckFolderTimer_TimeSpanUpDown.Value = TimeSpan.FromMilliseconds(value);
         }
 
         public double CheckFolderTimeout
         {
-            get => TimeSpan.Parse(OptionsDialog_CheckFolderTimeout_TimeSpanUpDown.Value.ToString()).TotalMilliseconds;
+            get => TimeSpan.Parse((OptionsDialog_CheckFolderTimeout_TimeSpanUpDown.Value ?? TimeSpan.FromMilliseconds(UtilityFunctions.checkFolderTimeout)).ToString()).TotalMilliseconds;
             set => OptionsDialog_CheckFolderTimeout_TimeSpanUpDown.Value = TimeSpan.FromMilliseconds(value);
         }
 
