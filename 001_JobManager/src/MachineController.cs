@@ -101,8 +101,7 @@ public class MachineController
 
     #region <<< DATA MEMBERS >>>
     /// <summary>
-    /// Set only by the constructor that takes a MachineTypeEnum. LoadDefault and FreeDefault do not
-    /// change it.
+    /// Set by the constructor that takes a MachineTypeEnum; a successful FreeDefault clears it.
     /// </summary>
     private bool m_APILoaded = false;
     private string m_machineName = "";
@@ -200,18 +199,18 @@ public class MachineController
             // int.MaxValue milliseconds is about 24.8 days, so a writer effectively waits until
             // the lock is free.
             m_readerWriterLock.AcquireWriterLock(int.MaxValue);
-            // The directory and file are created on first use, so the first entry in a fresh temp
-            // folder does not fail.
-            if (!Directory.Exists(Path.GetDirectoryName(logFileName)))
-                Directory.CreateDirectory(Path.GetDirectoryName(logFileName));
-
-            if (!File.Exists(logFileName))
-                File.Create(logFileName).Close();
-
             // The inner try makes sure the writer lock is released even when formatting or file
             // I/O throws. The outer catch then counts the exception instead of rethrowing it.
             try
             {
+                // The directory and file are created on first use, so the first entry in a fresh
+                // temp folder does not fail.
+                if (!Directory.Exists(Path.GetDirectoryName(logFileName)))
+                    Directory.CreateDirectory(Path.GetDirectoryName(logFileName));
+
+                if (!File.Exists(logFileName))
+                    File.Create(logFileName).Close();
+
                 string paramString = "";
                 // A null list is allowed: the loop condition checks for null before reading Count,
                 // so the parameter text stays empty. For example, {"5", "256"} gives " Param1: 5
@@ -356,8 +355,8 @@ public class MachineController
     }
 
     /// <summary>
-    /// Unloads the library for the current model. m_APILoaded keeps its value, so a later
-    /// LoadDefault on this instance still reports true without reloading.
+    /// Unloads the library for the current model. A successful unload resets m_APILoaded, so a later
+    /// LoadDefault on this instance loads the library again.
     /// </summary>
     public bool FreeDefault()
     {
@@ -379,6 +378,8 @@ public class MachineController
             default:
                 break;
         }
+        if (Convert.ToBoolean(result))
+            m_APILoaded = false;
         WriteLogFileSync("FreeDefault", null, string.Format("{0}", result));
         return Convert.ToBoolean(result);
     }
@@ -1225,7 +1226,7 @@ public class MachineController
         byte retVal = 0;
         char[] strOut = new char[maxLength];
         GCHandle gchPath = GCHandle.Alloc(strOut, GCHandleType.Pinned);
-        strOut = filePath.ToCharArray();
+        filePath.CopyTo(0, strOut, 0, Math.Min(filePath.Length, strOut.Length));
         switch (m_controllerType)
         {
             case MachineTypeEnum.DWX52D:
@@ -2140,22 +2141,22 @@ public class MachineController
         switch (m_controllerType)
         {
             case MachineTypeEnum.DWX52D:
-                retVal = IDWX52DController.GetOverToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
+                retVal = IDWX52DController.GetNearToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
                 break;
 
             case MachineTypeEnum.DWX52DC:
-                retVal = IDWX52DCController.GetOverToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
+                retVal = IDWX52DCController.GetNearToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
                 break;
 
             case MachineTypeEnum.DWX52DCi:
-                retVal = IDWX52DCiController.GetOverToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
+                retVal = IDWX52DCiController.GetNearToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
                 break;
 
             default:
                 break;
         }
         List<String> paramPassed = new List<String>() { string.Format("{0}", ppbNear), string.Format("{0}", typeSize), string.Format("{0}", sameTypeSize) };
-        WriteLogFileSync("GetOverToolLifeTime", paramPassed, string.Format("{0}", retVal));
+        WriteLogFileSync("GetNearToolLifeTime", paramPassed, string.Format("{0}", retVal));
         return Convert.ToBoolean(retVal);
     }
     
@@ -2408,22 +2409,22 @@ public class MachineController
         switch (m_controllerType)
         {
             case MachineTypeEnum.DWX52D:
-                retVal = IDWX52DController.SetMoveOverrideSpeed(percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DController.SetSpindleOverrideSpeed(percent, m_controllerArrayRefIndex);
                 break;
 
             case MachineTypeEnum.DWX52DC:
-                retVal = IDWX52DCController.SetMoveOverrideSpeed(percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DCController.SetSpindleOverrideSpeed(percent, m_controllerArrayRefIndex);
                 break;
 
             case MachineTypeEnum.DWX52DCi:
-                retVal = IDWX52DCiController.SetMoveOverrideSpeed(percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DCiController.SetSpindleOverrideSpeed(percent, m_controllerArrayRefIndex);
                 break;
 
             default:
                 break;
         }
         List<String> paramPassed = new List<String>() { string.Format("{0}", percent) };
-        WriteLogFileSync("SetMoveOverrideSpeed", paramPassed, string.Format("{0}", retVal));
+        WriteLogFileSync("SetSpindleOverrideSpeed", paramPassed, string.Format("{0}", retVal));
         return Convert.ToBoolean(retVal);
     }
 
@@ -2433,22 +2434,22 @@ public class MachineController
         switch (m_controllerType)
         {
             case MachineTypeEnum.DWX52D:
-                retVal = IDWX52DController.GetMoveOverrideSpeed(out percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DController.GetSpindleOverrideSpeed(out percent, m_controllerArrayRefIndex);
                 break;
 
             case MachineTypeEnum.DWX52DC:
-                retVal = IDWX52DCController.GetMoveOverrideSpeed(out percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DCController.GetSpindleOverrideSpeed(out percent, m_controllerArrayRefIndex);
                 break;
 
             case MachineTypeEnum.DWX52DCi:
-                retVal = IDWX52DCiController.GetMoveOverrideSpeed(out percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DCiController.GetSpindleOverrideSpeed(out percent, m_controllerArrayRefIndex);
                 break;
 
             default:
                 break;
         }
         List<String> paramPassed = new List<String>() { string.Format("{0}", percent) };
-        WriteLogFileSync("GetMoveOverrideSpeed", paramPassed, string.Format("{0}", retVal));
+        WriteLogFileSync("GetSpindleOverrideSpeed", paramPassed, string.Format("{0}", retVal));
         return Convert.ToBoolean(retVal);
     }
 

@@ -420,9 +420,18 @@ public abstract class DWXSimulation
         return Get(c, "Work" + type, out lifeSec);
     }
 
+    /// <summary>Share of its type's life that a tool's work time reaches to be near the end of it.</summary>
+    const double NearLifeShare = 0.9;
+
     /// <summary>Writes into the caller's typeSize x sameTypeSize bytes a 1 for each tool whose work
     /// time has reached its type's life.</summary>
-    public static Byte GetOverToolLifeTime(ref IntPtr p, UInt32 typeSize, UInt32 sameTypeSize, UInt32 c)
+    public static Byte GetOverToolLifeTime(ref IntPtr p, UInt32 typeSize, UInt32 sameTypeSize, UInt32 c) => ToolLifeReached(p, typeSize, sameTypeSize, c, 1);
+
+    /// <summary>As GetOverToolLifeTime, for the tools whose work time has reached NearLifeShare of
+    /// their type's life.</summary>
+    public static Byte GetNearToolLifeTime(ref IntPtr p, UInt32 typeSize, UInt32 sameTypeSize, UInt32 c) => ToolLifeReached(p, typeSize, sameTypeSize, c, NearLifeShare);
+
+    static Byte ToolLifeReached(IntPtr p, UInt32 typeSize, UInt32 sameTypeSize, UInt32 c, double share)
     {
         if (p == IntPtr.Zero || Ok(c) == 0)
             return 0;
@@ -430,7 +439,7 @@ public abstract class DWXSimulation
         for (int i = 0; i < over.Length; i++)
         {
             long life = Read(c, "Work" + (i / sameTypeSize + 1));
-            over[i] = Flag(life > 0 && Read(c, "Work" + (i / sameTypeSize + 1) + "." + (i % sameTypeSize + 1)) >= life);
+            over[i] = Flag(life > 0 && Read(c, "Work" + (i / sameTypeSize + 1) + "." + (i % sameTypeSize + 1)) >= life * share);
         }
         Marshal.Copy(over, 0, p, over.Length);
         return 1;
@@ -442,6 +451,8 @@ public abstract class DWXSimulation
     public static Byte GetNCCodeDecimalPointSetting(out UInt32 type, UInt32 c) => Get(c, "NCCodeDecimalPoint", out type);
     public static Byte SetMoveOverrideSpeed(UInt32 percent, UInt32 c) => Write(c, "MoveOverride", percent);
     public static Byte GetMoveOverrideSpeed(out UInt32 percent, UInt32 c) => Get(c, "MoveOverride", out percent);
+    public static Byte SetSpindleOverrideSpeed(UInt32 percent, UInt32 c) => Write(c, "SpindleOverride", percent);
+    public static Byte GetSpindleOverrideSpeed(out UInt32 percent, UInt32 c) => Get(c, "SpindleOverride", out percent);
     public static Byte TurnOnDustCollector(Boolean on, UInt32 c) => Write(c, "DustCollector", on ? 1 : 0);
     public static Byte GetDustCollectorState(out Boolean on, UInt32 c) => Get(c, "DustCollector", out on);
     public static Byte SetPortIDString(char[] id, UInt32 c) => PutText(c, "PortID", id);
