@@ -159,7 +159,15 @@ namespace ToolAdministrator
                 m_LastProcessedFileName = e.FullPath;
 
                 // now copy the file to the destination directory
-                File.Copy(e.FullPath, newFileNameTemp);
+                try
+                {
+                    File.Copy(e.FullPath, newFileNameTemp);
+                }
+                catch (IOException)
+                {
+                    // the file is still held open by the writer; let a later change event copy it
+                    m_LastProcessedFileName = "";
+                }
             }
         }
 
