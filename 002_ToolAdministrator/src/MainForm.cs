@@ -600,6 +600,7 @@ namespace ToolAdministrator
                         {
                             RestoreValues();
                             sel.GetSelectedTools(ref m_toolArchive);
+                            m_sfileName = fileName;
 
                             // Rows are added empty, and setGui fills them from the archive in
                             // archive order.
@@ -616,6 +617,7 @@ namespace ToolAdministrator
 
                         if (UtilityFunctions.ReadFile(ref fileName, ref m_toolArchive, ref m_sMachineName, m_sMaterialName) == true)
                         {
+                            m_sfileName = fileName;
                             toolTable.Rows.Add(m_toolArchive.Count);
                             setGui();
                             SetColorTable();
@@ -1535,10 +1537,11 @@ namespace ToolAdministrator
         private void MachineStatusTimerTickEvent(Object source, System.Timers.ElapsedEventArgs e)
         {
             // The mutex keeps one tick at a time, because System.Timers raises Elapsed on pool
-            // threads and a slow controller call could overlap the next tick. The early return
-            // when the timer is disabled skips ReleaseMutex, which leaves the mutex held by that
-            // pool thread.
+            // threads and a slow controller call could overlap the next tick. It is released in
+            // the finally block, so the early return and any exception both let it go.
             MachineStatusMutex.WaitOne();
+            try
+            {
             if (MachineStatusTimer.Enabled == false)
                 return;
             string status = "";
@@ -1588,7 +1591,11 @@ namespace ToolAdministrator
             {
                 SetEnableComponent(true, UpdateMachine_Button);
             }
-            MachineStatusMutex.ReleaseMutex();
+            }
+            finally
+            {
+                MachineStatusMutex.ReleaseMutex();
+            }
         }
 
         private delegate void SetEnableCallback(bool bEnable, object whichObject);
@@ -2019,9 +2026,8 @@ namespace ToolAdministrator
                         }
                     }
                     GuiControlWPFList.At(index).ToolList = aux2;
-                    // The null check on the archive lookup is missing here, unlike the second pass
-                    // below.
-                    if (aux2.Count > 1 || (aux2.Count >= 1 && m_toolArchive.GetToolInformationByGivenPosition((index + 1)).isPrimary))
+                    // The archive lookup is checked for null, as in the second pass below.
+                    if (aux2.Count > 1 || (m_toolArchive.GetToolInformationByGivenPosition(index + 1) != null && aux2.Count >= 1 && m_toolArchive.GetToolInformationByGivenPosition((index + 1)).isPrimary))
                     {
                         GuiControlWPFList.At(index).IsLocked = true;
                     }
