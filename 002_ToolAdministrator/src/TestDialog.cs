@@ -1551,9 +1551,13 @@ namespace ToolAdministrator
         private System.Windows.Forms.Button Set_Button;
         private void Set_Button_Click(object sender, System.EventArgs e)
         {
-            // The values sent here come from the fields, which update only when each text box
-            // loses focus. When Set is triggered by Ctrl+S, the box that still has focus has not
-            // been parsed yet.
+            // The name, life and work-time boxes are parsed again here, so a box that still has
+            // focus when Set is triggered by Ctrl+S is also included.
+            Name_TextBox_Leave(this, e);
+            Life_TextBox_Leave(this, e);
+            WorkTime0_TextBox_Leave(this, e);
+            WorkTime1_TextBox_Leave(this, e);
+            WorkTime2_TextBox_Leave(this, e);
             bool result = UtilityFunctions.m_machineController.SetToolName(m_toolType, m_toolName);
             SetToolName_Textbox.Text = result ? "true" : "false";
             result = UtilityFunctions.m_machineController.SetToolWorkTime(m_toolType, m_toolLife, m_workTime);
@@ -1813,6 +1817,8 @@ namespace ToolAdministrator
         private void AutoUpdateEvent(Object source, System.Timers.ElapsedEventArgs e)
         {
             AutoUpadteMutex.WaitOne();
+            try
+            {
             if (m_bAutoUpdate)
             {
                 SetText(UtilityFunctions.GetUpdateCount().ToString(), AutoUpdateCount_textBox);
@@ -1842,7 +1848,11 @@ namespace ToolAdministrator
 
                 SetText(UtilityFunctions.GetErrorString(), Error_textBox);
             }
-            AutoUpadteMutex.ReleaseMutex();
+            }
+            finally
+            {
+                AutoUpadteMutex.ReleaseMutex();
+            }
         }
 
         delegate void SetTextCallback(string text, object whichObject);
