@@ -254,9 +254,9 @@ namespace ToolAdministrator
         public void FreePosition()
         {
             IsLocked = false;
-            // The hover text is not rebuilt after clearing, so it keeps listing the previous tools
-            // until the list changes again.
+            // The hover text is rebuilt after clearing, so it no longer lists the previous tools.
             this.ToolList.Clear();
+            BuildToolTipString();
         }
 
         private void BuildToolTipString()
