@@ -429,8 +429,9 @@ namespace ToolAdministrator
           {
               IsLocked = false;
 
-              // The button's hover text is not cleared here and still lists the removed tools.
+              // The button's hover text is cleared here along with the assigned tools.
               this.ToolList.Clear();
+              m_RoundButtonWPF.ToolTipContent = null;
           }
 
           private void BuildToolTipString()
