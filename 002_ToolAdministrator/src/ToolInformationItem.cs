@@ -433,11 +433,12 @@ namespace ToolAdministrator
             m_bNew = inToolInfo.m_bNew;
             m_bChanged = inToolInfo.m_bChanged;
 
-            m_sameToolIDsInFile = new List<long>();
+            m_sameToolIDsInFile = new List<long>(inToolInfo.m_sameToolIDsInFile);
         }
         //Construtor
         public ToolInformationItem(int inPos, ToolLife inToolLife, Boolean inPrimaryTool, String inMaterial, String inName, Double inDiameter, Boolean inNewTool, Boolean inChangedTool, ToolLife inWorkTime, List<long> in_sameToolIDsInFile)
         {
+            m_lUniqueID = CreateUniqueID();
             this.Position = inPos;
 
             m_ltProgrammedLife = inToolLife;

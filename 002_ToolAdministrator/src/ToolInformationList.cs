@@ -62,8 +62,7 @@ namespace ToolAdministrator
         }
 
         /// <summary>
-        /// inPreviousPosition is never used. The constructor chosen gives the new item ID 0,
-        /// because it does not call CreateUniqueID.
+        /// inPreviousPosition is never used.
         /// </summary>
         public void Add(int inPos, int inPreviousPosition, ToolLife inToolLife, Boolean inPrimary, String inMaterial, String inName, Double inDiameter, Boolean inNewTool, Boolean inChangedTool, ToolLife inWorkTime, List<long> in_sameToolIDsInFile)
         {
