@@ -161,11 +161,12 @@ namespace ToolAdministrator
             }
             else
             {
+                int savedCount = tempData.m_ConfigurationItems.ColorList.Length;
                 m_ConfigurationItems.ColorList = new ColorEx[UtilityFunctions.m_DefaultColorList.Count];
-                // Only the first fifteen saved colours are copied. A saved list shorter than
-                // fifteen throws, and any entries past the file's count stay null.
-                for (int i = 0; i < 15; i++)
-                    m_ConfigurationItems.ColorList[i] = tempData.m_ConfigurationItems.ColorList[i];
+                // The saved colours are copied, one for each default colour; entries past the
+                // file's count take the default colours.
+                for (int i = 0; i < m_ConfigurationItems.ColorList.Length; i++)
+                    m_ConfigurationItems.ColorList[i] = i < savedCount ? tempData.m_ConfigurationItems.ColorList[i] : (ColorEx)UtilityFunctions.m_DefaultColorList[i];
             }
             
             // These settings always take the file's values, or the type defaults when the file is
