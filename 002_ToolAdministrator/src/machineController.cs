@@ -135,16 +135,16 @@ public class machineController
             // this controller. Int32.MaxValue makes the wait effectively unbounded.
             m_readerWriterLock.AcquireWriterLock(Int32.MaxValue);
 
-            if (!Directory.Exists(Path.GetDirectoryName(logFileName)))
-                Directory.CreateDirectory(Path.GetDirectoryName(logFileName));
-
-            // File.Create returns an open stream. It is closed at once so that AppendText below
-            // can open the file.
-            if (!File.Exists(logFileName))
-                File.Create(logFileName).Close();
-
             try
             {
+                if (!Directory.Exists(Path.GetDirectoryName(logFileName)))
+                    Directory.CreateDirectory(Path.GetDirectoryName(logFileName));
+
+                // File.Create returns an open stream. It is closed at once so that AppendText
+                // below can open the file.
+                if (!File.Exists(logFileName))
+                    File.Create(logFileName).Close();
+
                 String paramString = "";
 
                 // Parameters are numbered from 1. For example, two values "5" and "7" become "
@@ -279,8 +279,7 @@ public class machineController
             
     }
     /// <summary>
-    /// Unloading does not reset m_APILoaded. The class will still report the library as loaded
-    /// afterwards.
+    /// A successful unload resets m_APILoaded, so a later LoadDefault loads the library again.
     /// </summary>
     public Boolean FreeDefault()
     {
@@ -300,6 +299,9 @@ public class machineController
                 break;
 
         }
+
+        if (Convert.ToBoolean(freeDefault))
+            m_APILoaded = false;
 
         WriteLogFileSync("FreeDefault", null, String.Format("{0}", freeDefault));
         return (Convert.ToBoolean(freeDefault));
@@ -1109,7 +1111,7 @@ public class machineController
         char[] buffer = new char[maxLength];
         GCHandle gcHan = GCHandle.Alloc(buffer, GCHandleType.Pinned);
 
-        buffer = filePath.ToCharArray();
+        filePath.CopyTo(0, buffer, 0, Math.Min(filePath.Length, buffer.Length));
 
         switch (m_controllerType)
         {
@@ -2016,15 +2018,15 @@ public class machineController
         switch (m_controllerType)
         {
             case machineTypeEnum.DWX52D:
-                retVal = IDWX52DController.GetOverToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
+                retVal = IDWX52DController.GetNearToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
                 break;
 
             case machineTypeEnum.DWX52DC:
-                retVal = IDWX52DCController.GetOverToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
+                retVal = IDWX52DCController.GetNearToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
                 break;
 
             case machineTypeEnum.DWX52DCi:
-                retVal = IDWX52DCiController.GetOverToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
+                retVal = IDWX52DCiController.GetNearToolLifeTime(ref ppbNear, typeSize, sameTypeSize, m_controllerArrayRefIndex);
                 break;
         }
 
@@ -2035,7 +2037,7 @@ public class machineController
             String.Format("{0}", sameTypeSize),
         };
 
-        WriteLogFileSync("GetOverToolLifeTime", paramPassed, String.Format("{0}", retVal));
+        WriteLogFileSync("GetNearToolLifeTime", paramPassed, String.Format("{0}", retVal));
         return (Convert.ToBoolean(retVal));
     }
     public Boolean SetInsertedTool(UInt32 stockerNumber,UInt32 typeNumber, UInt32 subIndex)
@@ -2296,15 +2298,15 @@ public class machineController
         switch (m_controllerType)
         {
             case machineTypeEnum.DWX52D:
-                retVal = IDWX52DController.SetMoveOverrideSpeed(percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DController.SetSpindleOverrideSpeed(percent, m_controllerArrayRefIndex);
                 break;
 
             case machineTypeEnum.DWX52DC:
-                retVal = IDWX52DCController.SetMoveOverrideSpeed(percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DCController.SetSpindleOverrideSpeed(percent, m_controllerArrayRefIndex);
                 break;
 
             case machineTypeEnum.DWX52DCi:
-                retVal = IDWX52DCiController.SetMoveOverrideSpeed(percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DCiController.SetSpindleOverrideSpeed(percent, m_controllerArrayRefIndex);
                 break;
         }
 
@@ -2313,7 +2315,7 @@ public class machineController
             String.Format("{0}", percent),
         };
 
-        WriteLogFileSync("SetMoveOverrideSpeed", paramPassed, String.Format("{0}", retVal));
+        WriteLogFileSync("SetSpindleOverrideSpeed", paramPassed, String.Format("{0}", retVal));
         return (Convert.ToBoolean(retVal));
     }
     public Boolean GetSpindleOverrideSpeed(ref UInt32 percent) 
@@ -2322,15 +2324,15 @@ public class machineController
         switch (m_controllerType)
         {
             case machineTypeEnum.DWX52D:
-                retVal = IDWX52DController.GetMoveOverrideSpeed(out percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DController.GetSpindleOverrideSpeed(out percent, m_controllerArrayRefIndex);
                 break;
 
             case machineTypeEnum.DWX52DC:
-                retVal = IDWX52DCController.GetMoveOverrideSpeed(out percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DCController.GetSpindleOverrideSpeed(out percent, m_controllerArrayRefIndex);
                 break;
 
             case machineTypeEnum.DWX52DCi:
-                retVal = IDWX52DCiController.GetMoveOverrideSpeed(out percent, m_controllerArrayRefIndex);
+                retVal = IDWX52DCiController.GetSpindleOverrideSpeed(out percent, m_controllerArrayRefIndex);
                 break;
         }
 
@@ -2339,7 +2341,7 @@ public class machineController
             String.Format("{0}", percent),
         };
 
-        WriteLogFileSync("GetMoveOverrideSpeed", paramPassed, String.Format("{0}", retVal));
+        WriteLogFileSync("GetSpindleOverrideSpeed", paramPassed, String.Format("{0}", retVal));
         return (Convert.ToBoolean(retVal));
     }
     public Boolean SetPortIDString(String id) 
@@ -3320,7 +3322,7 @@ public class machineController
                 break;
             case machineTypeEnum.DWX52DCi:
 
-                if (IDWX52DController.GetJobPreprocessError(out id, out param, buffer, maxLength, m_controllerArrayRefIndex) != 0)
+                if (IDWX52DCiController.GetJobPreprocessError(out id, out param, buffer, maxLength, m_controllerArrayRefIndex) != 0)
                 {
                     switch (id)
                     {
@@ -3425,7 +3427,7 @@ public class machineController
                 break;
             case machineTypeEnum.DWX52DCi:
 
-                if (IDWX52DController.GetJobPreprocessStatus(out status, m_controllerArrayRefIndex) != 0)
+                if (IDWX52DCiController.GetJobPreprocessStatus(out status, m_controllerArrayRefIndex) != 0)
                 {
                     switch (status)
                     {
