@@ -375,7 +375,7 @@ namespace ReportGenNet.Xls
 					int preferredBreakRow = 0;
 					for (int j = pageBreaks.Count - 1; j >= 0; j--)
 					{
-						if (pageBreaks[j] > lastPageBreakRow && pageBreaks[j] <= r)
+						if (pageBreaks[j] > lastPageBreakRow && pageBreaks[j] <= r + 1)
 						{
 							preferredBreakRow = pageBreaks[j];
 							break;
@@ -389,6 +389,8 @@ namespace ReportGenNet.Xls
 							m_master.Worksheet.HPageBreaks.Add(m_master.Worksheet[preferredBreakRow, 1]);
 							lastPageBreakRow = preferredBreakRow;
 							currentPageHeight = 0;
+							for (int k = preferredBreakRow - 1; k <= r; k++)
+								currentPageHeight += m_master.Worksheet.Rows[k].RowHeight;
 						}
 						catch (Exception)
 						{
