@@ -60,6 +60,28 @@ namespace ReportGenNet.Tests
 		}
 
 		[Fact]
+		public void CopyPasteReportPagesHoldTheRowsAfterEachBreak()
+		{
+			using (var ws = new Workspace())
+			using (var generator = new ReportGenerator())
+			{
+				HSSFWorkbook template = Read(ws.XlsTemplate(copyPaste: true));
+				template.GetSheet("$PLANE$").GetRow(1).HeightInPoints = 200; // each object's header
+				using (var stream = File.Create(ws["template.xls"]))
+					template.Write(stream);
+				File.WriteAllBytes(ws["logo.png"], Workspace.Png(8, 8));
+				File.WriteAllLines(ws["data.txt"], new[] { ws["template.xls"], ws["out.xls"], ws["logo.png"] }
+					.Concat(Enumerable.Range(1, 8).SelectMany(i => new[] { "$1121$", "PLANE", "$1120$", "S00" + i })));
+				generator.LoadDataFromFile(ws["data.txt"]);
+				generator.GenerateReport(null, null);
+
+				// The default page's printable height holds two 200 pt objects, not three: each page holds
+				// two objects, and each break comes before an object (RowBreaks gives the 0-based row above it).
+				Assert.Equal(new[] { 4, 6, 8 }, Read(ws["out.xls"]).GetSheet("Report").RowBreaks);
+			}
+		}
+
+		[Fact]
 		public void OdsReportIsConvertedFromTheFilledWorkbook()
 		{
 			using (var ws = new Workspace())
