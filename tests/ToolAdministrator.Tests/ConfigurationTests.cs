@@ -56,5 +56,23 @@ namespace ToolAdministrator.Tests
             Assert.Equal(new[] { "Mill" }, machines.GetToolListFromMachineName("DWX-52D-2").Cast<ToolInformationItem>().Select(t => t.Name));
             Assert.Empty(machines.GetTwinToolListFromMachineName("DWX-52D-2").Cast<ToolInformationItem>());
         }
+
+        [Fact]
+        public void ConfigurationSavedWithFewerColoursTakesTheDefaultsForTheRest()
+        {
+            string fileName = Path.Combine(Path.GetTempPath(), "ToolAdministrator.Colours.config");
+            File.Delete(fileName);
+            UtilityFunctions.m_xmlDataManagerFileName = fileName;
+            UtilityFunctions.m_DataManager = new XMLDataManager();
+            UtilityFunctions.ReadConfigurationFile(fileName);
+            // The file as saved with a palette of three colours, the first one changed.
+            string[] parts = File.ReadAllText(fileName).Split(new[] { "<ColorEx " }, StringSplitOptions.None);
+            File.WriteAllText(fileName, string.Join("<ColorEx ", parts.Take(4)).Replace("Aquamarine", "Navy") + parts.Last().Substring(parts.Last().IndexOf("</ColorList>")));
+
+            UtilityFunctions.m_DataManager = new XMLDataManager();
+            Assert.True(UtilityFunctions.ReadConfigurationFile(fileName));
+            Assert.Equal(new[] { "Navy", "Brown", "DarkOrange", "DarkSalmon" }, UtilityFunctions.m_DataManager.m_ConfigurationItems.ColorList.Take(4).Select(c => ((System.Drawing.Color)c).Name));
+            Assert.Equal(15, UtilityFunctions.m_DataManager.m_ConfigurationItems.ColorList.Length);
+        }
     }
 }
