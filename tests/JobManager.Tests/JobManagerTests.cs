@@ -30,7 +30,8 @@ namespace JobManager.Tests
 
         /// <summary>
         /// The settings as the options write them: the job folders under root, the folder-check
-        /// interval, no timeout within a test and no exit question.
+        /// interval, no timeout within a test and no exit question (closing the dialog keeps the
+        /// program running).
         /// </summary>
         public static void WriteSettings(string root, double folderCheckInterval)
         {
@@ -41,6 +42,7 @@ namespace JobManager.Tests
             UtilityFunctions.checkCncFolderTimer = folderCheckInterval;
             UtilityFunctions.showMachInfoOnStartup = true;
             UtilityFunctions.isExitApplicationChoiceDefaultSet = true;
+            UtilityFunctions.exitApplicationChoice = UtilityFunctions.ExitApplicationDefaultChoice.RunInBackground;
             UtilityFunctions.checkFolderTimeout = 600000;
             UtilityFunctions.WriteIniFile(false);
         }
@@ -175,8 +177,7 @@ namespace JobManager.Tests
         [Fact]
         public void TrayMenuAbout_ShowsTheProgramAndTheLicenceThatWasRead()
         {
-            NotifyIcon trayIcon = (NotifyIcon)typeof(App).GetField("trayIcon", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
-            ToolStripItem about = trayIcon.ContextMenuStrip.Items.Cast<ToolStripItem>().Single(item => item.Text == "About");
+            ToolStripItem about = TrayMenuItem("About");
 
             Form box = program.OpenMessageBox(about.PerformClick);
             // Mono's message box keeps its text in this field; the refusing licence stand-in left zeros.
@@ -198,6 +199,25 @@ namespace JobManager.Tests
             Assert.Equal("14", program.DialogText("jobStockThickness_textBox"));
             PictureBox preview = (PictureBox)program.Dialog.Controls.Find("stockPreview_PictureBox", true)[0];
             Assert.Equal(8, (int)program.Dialog.Invoke(new Func<int>(() => preview.Image.Width)));
+
+            // Closed and opened again from the tray menu, the dialog shows the job again, and the closed
+            // dialog's timer is gone: a tick of it would fail on the disposed form and write the error.
+            CurrentMachiningDialog closed = program.Dialog;
+            closed.Invoke(new Action(() => { closed.Close(); TrayMenuItem("Machining Information").PerformClick(); }));
+            RunningProgram.WaitFor(() => (program.Dialog = Application.OpenForms.OfType<CurrentMachiningDialog>().FirstOrDefault()) != null);
+            RunningProgram.WaitFor(() => program.DialogText("jobName_TextBox") == "crown4.prn");
+            TextWriter console = Console.Out;
+            StringWriter written = new StringWriter();
+            Console.SetOut(written);
+            Thread.Sleep(2500);
+            Console.SetOut(console);
+            Assert.Equal("", written.ToString());
+        }
+
+        private static ToolStripItem TrayMenuItem(string text)
+        {
+            NotifyIcon trayIcon = (NotifyIcon)typeof(App).GetField("trayIcon", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+            return trayIcon.ContextMenuStrip.Items.Cast<ToolStripItem>().Single(item => item.Text == text);
         }
     }
 
