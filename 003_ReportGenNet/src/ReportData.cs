@@ -330,7 +330,7 @@ namespace ReportGenNet
 		{
 			CellColor result;
 			result.found = false;
-			result.target = 0;
+			result.target = CellColor.Target.cell;
 			result.color = Color.Black;
 
 			Color color = Color.Black;
@@ -365,7 +365,7 @@ namespace ReportGenNet
 				// Found it
 				string sobj = Attributes.GetValue("$1144$");
 
-				// With $1144$ set to "1" the colour goes to target 1, and black then means no
+				// With $1144$ set to "1" the colour goes to the background, and black then means no
 				// colour, so found stays false.
 				if (sobj != null && sobj == "1")
 				{
@@ -373,7 +373,7 @@ namespace ReportGenNet
 					if (!EqualsRGB(color, Color.Black))
 					{
 						result.found = true;
-						result.target = 1;
+						result.target = CellColor.Target.background;
 						result.color = color;
 					}
 				}
@@ -381,7 +381,7 @@ namespace ReportGenNet
 				{
 					// Common case
 					result.found = true;
-					result.target = 0;
+					result.target = CellColor.Target.cell;
 					result.color = color;
 				}
 			}
