@@ -136,7 +136,7 @@ Namespace Microsoft.Office.Interop.Excel
         ' The anchor units across a cell of that size (points): an .xls anchor cuts its cell into parts
         ' (1024 across, 256 down), an .xlsx one counts EMU, 12700 a point.
         Private Function Units(ByVal parts As Integer, ByVal size As Double) As Double
-            Return If(TypeOf drawn Is HSSFShape, parts, size * 12700)
+            Return If(TypeOf drawn Is HSSFShape, parts, size * NPOI.Util.Units.EMU_PER_POINT)
         End Function
 
         Friend Sub Place(ByVal x As Double, ByVal y As Double, ByVal w As Double, ByVal h As Double)

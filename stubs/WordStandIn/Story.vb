@@ -253,7 +253,7 @@ Namespace Microsoft.Office.Interop.Word
                             Dim picture = If(id = "", Nothing, document.GetPictureDataByID(id))
                             If picture IsNot Nothing Then
                                 page.AppendFormat("<img src=""data:image/{0};base64,{1}"" width=""{2}"" height=""{3}"">", picture.SuggestFileExtension(),
-                                                  Convert.ToBase64String(picture.Data), extent.cx \ 9525, extent.cy \ 9525)
+                                                  Convert.ToBase64String(picture.Data), extent.cx \ NPOI.Util.Units.EMU_PER_PIXEL, extent.cy \ NPOI.Util.Units.EMU_PER_PIXEL)
                             End If
                         Next
                         Dim text = Net.WebUtility.HtmlEncode(run.Text).Replace(vbLf, "<br>")
