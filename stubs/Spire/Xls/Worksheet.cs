@@ -107,7 +107,7 @@ namespace Spire.Xls
 			{
 				int count = 0;
 				foreach (IRow row in Sheet)
-					count = Math.Max(count, (int)row.LastCellNum);
+					count = Math.Max(count, row.LastCellNum);
 				return new RangeList(count, i => this[1, i + 1]);
 			}
 		}
