@@ -361,7 +361,7 @@ public abstract class DWXSimulation
     }
 
     /// <summary>Runs the change f on the handle's machine; 0 for an unknown handle or when f refuses.</summary>
-    static Byte Queue(UInt32 c, Func<Machine, bool> f)
+    static Byte Apply(UInt32 c, Func<Machine, bool> f)
     {
         lock (Gate)
         {
@@ -381,13 +381,13 @@ public abstract class DWXSimulation
     public static Byte GetCurrentJobIndex(out Int32 index, UInt32 c) { index = Sum(c, j => 1) > 0 ? 0 : -1; return Ok(c); }
     public static Byte GetJobElapsedTime(out UInt32 sec, UInt32 c) { lock (Gate) { Machine m = Find(c); sec = m == null ? 0 : (UInt32)m.Elapsed; return Flag(m != null); } }
 
-    public static Byte CancelJob(UInt32 c) => Queue(c, m => { m.Jobs.Clear(); m.Paused = m.Finished = false; return true; });
-    public static Byte PauseJob(UInt32 c) => Queue(c, m => { m.Paused = m.Jobs.Count > 0; return m.Paused; });
-    public static Byte ResumeJob(UInt32 c) => Queue(c, m => { bool paused = m.Paused; m.Paused = false; return paused; });
+    public static Byte CancelJob(UInt32 c) => Apply(c, m => { m.Jobs.Clear(); m.Paused = m.Finished = false; return true; });
+    public static Byte PauseJob(UInt32 c) => Apply(c, m => { m.Paused = m.Jobs.Count > 0; return m.Paused; });
+    public static Byte ResumeJob(UInt32 c) => Apply(c, m => { bool paused = m.Paused; m.Paused = false; return paused; });
 
     public static Byte DeleteProcessingJob(UInt32 i, UInt32 c)
     {
-        return Queue(c, m => { if (i >= m.Jobs.Count) return false; m.Jobs.RemoveAt((int)i); return true; });
+        return Apply(c, m => { if (i >= m.Jobs.Count) return false; m.Jobs.RemoveAt((int)i); return true; });
     }
 
     // ---- Tools ----
@@ -468,7 +468,7 @@ public abstract class DWXSimulation
 
     /// <summary>Seconds the spindle has milled since the last clear.</summary>
     public static Byte GetSpindleUnitWorkTime(out UInt32 sec, UInt32 c) { lock (Gate) { Machine m = Find(c); sec = m == null ? 0 : (UInt32)m.SpindleSeconds; return Flag(m != null); } }
-    public static Byte ClearSpindleUnitWorkTime(UInt32 c) => Queue(c, m => { m.SpindleSeconds = 0; return true; });
+    public static Byte ClearSpindleUnitWorkTime(UInt32 c) => Apply(c, m => { m.SpindleSeconds = 0; return true; });
 
     // ---- Maintenance sequences ----
 
