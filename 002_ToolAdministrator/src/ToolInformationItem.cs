@@ -27,13 +27,13 @@ namespace ToolAdministrator
             // overwrite what was carried.
             set 
             {
-                int seconds = (int)value;
+                int seconds = value;
 
-                m_iHours += (int)(seconds / 3600);
+                m_iHours += seconds / 3600;
 
                 seconds = seconds % 3600;
 
-                m_iMinutes += (int)(seconds / 60);
+                m_iMinutes += seconds / 60;
 
                 seconds = seconds % 60;
 
@@ -47,9 +47,9 @@ namespace ToolAdministrator
             // Carries into hours, but the old minutes are replaced rather than added to.
             set
             {
-                int minutes = (int)value;
+                int minutes = value;
 
-                m_iHours += (int)(minutes / 60);
+                m_iHours += minutes / 60;
 
                 minutes = minutes % 60;
 
@@ -60,7 +60,7 @@ namespace ToolAdministrator
         public int Hours
         {
             get { return m_iHours; }
-            set { m_iHours = (int)value; }
+            set { m_iHours = value; }
         }
 
         public int TotalSeconds
@@ -95,15 +95,15 @@ namespace ToolAdministrator
         /// </summary>
         public ToolLife(int Seconds)
         {
-            int sec = (int)Seconds;
+            int sec = Seconds;
 
             //Hours
-            m_iHours = (int)(sec / 3600);
+            m_iHours = sec / 3600;
 
             sec = sec % 3600;
 
             //Minutes
-            m_iMinutes = (int)(sec / 60);
+            m_iMinutes = sec / 60;
 
             sec = sec % 60;
 
@@ -116,15 +116,15 @@ namespace ToolAdministrator
         /// </summary>
         public ToolLife(int Seconds, int Minutes)
         {
-            int sec = (int)(Minutes * 60 + Seconds);
+            int sec = Minutes * 60 + Seconds;
 
             //Hours
-            m_iHours = (int)(sec / 3600);
+            m_iHours = sec / 3600;
 
             sec = sec % 3600;
 
             //Minutes
-            m_iMinutes = (int)(sec / 60);
+            m_iMinutes = sec / 60;
 
             sec = sec % 60;
 
@@ -134,15 +134,15 @@ namespace ToolAdministrator
 
         public ToolLife(int Seconds, int Minutes, int Hours)
         {
-            int sec = (int)(Hours * 3600 + Minutes * 60 + Seconds);
+            int sec = Hours * 3600 + Minutes * 60 + Seconds;
 
             //Hours
-            m_iHours = (int)(sec / 3600);
+            m_iHours = sec / 3600;
 
             sec = sec % 3600;
 
             //Minutes
-            m_iMinutes = (int)(sec / 60);
+            m_iMinutes = sec / 60;
 
             sec = sec % 60;
 
@@ -473,12 +473,12 @@ namespace ToolAdministrator
                 return false;
             }
 
-            return base.Equals(obj) && (this == p && this.Position == (int)p.Position);
+            return base.Equals(obj) && (this == p && this.Position == p.Position);
         }
 
         public bool Equals(ToolInformationItem p)
         {
-            return base.Equals((object)p) && (this == p && this.Position == (int)p.Position);
+            return base.Equals((object)p) && (this == p && this.Position == p.Position);
         }
 
         /// <summary>

@@ -163,7 +163,7 @@ namespace ToolAdministrator
             //search the tool at this position
             for (int index = 0; index < _toolInformations.Count; index++)
             {
-                if ((int)_toolInformations[index].Position == inPosition)
+                if (_toolInformations[index].Position == inPosition)
                 {
                     returnedIndex = index;
                     break;
