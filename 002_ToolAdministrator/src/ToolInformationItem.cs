@@ -166,7 +166,7 @@ namespace ToolAdministrator
 
         public bool Equals(ToolLife p)
         {
-            return base.Equals((object)p);
+            return base.Equals(p);
         }
 
         /// <summary>
@@ -478,7 +478,7 @@ namespace ToolAdministrator
 
         public bool Equals(ToolInformationItem p)
         {
-            return base.Equals((object)p) && (this == p && this.Position == p.Position);
+            return base.Equals(p) && (this == p && this.Position == p.Position);
         }
 
         /// <summary>
