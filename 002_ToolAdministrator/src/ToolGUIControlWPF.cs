@@ -131,7 +131,7 @@ namespace ToolAdministrator
 
 			private IEnumerator getEnumerator()
 			{
-				return (IEnumerator)this;
+				return this;
 			}
 
 			public bool MoveNext()

@@ -559,7 +559,7 @@ namespace ToolAdministrator
 
             private IEnumerator getEnumerator()
             {
-                return (IEnumerator)this;
+                return this;
             }
 
             public Boolean MoveNext()
