@@ -65,7 +65,7 @@ namespace ToolAdministrator
             // The separator and the item are appended once per handle. A recreated handle gets a
             // fresh system menu, so the item is added again.
             AppendMenu(hMenu, MF_SEPARATOR, 0, string.Empty);
-            AppendMenu(hMenu, (int)MF_STRING, SYSMENU_ADVANCEDMODE_ID,
+            AppendMenu(hMenu, MF_STRING, SYSMENU_ADVANCEDMODE_ID,
                        StringTables.MainDialog_EnableAdvancedMode
                       );
         }
@@ -1660,7 +1660,7 @@ namespace ToolAdministrator
             try
             {
                 DialogProgressBar.Show();
-                DialogProgressBar.SetProgressBarRange((int)UtilityFunctions.m_machineController.getGenericEnum(machineController.machineGenericEnum.TOOL_STOCK_SIZE));
+                DialogProgressBar.SetProgressBarRange(UtilityFunctions.m_machineController.getGenericEnum(machineController.machineGenericEnum.TOOL_STOCK_SIZE));
                 DialogProgressBar.SetProgressBarValue(0);
 
                 if (UtilityFunctions.m_machineController.GetSimpleStatus() == UtilityFunctions.m_machineController.getSimpleStatusEnum(machineController.machineSimpleStatusEnum.SIMPLESTATUS_OFFLINE))
