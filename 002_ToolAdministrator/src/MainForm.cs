@@ -3017,7 +3017,7 @@ namespace ToolAdministrator
             // palette changes.
             for (int index = 0; index < UtilityFunctions.m_DataManager.m_ConfigurationItems.ColorList.Count(); index++)
             {
-                auxColorlist.Add((Color)UtilityFunctions.m_DataManager.m_ConfigurationItems.ColorList[index]);
+                auxColorlist.Add(UtilityFunctions.m_DataManager.m_ConfigurationItems.ColorList[index]);
             }
 
 

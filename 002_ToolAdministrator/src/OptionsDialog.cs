@@ -137,7 +137,7 @@ namespace ToolAdministrator
             // entries.
             for (int i = 0; i < stringList.Count; ++i)
             {
-                m_colorButtonList[i].BackColor = (System.Drawing.Color)m_optionsData.m_ConfigurationItems.ColorList[i];
+                m_colorButtonList[i].BackColor = m_optionsData.m_ConfigurationItems.ColorList[i];
             }
 
             if (m_optionsData.m_ConfigurationItems.lockSlot == true)
@@ -198,7 +198,7 @@ namespace ToolAdministrator
             // so declining leaves the shared data untouched.
             for (int i = 0; i < m_colorButtonList.Count; ++i)
             {
-                m_optionsData.m_ConfigurationItems.ColorList[i] = (ColorEx)m_colorButtonList[i].BackColor;
+                m_optionsData.m_ConfigurationItems.ColorList[i] = m_colorButtonList[i].BackColor;
             }
 
             // Each pair is built from two radio buttons in one panel, so the YES button's state

@@ -258,7 +258,7 @@ namespace ToolAdministrator
         {
             for (int i = 0; i < 15; i++)
             {
-                colorList.Add((System.Drawing.Color)m_DataManager.m_ConfigurationItems.ColorList[i]);
+                colorList.Add(m_DataManager.m_ConfigurationItems.ColorList[i]);
             }
         }
 
@@ -1115,7 +1115,7 @@ namespace ToolAdministrator
                 m_DataManager.m_ConfigurationItems.ColorList = new ColorEx[15];
                 for(int i = 0; i < 15; i++)
                 {
-                    m_DataManager.m_ConfigurationItems.ColorList[i] = (ColorEx)m_DefaultColorList[i];
+                    m_DataManager.m_ConfigurationItems.ColorList[i] = m_DefaultColorList[i];
                 }
 
                 m_DataManager.m_ConfigurationItems.lockSlot = false;

@@ -157,7 +157,7 @@ namespace ToolAdministrator
                 // With no colours saved, the default colour list is used.
                 m_ConfigurationItems.ColorList = new ColorEx[UtilityFunctions.m_DefaultColorList.Count];
                 for (int i = 0; i < UtilityFunctions.m_DefaultColorList.Count; i++)
-                    m_ConfigurationItems.ColorList[i] = (ColorEx)UtilityFunctions.m_DefaultColorList[i];
+                    m_ConfigurationItems.ColorList[i] = UtilityFunctions.m_DefaultColorList[i];
             }
             else
             {
