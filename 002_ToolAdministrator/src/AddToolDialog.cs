@@ -178,7 +178,7 @@ namespace ToolAdministrator
                 // item with that ID is the one added.
                 for (int i = 0; i < _ToolList.Count; i++)
                 {
-                    if (id == Convert.ToInt64(_ToolList.At(i).ID))
+                    if (id == _ToolList.At(i).ID)
                     {
                         // The item is recorded in the added list before the grid changes, so it
                         // stays recorded even if the grid update below throws.

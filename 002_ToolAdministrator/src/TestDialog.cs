@@ -2217,7 +2217,7 @@ namespace ToolAdministrator
                 System.Windows.Forms.MessageBox.Show("Error");
             }
             // On failure the checkbox is still set, from the default false.
-            Disk_StockerEnabled_checkBox.Checked = Convert.ToBoolean(enable);
+            Disk_StockerEnabled_checkBox.Checked = enable;
         }
         
         private void SetStockerEnabled_button_Click(object sender, EventArgs e)

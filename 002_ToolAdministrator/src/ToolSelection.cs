@@ -224,7 +224,7 @@ namespace ToolAdministrator
                         Int64 toolId = Convert.ToInt64(ToolSelector_GridView.Rows[i].Cells[ToolSelection_toolIdentifier.Index].Value);
                         for(int j=0; j < m_ToolList.Count; j++)
                         {
-                            if(toolId == Convert.ToInt64(m_ToolList.At(j).ID))
+                            if(toolId == m_ToolList.At(j).ID)
                             {
                                 m_SelectedToolList.Add(m_ToolList.At(j), false);
                                 break;
