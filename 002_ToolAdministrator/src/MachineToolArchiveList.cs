@@ -35,8 +35,7 @@ namespace ToolAdministrator
             // When the argument is not a MachineToolArchiveItem the cast yields null, and that
             // null is still added to the list, so Count grows and later lookups by machine name
             // will meet a null entry.
-            var toolInfoItem = archiveObject as MachineToolArchiveItem;
-            m_machineToolArchive.Add(toolInfoItem);
+            m_machineToolArchive.Add(archiveObject as MachineToolArchiveItem);
         }
         /// <summary>
         /// Add a machine archive Item to the list

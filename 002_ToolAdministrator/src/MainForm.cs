@@ -1178,8 +1178,7 @@ namespace ToolAdministrator
         {
             for (int i = 0; i < InRow.Cells.Count; i++)
             {
-                Color color = InRow.Cells[toolType_column.Index].Style.BackColor;
-                outRow.Cells[toolType_column.Index].Style.BackColor = color;
+                outRow.Cells[toolType_column.Index].Style.BackColor = InRow.Cells[toolType_column.Index].Style.BackColor;
                 for (int _all = 0; _all < toolTable.ColumnCount; _all++)
                 {
                     if (InRow.Cells[_all].Value != null)

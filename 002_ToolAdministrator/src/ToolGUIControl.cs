@@ -267,12 +267,10 @@ namespace ToolAdministrator
 
             foreach (ToolInformationItem t in m_toolList)
             {
-                string aux = string.Format(
+                ToolTipString += string.Format(
                     "{0} - {1}\n",
                     t.Name,
                     UtilityFunctions.GetMaterialsInitialsFromAlias(t.Material));
-
-                ToolTipString += aux;
             }
             m_ToolTipString = ToolTipString;
         }

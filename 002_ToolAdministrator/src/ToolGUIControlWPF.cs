@@ -307,13 +307,11 @@ namespace ToolAdministrator
               {
                   // Rebuilt from the button's brush, so this returns whatever colour was applied
                   // last, including grey from IsEnabled.
-                  Color c = System.Drawing.Color.FromArgb(
+                  return System.Drawing.Color.FromArgb(
 	                  m_RoundButtonWPF.BackgroundBrush.Color.A,
 	                  m_RoundButtonWPF.BackgroundBrush.Color.R,
 	                  m_RoundButtonWPF.BackgroundBrush.Color.G,
 	                  m_RoundButtonWPF.BackgroundBrush.Color.B);
-
-                  return c;
               }
               set
               {
@@ -444,12 +442,10 @@ namespace ToolAdministrator
 
                   foreach (ToolInformationItem t in m_toolList)
                   {
-                      string aux = string.Format(
+                      ToolTipString += string.Format(
                           "{0} - {1}\n",
                           t.Name,
                           UtilityFunctions.GetMaterialsInitialsFromAlias(t.Material));
-
-                      ToolTipString += aux;
                   }
                   m_RoundButtonWPF.ToolTipContent = ToolTipString;
               }

@@ -387,9 +387,7 @@ namespace ToolAdministrator
             string sRandVal = new Random().Next(999999).ToString("D6");
 
             //date Year, Month, Day, Second, Minute, Hour
-            DateTime now;
-            now = DateTime.Now;
-            string sDate = now.ToString("yyMMddssmmH");
+            string sDate = DateTime.Now.ToString("yyMMddssmmH");
 
             return Convert.ToInt64(String.Format("{0}{1}", sDate, sRandVal));
         }

@@ -141,12 +141,10 @@ namespace ToolAdministrator
         {
             TimeSpan t = TimeSpan.FromSeconds(seconds);
 
-            string time = string.Format("{0:D2}h:{1:D2}m:{2:D2}s",
+            return string.Format("{0:D2}h:{1:D2}m:{2:D2}s",
              t.Hours,
              t.Minutes,
              t.Seconds);
-
-            return time;
         }
 
         /// <summary>
@@ -1222,16 +1220,14 @@ namespace ToolAdministrator
                         // the dot are kept, giving 123. Lines whose ID still fails are skipped.
                         if (!long.TryParse(strLine.Substring(0, separatorPosition), out idRead))
                         {
-                            int idIndex = -1;
                             int updateIndex = strLine.Substring(0, separatorPosition).IndexOf(".");
-                            idIndex = updateIndex;
                             if(updateIndex  == -1)
                             {
                                 continue;
                             }
                             else
                             {
-                                if(!long.TryParse(strLine.Substring(0, idIndex), out idRead))
+                                if(!long.TryParse(strLine.Substring(0, updateIndex), out idRead))
                                 {continue;}
                                 else
                                 {
@@ -1393,8 +1389,7 @@ namespace ToolAdministrator
                     // so "123.4" stays "123.4" in the file.
                     if (strLine.Contains('.'))
                     {
-                        int updateIndex = strLine.IndexOf(".");
-                        pointIndex = updateIndex;
+                        pointIndex = strLine.IndexOf(".");
                         strLine = strLine.Substring(0, pointIndex);
                         isVersion3 = true;
                     }
