@@ -354,7 +354,7 @@ namespace ToolAdministrator
                 // Table and archive are both sorted by position, so row i and archive entry i
                 // describe the same tool. Most handlers index both with the same number.
                 toolTable.Sort(toolPosition_column, System.ComponentModel.ListSortDirection.Ascending);
-                m_toolArchive.Sort(1, true);
+                m_toolArchive.Sort((int)ToolInformationList.SortEnum.SORT_BY_POSITION, true);
                 foreach (DataGridViewRow row in toolTable.Rows)
                 {
                     row.Selected = false;
@@ -442,7 +442,7 @@ namespace ToolAdministrator
 
                 // Sorted again because the cleaning row and the merged twins were appended at the
                 // end.
-                m_toolArchive.Sort(1, true);
+                m_toolArchive.Sort((int)ToolInformationList.SortEnum.SORT_BY_POSITION, true);
 
                 UpdateMachine_Button.Enabled = true;
                 this.Visible = true;
@@ -1031,7 +1031,7 @@ namespace ToolAdministrator
                 ClearUI();
                 setGui();
 
-                m_toolArchive.Sort(1, true);
+                m_toolArchive.Sort((int)ToolInformationList.SortEnum.SORT_BY_POSITION, true);
 
                 SetWorkLabelColor();
 
@@ -2222,7 +2222,7 @@ namespace ToolAdministrator
         }
         private void SetColorTable()
         {
-            m_toolArchive.Sort(1, true);
+            m_toolArchive.Sort((int)ToolInformationList.SortEnum.SORT_BY_POSITION, true);
             UtilityFunctions.AddColorToList(ref colorList);
             List<Color> colorList_Copy = new List<Color>(colorList);
 
@@ -2605,7 +2605,7 @@ namespace ToolAdministrator
                     m_bNeedToSave = true;
                     UpdateMachine_Button.Enabled = true;
                     toolTable.Sort(toolPosition_column, System.ComponentModel.ListSortDirection.Ascending);
-                    m_toolArchive.Sort(1, true);
+                    m_toolArchive.Sort((int)ToolInformationList.SortEnum.SORT_BY_POSITION, true);
                     setGui();
                     RefreshGUI();
                 }
