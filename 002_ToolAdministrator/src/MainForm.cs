@@ -1989,21 +1989,21 @@ namespace ToolAdministrator
             roundButton_position15.ID = 15;
             roundButton_position15.Click += new System.Windows.RoutedEventHandler(_roundButtonElement_MouseClick);
             this.wpf_ElementHost_15.Child = roundButton_position15;
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_1, roundButton_position1, true, false, 0, Color.White, 1, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_2, roundButton_position2, true, false, 0, Color.White, 2, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_3, roundButton_position3, true, false, 0, Color.White, 3, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_4, roundButton_position4, true, false, 0, Color.White, 4, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_5, roundButton_position5, true, false, 0, Color.White, 5, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_6, roundButton_position6, true, false, 0, Color.White, 6, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_7, roundButton_position7, true, false, 0, Color.White, 7, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_8, roundButton_position8, true, false, 0, Color.White, 8, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_9, roundButton_position9, true, false, 0, Color.White, 9, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_10, roundButton_position10, true, false, 0, Color.White, 10, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_11, roundButton_position11, true, false, 0, Color.White, 11, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_12, roundButton_position12, true, false, 0, Color.White, 12, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_13, roundButton_position13, true, false, 0, Color.White, 13, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_14, roundButton_position14, true, false, 0, Color.White, 14, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_15, roundButton_position15, true, false, 0, Color.White, 15, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_1, roundButton_position1, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 1, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_2, roundButton_position2, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 2, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_3, roundButton_position3, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 3, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_4, roundButton_position4, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 4, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_5, roundButton_position5, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 5, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_6, roundButton_position6, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 6, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_7, roundButton_position7, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 7, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_8, roundButton_position8, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 8, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_9, roundButton_position9, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 9, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_10, roundButton_position10, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 10, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_11, roundButton_position11, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 11, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_12, roundButton_position12, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 12, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_13, roundButton_position13, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 13, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_14, roundButton_position14, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 14, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_15, roundButton_position15, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 15, new ToolInformationList()));
         }
         /// <summary>
         /// Fills each slot's tooltip list from the tool file. A slot is locked when it lists more
@@ -2142,12 +2142,12 @@ namespace ToolAdministrator
                 {
                     if (m_toolArchive.At(row).isPrimary == true)
                     {
-                        GuiControlWPFList.At(currentIndexOnRow).State = 2;
+                        GuiControlWPFList.At(currentIndexOnRow).State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
                         toolTable[toolType_column.Index, row].Value = StringTables.ToolTable_ToolType_Primary;
                     }
                     else
                     {
-                        GuiControlWPFList.At(currentIndexOnRow).State = 3;
+                        GuiControlWPFList.At(currentIndexOnRow).State = (int)ToolGUIControlWPF.StateEnum.TWIN;
                         toolTable[toolType_column.Index, row].Value = StringTables.ToolTable_ToolType_Twin;
                     }
                 }
@@ -2319,7 +2319,7 @@ namespace ToolAdministrator
                                 ToolGUIControlWPF buttonItem = GuiControlWPFList.At(index);
                                 if (toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor != Color.White)
                                 {
-                                    buttonItem.State = 2;
+                                    buttonItem.State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
                                     buttonItem.ButtonColor = toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor;
                                 }
                                 else
@@ -2335,7 +2335,7 @@ namespace ToolAdministrator
                                         randomColor = colorList_Copy[rndindex];
                                     } while (alreadyUsed.Find(delegate (Color x) { return (x == randomColor); }) != Color.Empty);
 
-                                    buttonItem.State = 2;
+                                    buttonItem.State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
                                     buttonItem.ButtonColor = randomColor;
                                     toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor = randomColor;
 
@@ -2344,7 +2344,7 @@ namespace ToolAdministrator
                             else
                             {
                                 GuiControlWPFList.At(index).ButtonColor = Color.Gray;
-                                GuiControlWPFList.At(index).State = 2;
+                                GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
                                 toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor = Color.White;
                             }
                         }
@@ -2370,7 +2370,7 @@ namespace ToolAdministrator
                                 toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor = randomColor;
                             }
 
-                            GuiControlWPFList.At(index).State = 2;
+                            GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
 
 
                         }
@@ -2386,7 +2386,7 @@ namespace ToolAdministrator
                             if (toolTable.Rows[indexPrimary].Cells[toolType_column.Index].Style.BackColor != Color.White)
                             {
                                 GuiControlWPFList.At(index).ButtonColor = toolTable.Rows[indexPrimary].Cells[toolType_column.Index].Style.BackColor;
-                                GuiControlWPFList.At(index).State = 3;
+                                GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.TWIN;
                                 toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor = toolTable.Rows[indexPrimary].Cells[toolType_column.Index].Style.BackColor;
                             }
                             else
@@ -2401,11 +2401,11 @@ namespace ToolAdministrator
                                 } while (alreadyUsed.Find(delegate (Color x) { return (x == randomColor); }) != Color.Empty);
 
                                 GuiControlWPFList.At(index).ButtonColor = randomColor;
-                                GuiControlWPFList.At(index).State = 3;
+                                GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.TWIN;
                                 toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor = randomColor;
 
                                 guiButton_Primary.ButtonColor = randomColor;
-                                guiButton_Primary.State = 2;
+                                guiButton_Primary.State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
                                 toolTable.Rows[indexPrimary].Cells[toolType_column.Index].Style.BackColor = randomColor;
                             }
                             alreadySetButtonColor.Add(indexPrimary);
@@ -2422,12 +2422,12 @@ namespace ToolAdministrator
                     {
                         GuiControlWPFList.At(index).ButtonColor = Color.Gray;
                     }
-                    GuiControlWPFList.At(index).State = 1;
+                    GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.IN_USE;
                 }
                 else
                 {
                     GuiControlWPFList.At(index).ButtonColor = Color.White;
-                    GuiControlWPFList.At(index).State = 0;
+                    GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.AVAILABLE;
                 }
             }
             this.Refresh();
