@@ -129,13 +129,13 @@ namespace ToolAdministrator
 
         private void SetUi()
         {
-            List<System.Drawing.Color> stringList = new List<System.Drawing.Color>();
-            UtilityFunctions.AddColorToList(ref stringList);
+            List<System.Drawing.Color> colorList = new List<System.Drawing.Color>();
+            UtilityFunctions.AddColorToList(ref colorList);
 
             // The number of colours comes from the list UtilityFunctions fills, not from the
             // button count, so that list must not hold more than the fifteen buttons or ColorList
             // entries.
-            for (int i = 0; i < stringList.Count; ++i)
+            for (int i = 0; i < colorList.Count; ++i)
             {
                 m_colorButtonList[i].BackColor = m_optionsData.m_ConfigurationItems.ColorList[i];
             }
