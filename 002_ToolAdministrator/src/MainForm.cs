@@ -2106,21 +2106,21 @@ namespace ToolAdministrator
                 // The stored material may be a full name or initials. It is first tried as
                 // initials; if that yields Unknown, it is tried as a name. Only a recognised value
                 // reaches the combobox, and everything else shows as Unknown.
-                string materialInitials = UtilityFunctions.GetMaterialAliasNameFromInitials(m_toolArchive.At(row).Material);
-                if ((string.Compare(materialInitials, StringTables.MaterialName_Unknown) == 0))
+                string materialName = UtilityFunctions.GetMaterialAliasNameFromInitials(m_toolArchive.At(row).Material);
+                if ((string.Compare(materialName, StringTables.MaterialName_Unknown) == 0))
                 {
-                    materialInitials = UtilityFunctions.GetMaterialsInitialsFromAlias(m_toolArchive.At(row).Material);
-                    if ((string.Compare(materialInitials, UtilityFunctions.aliasFunction.Unknown) != 0))
+                    materialName = UtilityFunctions.GetMaterialsInitialsFromAlias(m_toolArchive.At(row).Material);
+                    if ((string.Compare(materialName, UtilityFunctions.aliasFunction.Unknown) != 0))
                     {
-                        materialInitials = m_toolArchive.At(row).Material;
+                        materialName = m_toolArchive.At(row).Material;
                     }
                 }
 
 
                 toolTable[toolPosition_column.Index, row].Value = m_toolArchive.At(row).Position;
                 toolTable[toolMaterial_column.Index, row].Value =
-                        (UtilityFunctions.isValidMaterial(materialInitials))
-                        ? UtilityFunctions.getRightStringFromMaterialForCombobox(materialInitials)
+                        (UtilityFunctions.isValidMaterial(materialName))
+                        ? UtilityFunctions.getRightStringFromMaterialForCombobox(materialName)
                         : UtilityFunctions.aliasFunction.Unknown;
 
                 toolTable[toolName_column.Index, row].Value = m_toolArchive.At(row).Name;
