@@ -2647,25 +2647,25 @@ namespace ToolAdministrator
             if (SlotSelection_dialog.ShowDialog() == DialogResult.OK)
             {
                 int newPosition = SlotSelection_dialog.Slot;
-                ToolInformationItem fromWorkTime = new ToolInformationItem();
-                fromWorkTime = GetToolInfoFromTableRow(toolTable.Rows[toolTable.SelectedCells[0].RowIndex]);
-                fromWorkTime.WorkTime = m_toolArchive.At(toolTable.SelectedCells[0].RowIndex).WorkTime;
+                ToolInformationItem duplicatedTool = new ToolInformationItem();
+                duplicatedTool = GetToolInfoFromTableRow(toolTable.Rows[toolTable.SelectedCells[0].RowIndex]);
+                duplicatedTool.WorkTime = m_toolArchive.At(toolTable.SelectedCells[0].RowIndex).WorkTime;
 
                 // The copy joins the source's group when the group has fewer than three tools. The
                 // new tool is a twin with zero work time and the source's diameter.
-                if (m_toolArchive.GetNumberOfTwinToolByGivenTool(fromWorkTime) < 3)
+                if (m_toolArchive.GetNumberOfTwinToolByGivenTool(duplicatedTool) < 3)
                 {
-                    fromWorkTime.New = true;
-                    fromWorkTime.Position = newPosition;
-                    fromWorkTime.WorkTime = new ToolLife();
-                    fromWorkTime.Diameter = m_toolArchive.At(toolTable.SelectedCells[0].RowIndex).Diameter;
-                    fromWorkTime.isPrimary = false;
+                    duplicatedTool.New = true;
+                    duplicatedTool.Position = newPosition;
+                    duplicatedTool.WorkTime = new ToolLife();
+                    duplicatedTool.Diameter = m_toolArchive.At(toolTable.SelectedCells[0].RowIndex).Diameter;
+                    duplicatedTool.isPrimary = false;
                     int indexNewRowInTable = toolTable.Rows.Add();
-                    m_toolArchive.Add(fromWorkTime, true);
+                    m_toolArchive.Add(duplicatedTool, true);
                     // The new row is the last row, and the archive entry is appended to match it.
                     // The edit call afterwards runs the normal twin, colour and sort handling for
                     // that row.
-                    SetToolInformationInTableRow(toolTable.Rows.GetLastRow(DataGridViewElementStates.None), fromWorkTime);
+                    SetToolInformationInTableRow(toolTable.Rows.GetLastRow(DataGridViewElementStates.None), duplicatedTool);
                     RefreshGUI();
                     toolTable_CellEndEdit(sender, new DataGridViewCellEventArgs(0, indexNewRowInTable));
                     m_bNeedToSave = true;
