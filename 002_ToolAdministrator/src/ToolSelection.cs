@@ -16,14 +16,14 @@ namespace ToolAdministrator
         private ToolInformationList m_SelectedToolList = new ToolInformationList();
         /// <summary>
         /// Set just before a check is undone in code, so the resulting CellValueChanged does not
-        /// lower m_selectedItem a second time.
+        /// lower m_numOfSelectedItems a second time.
         /// </summary>
         private bool automaticallyChanged = false;
         private int m_numOfElements = 0;
         /// <summary>
         /// Running count of checked rows; the fifteen-tool limit is tested against it.
         /// </summary>
-        private int m_selectedItem = 0;
+        private int m_numOfSelectedItems = 0;
 
         string m_filename = null;
         string m_machineName;
@@ -151,7 +151,7 @@ namespace ToolAdministrator
                 {
                     // At fifteen a new check is undone at once; setting the cell raises this
                     // handler again with false, which automaticallyChanged absorbs.
-                    if (m_selectedItem == 15)
+                    if (m_numOfSelectedItems == 15)
                     {
                         if ((bool)ToolSelector_GridView[e.ColumnIndex, e.RowIndex].Value == true)
                         {
@@ -167,7 +167,7 @@ namespace ToolAdministrator
                             }
                             else
                             {
-                                --m_selectedItem;
+                                --m_numOfSelectedItems;
                             }
                         }
 
@@ -176,11 +176,11 @@ namespace ToolAdministrator
                     {
                         if ((bool)ToolSelector_GridView[e.ColumnIndex, e.RowIndex].Value == true)
                         {                            
-                            ++m_selectedItem;
+                            ++m_numOfSelectedItems;
                         }
                         else
                         {
-                            --m_selectedItem;
+                            --m_numOfSelectedItems;
                         }
                     }
                 }
@@ -264,7 +264,7 @@ namespace ToolAdministrator
                 {
                     ToolSelector_GridView.Rows[i].Cells[ToolSelection_toolCheckColumn.Index].Value = false;
                 }
-                m_selectedItem = 0;
+                m_numOfSelectedItems = 0;
             }
         }
 
