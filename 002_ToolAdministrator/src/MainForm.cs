@@ -65,7 +65,7 @@ namespace ToolAdministrator
             // The separator and the item are appended once per handle. A recreated handle gets a
             // fresh system menu, so the item is added again.
             AppendMenu(hMenu, MF_SEPARATOR, 0, string.Empty);
-            AppendMenu(hMenu, (int)MF_STRING, SYSMENU_ADVANCEDMODE_ID,
+            AppendMenu(hMenu, MF_STRING, SYSMENU_ADVANCEDMODE_ID,
                        StringTables.MainDialog_EnableAdvancedMode
                       );
         }
@@ -354,7 +354,7 @@ namespace ToolAdministrator
                 // Table and archive are both sorted by position, so row i and archive entry i
                 // describe the same tool. Most handlers index both with the same number.
                 toolTable.Sort(toolPosition_column, System.ComponentModel.ListSortDirection.Ascending);
-                m_toolArchive.Sort(1, true);
+                m_toolArchive.Sort((int)ToolInformationList.SortEnum.SORT_BY_POSITION, true);
                 foreach (DataGridViewRow row in toolTable.Rows)
                 {
                     row.Selected = false;
@@ -442,7 +442,7 @@ namespace ToolAdministrator
 
                 // Sorted again because the cleaning row and the merged twins were appended at the
                 // end.
-                m_toolArchive.Sort(1, true);
+                m_toolArchive.Sort((int)ToolInformationList.SortEnum.SORT_BY_POSITION, true);
 
                 UpdateMachine_Button.Enabled = true;
                 this.Visible = true;
@@ -1031,7 +1031,7 @@ namespace ToolAdministrator
                 ClearUI();
                 setGui();
 
-                m_toolArchive.Sort(1, true);
+                m_toolArchive.Sort((int)ToolInformationList.SortEnum.SORT_BY_POSITION, true);
 
                 SetWorkLabelColor();
 
@@ -1178,8 +1178,7 @@ namespace ToolAdministrator
         {
             for (int i = 0; i < InRow.Cells.Count; i++)
             {
-                Color color = InRow.Cells[toolType_column.Index].Style.BackColor;
-                outRow.Cells[toolType_column.Index].Style.BackColor = color;
+                outRow.Cells[toolType_column.Index].Style.BackColor = InRow.Cells[toolType_column.Index].Style.BackColor;
                 for (int _all = 0; _all < toolTable.ColumnCount; _all++)
                 {
                     if (InRow.Cells[_all].Value != null)
@@ -1660,7 +1659,7 @@ namespace ToolAdministrator
             try
             {
                 DialogProgressBar.Show();
-                DialogProgressBar.SetProgressBarRange((int)UtilityFunctions.m_machineController.getGenericEnum(machineController.machineGenericEnum.TOOL_STOCK_SIZE));
+                DialogProgressBar.SetProgressBarRange(UtilityFunctions.m_machineController.getGenericEnum(machineController.machineGenericEnum.TOOL_STOCK_SIZE));
                 DialogProgressBar.SetProgressBarValue(0);
 
                 if (UtilityFunctions.m_machineController.GetSimpleStatus() == UtilityFunctions.m_machineController.getSimpleStatusEnum(machineController.machineSimpleStatusEnum.SIMPLESTATUS_OFFLINE))
@@ -1990,21 +1989,21 @@ namespace ToolAdministrator
             roundButton_position15.ID = 15;
             roundButton_position15.Click += new System.Windows.RoutedEventHandler(_roundButtonElement_MouseClick);
             this.wpf_ElementHost_15.Child = roundButton_position15;
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_1, roundButton_position1, true, false, 0, Color.White, 1, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_2, roundButton_position2, true, false, 0, Color.White, 2, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_3, roundButton_position3, true, false, 0, Color.White, 3, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_4, roundButton_position4, true, false, 0, Color.White, 4, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_5, roundButton_position5, true, false, 0, Color.White, 5, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_6, roundButton_position6, true, false, 0, Color.White, 6, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_7, roundButton_position7, true, false, 0, Color.White, 7, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_8, roundButton_position8, true, false, 0, Color.White, 8, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_9, roundButton_position9, true, false, 0, Color.White, 9, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_10, roundButton_position10, true, false, 0, Color.White, 10, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_11, roundButton_position11, true, false, 0, Color.White, 11, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_12, roundButton_position12, true, false, 0, Color.White, 12, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_13, roundButton_position13, true, false, 0, Color.White, 13, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_14, roundButton_position14, true, false, 0, Color.White, 14, new ToolInformationList()));
-            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_15, roundButton_position15, true, false, 0, Color.White, 15, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_1, roundButton_position1, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 1, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_2, roundButton_position2, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 2, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_3, roundButton_position3, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 3, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_4, roundButton_position4, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 4, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_5, roundButton_position5, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 5, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_6, roundButton_position6, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 6, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_7, roundButton_position7, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 7, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_8, roundButton_position8, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 8, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_9, roundButton_position9, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 9, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_10, roundButton_position10, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 10, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_11, roundButton_position11, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 11, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_12, roundButton_position12, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 12, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_13, roundButton_position13, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 13, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_14, roundButton_position14, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 14, new ToolInformationList()));
+            GuiControlWPFList.Add(new ToolGUIControlWPF(this.labelPosition_15, roundButton_position15, true, false, (int)ToolGUIControlWPF.StateEnum.AVAILABLE, Color.White, 15, new ToolInformationList()));
         }
         /// <summary>
         /// Fills each slot's tooltip list from the tool file. A slot is locked when it lists more
@@ -2107,21 +2106,21 @@ namespace ToolAdministrator
                 // The stored material may be a full name or initials. It is first tried as
                 // initials; if that yields Unknown, it is tried as a name. Only a recognised value
                 // reaches the combobox, and everything else shows as Unknown.
-                string materialInitials = UtilityFunctions.GetMaterialAliasNameFromInitials(m_toolArchive.At(row).Material);
-                if ((string.Compare(materialInitials, StringTables.MaterialName_Unknown) == 0))
+                string materialName = UtilityFunctions.GetMaterialAliasNameFromInitials(m_toolArchive.At(row).Material);
+                if ((string.Compare(materialName, StringTables.MaterialName_Unknown) == 0))
                 {
-                    materialInitials = UtilityFunctions.GetMaterialsInitialsFromAlias(m_toolArchive.At(row).Material);
-                    if ((string.Compare(materialInitials, UtilityFunctions.aliasFunction.Unknown) != 0))
+                    materialName = UtilityFunctions.GetMaterialsInitialsFromAlias(m_toolArchive.At(row).Material);
+                    if ((string.Compare(materialName, UtilityFunctions.aliasFunction.Unknown) != 0))
                     {
-                        materialInitials = m_toolArchive.At(row).Material;
+                        materialName = m_toolArchive.At(row).Material;
                     }
                 }
 
 
                 toolTable[toolPosition_column.Index, row].Value = m_toolArchive.At(row).Position;
                 toolTable[toolMaterial_column.Index, row].Value =
-                        (UtilityFunctions.isValidMaterial(materialInitials))
-                        ? UtilityFunctions.getRightStringFromMaterialForCombobox(materialInitials)
+                        (UtilityFunctions.isValidMaterial(materialName))
+                        ? UtilityFunctions.getRightStringFromMaterialForCombobox(materialName)
                         : UtilityFunctions.aliasFunction.Unknown;
 
                 toolTable[toolName_column.Index, row].Value = m_toolArchive.At(row).Name;
@@ -2143,12 +2142,12 @@ namespace ToolAdministrator
                 {
                     if (m_toolArchive.At(row).isPrimary == true)
                     {
-                        GuiControlWPFList.At(currentIndexOnRow).State = 2;
+                        GuiControlWPFList.At(currentIndexOnRow).State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
                         toolTable[toolType_column.Index, row].Value = StringTables.ToolTable_ToolType_Primary;
                     }
                     else
                     {
-                        GuiControlWPFList.At(currentIndexOnRow).State = 3;
+                        GuiControlWPFList.At(currentIndexOnRow).State = (int)ToolGUIControlWPF.StateEnum.TWIN;
                         toolTable[toolType_column.Index, row].Value = StringTables.ToolTable_ToolType_Twin;
                     }
                 }
@@ -2223,7 +2222,7 @@ namespace ToolAdministrator
         }
         private void SetColorTable()
         {
-            m_toolArchive.Sort(1, true);
+            m_toolArchive.Sort((int)ToolInformationList.SortEnum.SORT_BY_POSITION, true);
             UtilityFunctions.AddColorToList(ref colorList);
             List<Color> colorList_Copy = new List<Color>(colorList);
 
@@ -2320,7 +2319,7 @@ namespace ToolAdministrator
                                 ToolGUIControlWPF buttonItem = GuiControlWPFList.At(index);
                                 if (toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor != Color.White)
                                 {
-                                    buttonItem.State = 2;
+                                    buttonItem.State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
                                     buttonItem.ButtonColor = toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor;
                                 }
                                 else
@@ -2336,7 +2335,7 @@ namespace ToolAdministrator
                                         randomColor = colorList_Copy[rndindex];
                                     } while (alreadyUsed.Find(delegate (Color x) { return (x == randomColor); }) != Color.Empty);
 
-                                    buttonItem.State = 2;
+                                    buttonItem.State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
                                     buttonItem.ButtonColor = randomColor;
                                     toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor = randomColor;
 
@@ -2345,7 +2344,7 @@ namespace ToolAdministrator
                             else
                             {
                                 GuiControlWPFList.At(index).ButtonColor = Color.Gray;
-                                GuiControlWPFList.At(index).State = 2;
+                                GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
                                 toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor = Color.White;
                             }
                         }
@@ -2371,7 +2370,7 @@ namespace ToolAdministrator
                                 toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor = randomColor;
                             }
 
-                            GuiControlWPFList.At(index).State = 2;
+                            GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
 
 
                         }
@@ -2387,7 +2386,7 @@ namespace ToolAdministrator
                             if (toolTable.Rows[indexPrimary].Cells[toolType_column.Index].Style.BackColor != Color.White)
                             {
                                 GuiControlWPFList.At(index).ButtonColor = toolTable.Rows[indexPrimary].Cells[toolType_column.Index].Style.BackColor;
-                                GuiControlWPFList.At(index).State = 3;
+                                GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.TWIN;
                                 toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor = toolTable.Rows[indexPrimary].Cells[toolType_column.Index].Style.BackColor;
                             }
                             else
@@ -2402,11 +2401,11 @@ namespace ToolAdministrator
                                 } while (alreadyUsed.Find(delegate (Color x) { return (x == randomColor); }) != Color.Empty);
 
                                 GuiControlWPFList.At(index).ButtonColor = randomColor;
-                                GuiControlWPFList.At(index).State = 3;
+                                GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.TWIN;
                                 toolTable.Rows[indexRowTable].Cells[toolType_column.Index].Style.BackColor = randomColor;
 
                                 guiButton_Primary.ButtonColor = randomColor;
-                                guiButton_Primary.State = 2;
+                                guiButton_Primary.State = (int)ToolGUIControlWPF.StateEnum.PRIMARY;
                                 toolTable.Rows[indexPrimary].Cells[toolType_column.Index].Style.BackColor = randomColor;
                             }
                             alreadySetButtonColor.Add(indexPrimary);
@@ -2423,12 +2422,12 @@ namespace ToolAdministrator
                     {
                         GuiControlWPFList.At(index).ButtonColor = Color.Gray;
                     }
-                    GuiControlWPFList.At(index).State = 1;
+                    GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.IN_USE;
                 }
                 else
                 {
                     GuiControlWPFList.At(index).ButtonColor = Color.White;
-                    GuiControlWPFList.At(index).State = 0;
+                    GuiControlWPFList.At(index).State = (int)ToolGUIControlWPF.StateEnum.AVAILABLE;
                 }
             }
             this.Refresh();
@@ -2606,7 +2605,7 @@ namespace ToolAdministrator
                     m_bNeedToSave = true;
                     UpdateMachine_Button.Enabled = true;
                     toolTable.Sort(toolPosition_column, System.ComponentModel.ListSortDirection.Ascending);
-                    m_toolArchive.Sort(1, true);
+                    m_toolArchive.Sort((int)ToolInformationList.SortEnum.SORT_BY_POSITION, true);
                     setGui();
                     RefreshGUI();
                 }
@@ -2648,25 +2647,25 @@ namespace ToolAdministrator
             if (SlotSelection_dialog.ShowDialog() == DialogResult.OK)
             {
                 int newPosition = SlotSelection_dialog.Slot;
-                ToolInformationItem fromWorkTime = new ToolInformationItem();
-                fromWorkTime = GetToolInfoFromTableRow(toolTable.Rows[toolTable.SelectedCells[0].RowIndex]);
-                fromWorkTime.WorkTime = m_toolArchive.At(toolTable.SelectedCells[0].RowIndex).WorkTime;
+                ToolInformationItem duplicatedTool = new ToolInformationItem();
+                duplicatedTool = GetToolInfoFromTableRow(toolTable.Rows[toolTable.SelectedCells[0].RowIndex]);
+                duplicatedTool.WorkTime = m_toolArchive.At(toolTable.SelectedCells[0].RowIndex).WorkTime;
 
                 // The copy joins the source's group when the group has fewer than three tools. The
                 // new tool is a twin with zero work time and the source's diameter.
-                if (m_toolArchive.GetNumberOfTwinToolByGivenTool(fromWorkTime) < 3)
+                if (m_toolArchive.GetNumberOfTwinToolByGivenTool(duplicatedTool) < 3)
                 {
-                    fromWorkTime.New = true;
-                    fromWorkTime.Position = newPosition;
-                    fromWorkTime.WorkTime = new ToolLife();
-                    fromWorkTime.Diameter = m_toolArchive.At(toolTable.SelectedCells[0].RowIndex).Diameter;
-                    fromWorkTime.isPrimary = false;
+                    duplicatedTool.New = true;
+                    duplicatedTool.Position = newPosition;
+                    duplicatedTool.WorkTime = new ToolLife();
+                    duplicatedTool.Diameter = m_toolArchive.At(toolTable.SelectedCells[0].RowIndex).Diameter;
+                    duplicatedTool.isPrimary = false;
                     int indexNewRowInTable = toolTable.Rows.Add();
-                    m_toolArchive.Add(fromWorkTime, true);
+                    m_toolArchive.Add(duplicatedTool, true);
                     // The new row is the last row, and the archive entry is appended to match it.
                     // The edit call afterwards runs the normal twin, colour and sort handling for
                     // that row.
-                    SetToolInformationInTableRow(toolTable.Rows.GetLastRow(DataGridViewElementStates.None), fromWorkTime);
+                    SetToolInformationInTableRow(toolTable.Rows.GetLastRow(DataGridViewElementStates.None), duplicatedTool);
                     RefreshGUI();
                     toolTable_CellEndEdit(sender, new DataGridViewCellEventArgs(0, indexNewRowInTable));
                     m_bNeedToSave = true;
@@ -3017,7 +3016,7 @@ namespace ToolAdministrator
             // palette changes.
             for (int index = 0; index < UtilityFunctions.m_DataManager.m_ConfigurationItems.ColorList.Count(); index++)
             {
-                auxColorlist.Add((Color)UtilityFunctions.m_DataManager.m_ConfigurationItems.ColorList[index]);
+                auxColorlist.Add(UtilityFunctions.m_DataManager.m_ConfigurationItems.ColorList[index]);
             }
 
 

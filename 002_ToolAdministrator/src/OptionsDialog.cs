@@ -129,15 +129,15 @@ namespace ToolAdministrator
 
         private void SetUi()
         {
-            List<System.Drawing.Color> stringList = new List<System.Drawing.Color>();
-            UtilityFunctions.AddColorToList(ref stringList);
+            List<System.Drawing.Color> colorList = new List<System.Drawing.Color>();
+            UtilityFunctions.AddColorToList(ref colorList);
 
             // The number of colours comes from the list UtilityFunctions fills, not from the
             // button count, so that list must not hold more than the fifteen buttons or ColorList
             // entries.
-            for (int i = 0; i < stringList.Count; ++i)
+            for (int i = 0; i < colorList.Count; ++i)
             {
-                m_colorButtonList[i].BackColor = (System.Drawing.Color)m_optionsData.m_ConfigurationItems.ColorList[i];
+                m_colorButtonList[i].BackColor = m_optionsData.m_ConfigurationItems.ColorList[i];
             }
 
             if (m_optionsData.m_ConfigurationItems.lockSlot == true)
@@ -198,7 +198,7 @@ namespace ToolAdministrator
             // so declining leaves the shared data untouched.
             for (int i = 0; i < m_colorButtonList.Count; ++i)
             {
-                m_optionsData.m_ConfigurationItems.ColorList[i] = (ColorEx)m_colorButtonList[i].BackColor;
+                m_optionsData.m_ConfigurationItems.ColorList[i] = m_colorButtonList[i].BackColor;
             }
 
             // Each pair is built from two radio buttons in one panel, so the YES button's state
