@@ -53,8 +53,7 @@ err_:
             End If
             fldrs(UBound(fldrs)) = filedate
             filedate = Join(fldrs, "/")
-            ' 44 is Excel's HTML file format.
-            curWorkbook.SaveAs(filedate, CShort(44))
+            curWorkbook.SaveAs(filedate, xlHTML)
         End If
 
         If OutputReportPDF Then
