@@ -85,9 +85,9 @@ Errore:
     'Funcs below may be used NOT ONLY for OO.Report!!!
 
     Public Sub varOOReadImageInfo(ByVal sFileName As String)
-        ' Only the first 64 KB are read. The 65525 limits below keep reads up to nPos+8 inside
-        ' this buffer.
-        Dim abData(65535) As Byte
+        ' Only the first 64 KB are read. The BUFFERSIZE - 10 limits below keep reads up to
+        ' nPos+8 inside this buffer.
+        Dim abData(BUFFERSIZE) As Byte
         Dim nPos As Integer
         On Error GoTo Errore
         ' The values are reset so that a failed read or an unknown format never leaves the
@@ -168,18 +168,18 @@ Errore:
         If m_ImageType = ExcelReport.eImageType.itUNKNOWN Then
             'Test for 0xFF 0xD8 0xFF
             'Seeks the first two bytes
-            While Not ((abData(nPos) = 255) And (abData(nPos + 1) = 216) And (abData(nPos + 2) = 255) Or nPos >= 65525)
+            While Not ((abData(nPos) = 255) And (abData(nPos + 1) = 216) And (abData(nPos + 2) = 255) Or nPos >= BUFFERSIZE - 10)
                 nPos = nPos + 1
             End While
             ' This steps past FF D8 and leaves nPos on the 0xFF that starts the next marker.
             nPos = nPos + 2
-            If nPos >= 65525 Then Exit Sub
+            If nPos >= BUFFERSIZE - 10 Then Exit Sub
             Do
                 ' An 0xFF followed by another 0xFF is fill padding, not a marker, so the scan
                 ' keeps going.
                 While Not ((abData(nPos) = 255) And (Not (abData(nPos + 1) = 255)))
                     nPos = nPos + 1
-                    If nPos >= 65525 Then Exit Sub
+                    If nPos >= BUFFERSIZE - 10 Then Exit Sub
                 End While
                 nPos = nPos + 1
                 'When found, test for SOF segment
@@ -193,7 +193,7 @@ Errore:
                         ' to the marker position lands on the segment's last byte, so the next
                         ' scan starts at the following marker.
                         nPos = nPos + varOOMultV2(abData(nPos + 2), abData(nPos + 1))
-                        If nPos >= 65525 Then Exit Sub
+                        If nPos >= BUFFERSIZE - 10 Then Exit Sub
                 End Select
             Loop
 HaveTheHeader:
