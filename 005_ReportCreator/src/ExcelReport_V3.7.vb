@@ -12,10 +12,9 @@ Partial Module ExcelReport_V3
 	Public Sub varReadImageInfo(ByVal sFileName As String)
 		On Error GoTo ErrorHandler : Dim lngFileNum As Short
 		Dim x As Integer
-		Const sNGLength As Integer = 65535
 		' Holds the first 65536 bytes (0 to 65535); every format below is read from this header
 		' only.
-		Dim sNG(0 To sNGLength) As Byte
+		Dim sNG(0 To BUFFERSIZE) As Byte
 		
 		' Cleared first so that a file with no recognised header leaves 0 sizes and itUNKNOWN.
 		m_Width = 0
@@ -84,7 +83,7 @@ Partial Module ExcelReport_V3
 			
 Find_FFD8: 
 			' Stopping 10 bytes short keeps every x + n read below inside the buffer.
-			If (sNG(x) = 255 And sNG(x + 1) = 216 And sNG(x + 2) = 255) Or x >= sNGLength - 10 Then
+			If (sNG(x) = 255 And sNG(x + 1) = 216 And sNG(x + 2) = 255) Or x >= BUFFERSIZE - 10 Then
 				GoTo Found_FFD8
 			Else
 				x = x + 1
@@ -93,7 +92,7 @@ Find_FFD8:
 			
 Found_FFD8: 
 			x = x + 2
-			If x >= sNGLength - 10 Then Exit Sub
+			If x >= BUFFERSIZE - 10 Then Exit Sub
 			
 Find_FFC0: 
 			If sNG(x) = 255 And sNG(x + 1) <> 255 Then
@@ -107,11 +106,11 @@ Find_FFC0:
 						' Skips the segment by its big-endian length, which counts the two length
 						' bytes.
 						x = x + varMultV2(sNG(x + 2), sNG(x + 1))
-						If x >= sNGLength - 10 Then Exit Sub
+						If x >= BUFFERSIZE - 10 Then Exit Sub
 				End Select
 			Else
 				x = x + 1
-				If x >= sNGLength - 10 Then Exit Sub
+				If x >= BUFFERSIZE - 10 Then Exit Sub
 			End If
 			GoTo Find_FFC0
 			
