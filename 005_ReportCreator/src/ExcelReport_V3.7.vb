@@ -19,7 +19,7 @@ Partial Module ExcelReport_V3
 		' Cleared first so that a file with no recognised header leaves 0 sizes and itUNKNOWN.
 		m_Width = 0
 		m_Height = 0
-		m_Depth = CByte(0)
+		m_Depth = 0
 		m_ImageType = ExcelReport.eImageType.itUNKNOWN
 		
 		lngFileNum = FreeFile
