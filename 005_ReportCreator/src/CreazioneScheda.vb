@@ -317,14 +317,12 @@ Err_Message:
             If index > 0 Then
                 nuovoPath = Microsoft.VisualBasic.Left(OLDriga, index - 1)
                 ' Configurazione del driver della stampante PDF creator e del path nel quale depositare il file pdf
-                ' (&H80000001 = HKEY_CURRENT_USER)
-                rvalue = SUB1.RegOpenKeyEx(&H80000001, DIRECTORY_REG_KEY_PDFCREATOR, 0, -1, hKeyPDF)
+                rvalue = SUB1.RegOpenKeyEx(HKEY_CURRENT_USER, DIRECTORY_REG_KEY_PDFCREATOR, 0, -1, hKeyPDF)
 
                 ' Values are written only when the key opens. The folder is stored without a
                 ' trailing backslash.
-                If rvalue = 0 And hKeyPDF <> 0 Then
-                    ' 1 = REG_SZ
-                    rvalue = SUB1.RegSetValueEx(hKeyPDF, DIRECTORY_VALUE_NAME_PDFCREATOR, 0, 1, nuovoPath, Len(nuovoPath))
+                If rvalue = ERROR_SUCCESS And hKeyPDF <> 0 Then
+                    rvalue = SUB1.RegSetValueEx(hKeyPDF, DIRECTORY_VALUE_NAME_PDFCREATOR, 0, REG_SZ, nuovoPath, Len(nuovoPath))
 
                     ' -- Solo il secondo lavoro ristabilisce il parametro di lancio di PDFCreator
                     ' Serve per passare informazioni all'utente il prmo lavoro e' per personalizzare nome e path, invece il
@@ -336,7 +334,7 @@ Err_Message:
                     Else
                         PrintPdfYES = "0" ' off
                     End If
-                    rvalue = SUB1.RegSetValueEx(hKeyPDF, AUTO_START_PROGRAM_PDFCREATOR, 0, 1, PrintPdfYES, Len(PrintPdfYES))
+                    rvalue = SUB1.RegSetValueEx(hKeyPDF, AUTO_START_PROGRAM_PDFCREATOR, 0, REG_SZ, PrintPdfYES, Len(PrintPdfYES))
                     ' Chiude la chiave
                     rvalue = SUB1.RegCloseKey(hKeyPDF)
                 End If
