@@ -22,7 +22,7 @@ Module OOWriterReport_V1
         ' replaced.
         On Error GoTo err_label
 
-        Dim j As Short, ImportoCambioTonn As Short, flagAlNonVuoto As Object, TmpBitmapPos As Short
+        Dim j As Short, flagAlNonVuoto As Object, TmpBitmapPos As Short
         Dim MaxValor As Double, MaxPosiz As Short, SumDrawPage As Object
 
         TmpBitmapPos = 0
@@ -42,8 +42,7 @@ Module OOWriterReport_V1
             Next j
         End If
         If MaxPosiz >= 0 Then
-            ImportoCambioTonn = TmpBitmapPos
-            ReplaceShape(CurrentDocument, ImportoCambioTonn, False, NameFile)
+            ReplaceShape(CurrentDocument, TmpBitmapPos, False, NameFile)
         End If
         Exit Sub
 err_label:
