@@ -106,7 +106,6 @@ Partial Module ExcelOOReport_V3
         Dim sRowForeach As String
         Dim sSubNodeColumnCanc As String
         Dim cm As Short
-        Dim ReplaceCharOld As String
 
         objDocController = curWorkbook.getCurrentController()
         objDocFrame = objDocController.getFrame()
@@ -319,10 +318,9 @@ Partial Module ExcelOOReport_V3
             If Not OOreportcursubpageaddpage Then
 
                 'Aggiungo le colonne nel tagfull
-                ReplaceCharOld = rowname
 
                 'check add column
-                Select Case ReplaceCharOld
+                Select Case rowname
 
                     Case "@319@" '$319$ Costi standard o manuali modo bill of materials
                         controllotipo = False
