@@ -220,7 +220,7 @@ Partial Module ExcelOOReport_V3
         ExcelReport.globalBitmapName = readedLine
 
 
-        'PASSO 1: Prendo le colonne
+        'Prendo le colonne
         alltagFull = ""
         OOreportcurrentSub = 0
 

@@ -25,7 +25,6 @@ err_:
         Call WriteErrorLog(Err.Number, Err.Description, Erl(), "reportExcelDeleteCommands")
     End Sub
 
-    'Rep 007 v.2.8.2 timbratura: spostata questa porzione in una routine separata
     Public Sub reportExcelSave(ByRef curWorkbook As Object, ByVal NomeDellaScheda As String, _
                                ByVal NomeDellaPrimaScheda As String, _
                                ByVal currentfilenumber As Short)
@@ -40,8 +39,6 @@ err_:
             curWorkbook.SaveAs(NomeDellaScheda)
         End If
 
-        'rep005: aggiunge routine di gestione trasformazione in html
-        'v.2.5.3
         If OutputReportHTML Then
             filedate = Replace(NomeDellaPrimaScheda, "\", "/")
             fldrs = Split(filedate, "/")
@@ -107,7 +104,7 @@ err_:
         vLen = vLen + maxrow
         If vLen > nfreerows Then reportExcelNeedNewFile = True
 
-        'rep003: aggiunta la possibilità di aprire un nuovo foglio se cambia l'oggetto di riferimento rispetto all'iterazione precedente
+        'aggiunta la possibilità di aprire un nuovo foglio se cambia l'oggetto di riferimento rispetto all'iterazione precedente
         If blnXLSNewPageAfterSubTemplate Then
             If Trim(arobj(nobj)) <> Trim(strprevobjtype) Then reportExcelNeedNewFile = True
         End If
