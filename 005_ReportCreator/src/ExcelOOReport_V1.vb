@@ -937,35 +937,35 @@ mem_err:
     Public Function OOCalc_CaricaFileEdAggiorna_V1(ByRef MasterObjServiceManager As Object, ByRef desktop As Object, ByRef oframe As Object, ByRef owindow As Object, ByRef curWorkbook As Object, ByVal IndiceDelFileDaCaricare As Short, ByVal NomeDelPrototipo As String, ByVal NomeDellaPrimaScheda As String, ByVal converHTML As Boolean)
 
         Dim ControlString As String = ""
-        Dim LogFileName As String
-        Dim LeftParentTextLenIndex As Short
-        Dim PoundPosInRightParentText As Short
-        Dim PreviousPoundPos As Short
-        Dim ControlxArray() As String
-        Dim MacroData() As String
-        Dim LeftParentText As String
+        Dim NomeDellaPrimaScheda_Temp As String
+        Dim IndiceDelSuffisso As Short
+        Dim ValoreDelSuffisso As Short
+        Dim ValoreDelSuffissoPrecedente As Short
+        Dim CampiDelRecord() As String
+        Dim ValoriCampiDeltaLoop() As String
+        Dim PrefissoDelSuffisso As String
         Dim TextToFind() As String
         Dim TextToReplacement() As String
 
         Dim TextToReplaceFoundAndReplaced() As String
-        Dim BlankString As String
+        Dim Prefisso As String
         Dim BitmapName As String
 
-        Dim NameToCheck, maxcounter As Int16
+        Dim NameToCheck, CounterSchedaInCorso As Int16
 
         Dim TextToFind_Counter As Short
         Dim TextToFind_RealCounter As Short
         Dim NameActual_Counter As Short
         Dim NameDest_Counter As Short
-        Dim anCSV As Short
-        Dim JumpIndex As Short
-        Dim MyBlankString As Short
+        Dim TotaleLoopUtilizzabili As Short
+        Dim Offsets As Short
+        Dim IndiceReplace As Short
 
         Dim leftParentTextLenIndexString As String
 
-        Dim Replacement_successful As Boolean
+        Dim TestAttributi As Boolean
 
-        Dim tempRichext As String
+        Dim SuffissoCercato As String
         Dim NextPageText As String
         Dim ExitBecauseNoMoreText As Boolean
         Dim TextReplaced As Boolean
@@ -993,12 +993,12 @@ mem_err:
         Dim riga1124Value As Integer
         Dim TextColor As Integer
 
-        ControlxArray = New String(1000) {}
-        MacroData = New String(1000) {}
+        CampiDelRecord = New String(1000) {}
+        ValoriCampiDeltaLoop = New String(1000) {}
         TextToReplaceFoundAndReplaced = New String(1000) {}
         TextToFind = New String(1000) {}
         TextToReplacement = New String(1000) {}
-        Dim StarDictLoadParams_NP(0) As Object
+        Dim loadArgs(0) As Object
 
         On Error GoTo mem_err
         ' This sets the module-level objDocController and dispatcher used by the replace, picture
@@ -1007,15 +1007,15 @@ mem_err:
         objDocFrame = objDocController.getFrame()
 
         dispatcher = MasterObjServiceManager.createInstance("com.sun.star.frame.DispatchHelper")
-        LogFileName = NomeDellaPrimaScheda
+        NomeDellaPrimaScheda_Temp = NomeDellaPrimaScheda
 
-        PoundPosInRightParentText = 0
-        anCSV = 0
+        ValoreDelSuffisso = 0
+        TotaleLoopUtilizzabili = 0
 
         'Delete all data from arrays
         For TextToFind_Counter = 1 To 1000
-            ControlxArray(TextToFind_Counter) = ""
-            MacroData(TextToFind_Counter) = ""
+            CampiDelRecord(TextToFind_Counter) = ""
+            ValoriCampiDeltaLoop(TextToFind_Counter) = ""
             ' TextToReplaceFoundAndReplaced is a String array: True and False are stored as text
             ' and converted back to Boolean where they are tested.
             TextToReplaceFoundAndReplaced(TextToFind_Counter) = False
@@ -1027,7 +1027,7 @@ mem_err:
         NameToCheck = 1
         NameActual_Counter = 1
         ExitBecauseNoMoreText = True
-        Replacement_successful = False
+        TestAttributi = False
 
         ' The first line of the data file is the picture path; the placeholder/value pairs follow
         ' it.
@@ -1073,16 +1073,16 @@ mem_err:
 
         Next Nr_of_SheetName
 
-        BlankString = "@"
+        Prefisso = "@"
 
         ' Any cell containing "$/1", such as "$500$/1$", switches the delimiter to "$" for the
         ' whole workbook.
         If OOCalc_FindText_OnAllWorksheets(curWorkbook, "$/1", Workbook_Matrixs) Then
-            BlankString = "$"
+            Prefisso = "$"
         End If
 
-        Dim firstICEolRow As String
-        Dim secondICEolRow As String
+        Dim SuffissoDaCercare As String
+        Dim riga1102String As String
         Dim riga1124String As String
         Dim riga1162String As String
         Dim riga1163String As String
@@ -1094,19 +1094,19 @@ mem_err:
         Dim riga1304String As String
         Dim riga1308String As String
 
-        riga1124String = BlankString & "1124" & BlankString
-        secondICEolRow = BlankString & "1102" & BlankString
-        riga1162String = BlankString & "1162" & BlankString
-        riga1163String = BlankString & "1163" & BlankString
+        riga1124String = Prefisso & "1124" & Prefisso
+        riga1102String = Prefisso & "1102" & Prefisso
+        riga1162String = Prefisso & "1162" & Prefisso
+        riga1163String = Prefisso & "1163" & Prefisso
 
-        riga1211String = BlankString & "1211" & BlankString
-        riga1212String = BlankString & "1212" & BlankString
+        riga1211String = Prefisso & "1211" & Prefisso
+        riga1212String = Prefisso & "1212" & Prefisso
 
-        riga1200String = BlankString & "1200" & BlankString
+        riga1200String = Prefisso & "1200" & Prefisso
 
-        riga1301String = BlankString & "1301" & BlankString
-        riga1304String = BlankString & "1304" & BlankString
-        riga1308String = BlankString & "1308" & BlankString
+        riga1301String = Prefisso & "1301" & Prefisso
+        riga1304String = Prefisso & "1304" & Prefisso
+        riga1308String = Prefisso & "1308" & Prefisso
 
         'Check for more than one page
         While ExitBecauseNoMoreText
@@ -1116,20 +1116,20 @@ mem_err:
             ' gives 3, and a gap ends the count.
             NameToCheck = NameToCheck + 1
 
-            tempRichext = "/" & Trim(Str(NameToCheck)) & BlankString
+            SuffissoCercato = "/" & Trim(Str(NameToCheck)) & Prefisso
 
-            ExitBecauseNoMoreText = OOCalc_FindText_OnAllWorksheets(curWorkbook, tempRichext, Workbook_Matrixs)
+            ExitBecauseNoMoreText = OOCalc_FindText_OnAllWorksheets(curWorkbook, SuffissoCercato, Workbook_Matrixs)
 
             If ExitBecauseNoMoreText Then
                 NameActual_Counter = NameActual_Counter + 1
             End If
         End While
 
-        maxcounter = 0
-        JumpIndex = 0
+        CounterSchedaInCorso = 0
+        Offsets = 0
 
         Dim NomeDellaSchedaTrovata As Boolean
-        Dim continuerow1124 As String
+        Dim riga2 As String
 
         all_righetrovate = False
         NomeDellaSchedaTrovata = True
@@ -1137,27 +1137,27 @@ mem_err:
 
             NomeDellaSchedaTrovata = False
 
-            maxcounter = maxcounter + 1
+            CounterSchedaInCorso = CounterSchedaInCorso + 1
 
             TextToFind_RealCounter = 1
             NameDest_Counter = 1
 
             While (EOF(IndiceDelFileDaCaricare) = False) And (Not NomeDellaSchedaTrovata)
 
-                'Looping for a maxcounter number of times if greather than 1 reading stessa riga
+                'Looping for a CounterSchedaInCorso number of times if greather than 1 reading stessa riga
 
-                If maxcounter > 1 And all_righetrovate Then
+                If CounterSchedaInCorso > 1 And all_righetrovate Then
                     ' The line that overflowed the previous report is still in ControlString and
-                    ' continuerow1124, so it is used again instead of reading two new lines.
+                    ' riga2, so it is used again instead of reading two new lines.
                     all_righetrovate = False
                 Else
                     ' Data lines come in pairs: the placeholder line, then its value line.
                     ControlString = LineInput(IndiceDelFileDaCaricare)
-                    continuerow1124 = LineInput(IndiceDelFileDaCaricare)
+                    riga2 = LineInput(IndiceDelFileDaCaricare)
 
                 End If
 
-                ' Replacement_successful is passed on as the ValueIsNumber argument. The codes
+                ' TestAttributi is passed on as the ValueIsNumber argument. The codes
                 ' listed here keep their value as text; any other non-empty value replaces the
                 ' whole cell with Val of the value. The test runs before the "@" conversion below,
                 ' so it matches the data line exactly as read. For lines with a page suffix the
@@ -1166,136 +1166,136 @@ mem_err:
 
                     Case "@319@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@1006@", "@1007@", "@1200@", "@1203@", "@1204@", "@1205@", "@99@", "@1100@", "@1149@", "@1150@", "@1020@", "@1021@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@1306@", "@1307@", "@1310@", "@1313@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@2001@", "@2002@", "@2003@", "@2004@", "@2005@", "@2006@", "@2007@", "@2008@", "@2009@", "@2010@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@2011@", "@2012@", "@2013@", "@2014@", "@2015@", "@2016@", "@2017@", "@2018@", "@2019@", "@2020@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@2021@", "@2022@", "@2023@", "@2024@", "@2025@", "@2026@", "@2027@", "@2028@", "@2029@", "@2030@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@2031@", "@2032@", "@2033@", "@2034@", "@2035@", "@2036@", "@2037@", "@2038@", "@2039@", "@2040@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@2041@", "@2042@", "@2043@", "@2044@", "@2045@", "@2046@", "@2047@", "@2048@", "@2049@", "@2050@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@2051@", "@2052@", "@2053@", "@2054@", "@2055@", "@2056@", "@2057@", "@2058@", "@2059@", "@2060@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@2061@", "@2062@", "@2063@", "@2064@", "@2065@", "@2066@", "@2067@", "@2068@", "@2069@", "@2070@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@2071@", "@2072@", "@2073@", "@2074@", "@2075@", "@2076@", "@2077@", "@2078@", "@2079@", "@2080@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@2081@", "@2082@", "@2083@", "@2084@", "@2085@", "@2086@", "@2087@", "@2088@", "@2089@", "@2090@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case "@2091@", "@2092@", "@2093@", "@2094@", "@2095@", "@2096@", "@2097@", "@2098@", "@2099@", "@2100@"
 
-                        Replacement_successful = False
+                        TestAttributi = False
 
                     Case Else 'ActualText
 
-                        Replacement_successful = True
+                        TestAttributi = True
 
                 End Select
 
                 ' The data file always uses "@". When the template uses "$", every "@" of the
                 ' placeholder line becomes "$", e.g. "@500@/2@" gives "$500$/2$". Value lines are
                 ' left unchanged.
-                If BlankString <> "@" Then
+                If Prefisso <> "@" Then
 
                     Do
-                        MyBlankString = InStr(ControlString, "@")
-                        If MyBlankString > 0 Then
-                            Mid(ControlString, MyBlankString, 1) = BlankString
+                        IndiceReplace = InStr(ControlString, "@")
+                        If IndiceReplace > 0 Then
+                            Mid(ControlString, IndiceReplace, 1) = Prefisso
                         End If
-                    Loop While MyBlankString > 0
+                    Loop While IndiceReplace > 0
 
                 End If
 
-                firstICEolRow = ControlString
+                SuffissoDaCercare = ControlString
 
-                LeftParentTextLenIndex = InStr(firstICEolRow, "/")
+                IndiceDelSuffisso = InStr(SuffissoDaCercare, "/")
 
-                If LeftParentTextLenIndex > 0 Then
+                If IndiceDelSuffisso > 0 Then
 
-                    LeftParentText = Left(firstICEolRow, LeftParentTextLenIndex - 1)
+                    PrefissoDelSuffisso = Left(SuffissoDaCercare, IndiceDelSuffisso - 1)
 
                     ' Every paged placeholder is written as a number, except the codes tested just
                     ' below.
-                    Replacement_successful = True
+                    TestAttributi = True
 
-                    If LeftParentText = riga1124String Then
+                    If PrefissoDelSuffisso = riga1124String Then
                         ' The value line of this placeholder must be an integer. CInt fails on
                         ' anything else, and the error handler then ends the whole run. The number
                         ' becomes TextColor for this field and for the paged fields that follow.
-                        riga1124Value = CInt(continuerow1124)
-                    ElseIf LeftParentText = secondICEolRow Then
-                        Replacement_successful = False
-                    ElseIf LeftParentText = riga1211String Then
-                        Replacement_successful = False
-                    ElseIf LeftParentText = riga1212String Then
-                        Replacement_successful = False
+                        riga1124Value = CInt(riga2)
+                    ElseIf PrefissoDelSuffisso = riga1102String Then
+                        TestAttributi = False
+                    ElseIf PrefissoDelSuffisso = riga1211String Then
+                        TestAttributi = False
+                    ElseIf PrefissoDelSuffisso = riga1212String Then
+                        TestAttributi = False
                     End If
 
-                    If LeftParentText = riga1162String Then
-                        Replacement_successful = False
-                    ElseIf LeftParentText = riga1163String Then
-                        Replacement_successful = False
+                    If PrefissoDelSuffisso = riga1162String Then
+                        TestAttributi = False
+                    ElseIf PrefissoDelSuffisso = riga1163String Then
+                        TestAttributi = False
                     End If
 
-                    If LeftParentText = riga1301String Then
-                        Replacement_successful = False
-                    ElseIf LeftParentText = riga1304String Then
-                        Replacement_successful = False
-                    ElseIf LeftParentText = riga1308String Then
-                        Replacement_successful = False
+                    If PrefissoDelSuffisso = riga1301String Then
+                        TestAttributi = False
+                    ElseIf PrefissoDelSuffisso = riga1304String Then
+                        TestAttributi = False
+                    ElseIf PrefissoDelSuffisso = riga1308String Then
+                        TestAttributi = False
                     End If
 
                     TextColor = riga1124Value
-                    PreviousPoundPos = PoundPosInRightParentText
+                    ValoreDelSuffissoPrecedente = ValoreDelSuffisso
                     ' This gives the page number inside the current report. Example: "@500@/5@"
-                    ' gives Val("5@") = 5; after one earlier three-page report JumpIndex is 3, so
+                    ' gives Val("5@") = 5; after one earlier three-page report Offsets is 3, so
                     ' it becomes page 2.
-                    PoundPosInRightParentText = CShort(Val(Mid(firstICEolRow, LeftParentTextLenIndex + 1)) - JumpIndex)
+                    ValoreDelSuffisso = CShort(Val(Mid(SuffissoDaCercare, IndiceDelSuffisso + 1)) - Offsets)
 
                     ' From the second report on, the placeholder is rebuilt with the reduced page
                     ' number, so it matches the fresh template, whose pages are numbered from 1.
-                    If maxcounter > 1 Then
-                        firstICEolRow = LeftParentText & "/" & Trim(Str(PoundPosInRightParentText)) & BlankString
+                    If CounterSchedaInCorso > 1 Then
+                        SuffissoDaCercare = PrefissoDelSuffisso & "/" & Trim(Str(ValoreDelSuffisso)) & Prefisso
                     End If
 
-                    ' Page-1 fields are recorded in the order they are read. ControlxArray and the
+                    ' Page-1 fields are recorded in the order they are read. CampiDelRecord and the
                     ' found flag at the same index later pair each field with its counterparts on
                     ' later pages and drive the blanking of unused pages.
-                    If PoundPosInRightParentText = 1 Then
-                        ControlxArray(TextToFind_RealCounter) = LeftParentText
-                        MacroData(TextToFind_RealCounter) = continuerow1124
+                    If ValoreDelSuffisso = 1 Then
+                        CampiDelRecord(TextToFind_RealCounter) = PrefissoDelSuffisso
+                        ValoriCampiDeltaLoop(TextToFind_RealCounter) = riga2
 
-                        If OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, firstICEolRow, continuerow1124, TextColor, Replacement_successful, False, BlankString, Workbook_Matrixs) Then
+                        If OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, SuffissoDaCercare, riga2, TextColor, TestAttributi, False, Prefisso, Workbook_Matrixs) Then
                             TextToReplaceFoundAndReplaced(TextToFind_RealCounter) = True
                         End If
 
@@ -1303,19 +1303,19 @@ mem_err:
 
                     Else
 
-                        If PoundPosInRightParentText > 1 Then
+                        If ValoreDelSuffisso > 1 Then
 
                             ' A rise in page number starts a new page. Past the last template page
                             ' it ends this report, and the line is kept for the next one.
                             ' Otherwise the field count restarts at 1.
-                            If PoundPosInRightParentText > PreviousPoundPos Then
-                                If PoundPosInRightParentText > NameActual_Counter Then
+                            If ValoreDelSuffisso > ValoreDelSuffissoPrecedente Then
+                                If ValoreDelSuffisso > NameActual_Counter Then
 
                                     NomeDellaSchedaTrovata = True
 
-                                    ' This leaves PoundPosInRightParentText on the last page that
+                                    ' This leaves ValoreDelSuffisso on the last page that
                                     ' was filled, which is where the clean-up below starts.
-                                    PoundPosInRightParentText = PoundPosInRightParentText - 1
+                                    ValoreDelSuffisso = ValoreDelSuffisso - 1
                                 Else
                                     NameDest_Counter = 1
                                 End If
@@ -1326,7 +1326,7 @@ mem_err:
                             ' recorded on page 1 was found in the template. So every page must
                             ' list its fields in the same order as page 1.
                             If (NomeDellaSchedaTrovata = False) And TextToReplaceFoundAndReplaced(NameDest_Counter) Then
-                                OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, firstICEolRow, continuerow1124, TextColor, Replacement_successful, False, BlankString, Workbook_Matrixs)
+                                OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, SuffissoDaCercare, riga2, TextColor, TestAttributi, False, Prefisso, Workbook_Matrixs)
                             End If
 
                             If NomeDellaSchedaTrovata = False Then
@@ -1334,10 +1334,10 @@ mem_err:
                             End If
 
                         Else
-                            ' This covers a page number of 0 or below after subtracting JumpIndex,
+                            ' This covers a page number of 0 or below after subtracting Offsets,
                             ' which includes no number after the slash. The line is replaced
                             ' directly, without page bookkeeping.
-                            OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, firstICEolRow, continuerow1124, TextColor, Replacement_successful, False, BlankString, Workbook_Matrixs)
+                            OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, SuffissoDaCercare, riga2, TextColor, TestAttributi, False, Prefisso, Workbook_Matrixs)
                         End If
 
                     End If
@@ -1345,17 +1345,17 @@ mem_err:
 
                 Else
 
-                    ' anCSV counts from 1, and the arrays take indices up to 1000.
-                    anCSV = anCSV + 1
-                    TextToFind(anCSV) = firstICEolRow
+                    ' TotaleLoopUtilizzabili counts from 1, and the arrays take indices up to 1000.
+                    TotaleLoopUtilizzabili = TotaleLoopUtilizzabili + 1
+                    TextToFind(TotaleLoopUtilizzabili) = SuffissoDaCercare
 
-                    TextToReplacement(anCSV) = continuerow1124
+                    TextToReplacement(TotaleLoopUtilizzabili) = riga2
 
                     ' riga1200String is replaced here only when its value is empty; all other
                     ' lines are replaced straight away. Every non-paged line is also kept in
                     ' TextToFind/TextToReplacement, so it can be replayed on each new report.
-                    If firstICEolRow <> riga1200String Or (continuerow1124 = "") Then
-                        OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, firstICEolRow, continuerow1124, 0, Replacement_successful, False, BlankString, Workbook_Matrixs)
+                    If SuffissoDaCercare <> riga1200String Or (riga2 = "") Then
+                        OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, SuffissoDaCercare, riga2, 0, TestAttributi, False, Prefisso, Workbook_Matrixs)
                     End If
 
 
@@ -1367,13 +1367,13 @@ mem_err:
 
             FirstColumnWithTextIsFound = True
             NameToCheck = 1
-            ' Unused pages are blanked next. Page PoundPosInRightParentText+1, +2, ... is searched
+            ' Unused pages are blanked next. Page ValoreDelSuffisso+1, +2, ... is searched
             ' for as long as it exists in the template.
             ExitBecauseNoMoreText = True
 
             While ExitBecauseNoMoreText
 
-                NextPageText = "/" & Trim(Str(PoundPosInRightParentText + NameToCheck)) & BlankString
+                NextPageText = "/" & Trim(Str(ValoreDelSuffisso + NameToCheck)) & Prefisso
 
                 NameToCheck = NameToCheck + 1
 
@@ -1384,13 +1384,13 @@ mem_err:
                     For TextToFind_Counter = 1 To TextToFind_RealCounter
                         If TextToReplaceFoundAndReplaced(TextToFind_Counter) Then
 
-                            leftParentTextLenIndexString = ControlxArray(TextToFind_Counter) & NextPageText
+                            leftParentTextLenIndexString = CampiDelRecord(TextToFind_Counter) & NextPageText
 
                             ' EmptyToEnd is True here. The first page-1 field found on that page
                             ' is blanked together with the columns to its right, and so is every
-                            ' lower row whose cell in that column still holds BlankString. That
+                            ' lower row whose cell in that column still holds Prefisso. That
                             ' single hit ends the whole clean-up.
-                            TextReplaced = OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, leftParentTextLenIndexString, "", 0, Replacement_successful, FirstColumnWithTextIsFound, BlankString, Workbook_Matrixs)
+                            TextReplaced = OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, leftParentTextLenIndexString, "", 0, TestAttributi, FirstColumnWithTextIsFound, Prefisso, Workbook_Matrixs)
 
                             If TextReplaced And FirstColumnWithTextIsFound Then
                                 Exit While
@@ -1411,25 +1411,25 @@ mem_err:
             If CreazioneScheda.OutputReportHTML Then
                 ' Reports after the first get their number before the extension: "C:/out/rep.xls"
                 ' gives rep.ods, then rep2.ods, rep3.ods.
-                If (Resultpoint > 1) And (maxcounter > 1) Then
-                    LogFileName = DestinationFile & Trim(Str(maxcounter)) & ".html"
+                If (Resultpoint > 1) And (CounterSchedaInCorso > 1) Then
+                    NomeDellaPrimaScheda_Temp = DestinationFile & Trim(Str(CounterSchedaInCorso)) & ".html"
                 Else
-                    LogFileName = DestinationFile & ".html"
+                    NomeDellaPrimaScheda_Temp = DestinationFile & ".html"
                 End If
 
             Else
 
                 If CreazioneScheda.OutputReportPDF Then
-                    If (Resultpoint > 1) And (maxcounter > 1) Then
-                        LogFileName = DestinationFile & Trim(Str(maxcounter)) & ".pdf"
+                    If (Resultpoint > 1) And (CounterSchedaInCorso > 1) Then
+                        NomeDellaPrimaScheda_Temp = DestinationFile & Trim(Str(CounterSchedaInCorso)) & ".pdf"
                     Else
-                        LogFileName = DestinationFile & ".pdf"
+                        NomeDellaPrimaScheda_Temp = DestinationFile & ".pdf"
                     End If
                 Else
-                    If (Resultpoint > 1) And (maxcounter > 1) Then
-                        LogFileName = DestinationFile & Trim(Str(maxcounter)) & ".ods"
+                    If (Resultpoint > 1) And (CounterSchedaInCorso > 1) Then
+                        NomeDellaPrimaScheda_Temp = DestinationFile & Trim(Str(CounterSchedaInCorso)) & ".ods"
                     Else
-                        LogFileName = DestinationFile & ".ods"
+                        NomeDellaPrimaScheda_Temp = DestinationFile & ".ods"
                     End If
                 End If
 
@@ -1440,15 +1440,15 @@ mem_err:
             ' resumes.
             If NomeDellaSchedaTrovata Then
 
-                reportOO_Save(desktop, MasterObjServiceManager, curWorkbook, LogFileName)
+                reportOO_Save(desktop, MasterObjServiceManager, curWorkbook, NomeDellaPrimaScheda_Temp)
 
-                StarDictLoadParams_NP(0) = MasterObjServiceManager.Bridge_GetStruct("com.sun.star.beans.PropertyValue")
-                StarDictLoadParams_NP(0).Name = "Hidden"
-                StarDictLoadParams_NP(0).Value = False
+                loadArgs(0) = MasterObjServiceManager.Bridge_GetStruct("com.sun.star.beans.PropertyValue")
+                loadArgs(0).Name = "Hidden"
+                loadArgs(0).Value = False
 
                 ' curWorkbook is ByRef, so the caller ends up holding the last report's document,
                 ' which is also the return value.
-                curWorkbook = desktop.Loadcomponentfromurl("file:///" & NomeDelPrototipo, "_blank", 0, StarDictLoadParams_NP)
+                curWorkbook = desktop.Loadcomponentfromurl("file:///" & NomeDelPrototipo, "_blank", 0, loadArgs)
 
                 objDocController = curWorkbook.getCurrentController()
                 objDocFrame = objDocController.getFrame()
@@ -1493,9 +1493,9 @@ mem_err:
 
                 OOCalc_AddBitmapSUM(MasterObjServiceManager, curWorkbook, BitmapName)
 
-                For TextToFind_Counter = 1 To anCSV
+                For TextToFind_Counter = 1 To TotaleLoopUtilizzabili
 
-                    ' TextToFind entries were stored after the "@" to BlankString conversion, so
+                    ' TextToFind entries were stored after the "@" to Prefisso conversion, so
                     ' this list names both the "@" and "$" forms. The Select in the read loop runs
                     ' before that conversion and sees only the raw "@" lines.
                     Select Case TextToFind(TextToFind_Counter)
@@ -1504,129 +1504,129 @@ mem_err:
 
                         Case "@319@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$319$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@1006@", "@1007@", "@1200@", "@1203@", "@1204@", "@1205@", "@99@", "@1100@", "@1149@", "@1150@", "@1020@", "@1021@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$1006$", "$1007$", "$1200$", "$1203$", "$1204$", "$1205$", "$99$", "$1100$", "$1149$", "$1150$", "$1020$", "$1021$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@1306@", "@1307@", "@1310@", "@1313@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$1306$", "$1307$", "$1310$", "$1313$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@2001@", "@2002@", "@2003@", "@2004@", "@2005@", "@2006@", "@2007@", "@2008@", "@2009@", "@2010@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@2011@", "@2012@", "@2013@", "@2014@", "@2015@", "@2016@", "@2017@", "@2018@", "@2019@", "@2020@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@2021@", "@2022@", "@2023@", "@2024@", "@2025@", "@2026@", "@2027@", "@2028@", "@2029@", "@2030@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@2031@", "@2032@", "@2033@", "@2034@", "@2035@", "@2036@", "@2037@", "@2038@", "@2039@", "@2040@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@2041@", "@2042@", "@2043@", "@2044@", "@2045@", "@2046@", "@2047@", "@2048@", "@2049@", "@2050@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@2051@", "@2052@", "@2053@", "@2054@", "@2055@", "@2056@", "@2057@", "@2058@", "@2059@", "@2060@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@2061@", "@2062@", "@2063@", "@2064@", "@2065@", "@2066@", "@2067@", "@2068@", "@2069@", "@2070@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@2071@", "@2072@", "@2073@", "@2074@", "@2075@", "@2076@", "@2077@", "@2078@", "@2079@", "@2080@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@2081@", "@2082@", "@2083@", "@2084@", "@2085@", "@2086@", "@2087@", "@2088@", "@2089@", "@2090@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "@2091@", "@2092@", "@2093@", "@2094@", "@2095@", "@2096@", "@2097@", "@2098@", "@2099@", "@2100@"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$2001$", "$2002$", "$2003$", "$2004$", "$2005$", "$2006$", "$2007$", "$2008$", "$2009$", "$2010$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$2011$", "$2012$", "$2013$", "$2014$", "$2015$", "$2016$", "$2017$", "$2018$", "$2019$", "$2020$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$2021$", "$2022$", "$2023$", "$2024$", "$2025$", "$2026$", "$2027$", "$2028$", "$2029$", "$2030$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$2031$", "$2032$", "$2033$", "$2034$", "$2035$", "$2036$", "$2037$", "$2038$", "$2039$", "$2040$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$2041$", "$2042$", "$2043$", "$2044$", "$2045$", "$2046$", "$2047$", "$2048$", "$2049$", "$2050$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$2051$", "$2052$", "$2053$", "$2054$", "$2055$", "$2056$", "$2057$", "$2058$", "$2059$", "$2060$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$2061$", "$2062$", "$2063$", "$2064$", "$2065$", "$2066$", "$2067$", "$2068$", "$2069$", "$2070$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$2071$", "$2072$", "$2073$", "$2074$", "$2075$", "$2076$", "$2077$", "$2078$", "$2079$", "$2080$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$2081$", "$2082$", "$2083$", "$2084$", "$2085$", "$2086$", "$2087$", "$2088$", "$2089$", "$2090$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case "$2091$", "$2092$", "$2093$", "$2094$", "$2095$", "$2096$", "$2097$", "$2098$", "$2099$", "$2100$"
 
-                            Replacement_successful = False
+                            TestAttributi = False
 
                         Case Else 'ActualText
 
-                            Replacement_successful = True
+                            TestAttributi = True
 
                     End Select
 
-                    OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, TextToFind(TextToFind_Counter), TextToReplacement(TextToFind_Counter), 0, Replacement_successful, False, BlankString, Workbook_Matrixs)
+                    OOCalc_ReplaceText_OnAllWorksheets(curWorkbook, TextToFind(TextToFind_Counter), TextToReplacement(TextToFind_Counter), 0, TestAttributi, False, Prefisso, Workbook_Matrixs)
 
                 Next TextToFind_Counter
 
-                Replacement_successful = True
+                TestAttributi = True
 
-                ' JumpIndex grows by one template's page count per finished report, which maps
+                ' Offsets grows by one template's page count per finished report, which maps
                 ' data page numbers onto the new copy.
-                JumpIndex = JumpIndex + NameActual_Counter
+                Offsets = Offsets + NameActual_Counter
                 all_righetrovate = True
 
             Else
 
                 ' The data file is exhausted, so this save ends the outer loop.
-                reportOO_Save(desktop, MasterObjServiceManager, curWorkbook, LogFileName)
+                reportOO_Save(desktop, MasterObjServiceManager, curWorkbook, NomeDellaPrimaScheda_Temp)
 
             End If
 
