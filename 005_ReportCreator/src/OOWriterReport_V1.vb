@@ -780,10 +780,10 @@ err_label:
         Dim current_text As String, Index As Short, Cnt As Short
         Dim aProps(0) As Object, finito As Boolean, Index0 As Short, dum_text As String, rigaGiaLetta As Boolean
         Dim nfoglio As Short, nfoglioPrec As Short, nfoglioBase As Short, i As Short, primavolta As Boolean, codice As String
-        Dim pippo As String, dispth As String, path As String, estensione As String, demoURL As String, codiceunico As String
+        Dim pippo As String, dispth As String, cod1204 As String, cod1203 As String, cod1200 As String, cod1124 As String
         Dim notemp() As String, filenotemp() As String, seek_search() As String, seek_bool() As String, seek_risp() As String
         Dim Cnt_note As Short, Cnt_seek As Short, Cnt_file As Short, DiffMax As Short
-        Dim ColoreLetto As Integer, ErrInteger As Integer, PosChiocciola As Short, IndicePunto As Short
+        Dim ColoreLetto As Integer, coloreDaInserire As Integer, PosChiocciola As Short, IndicePunto As Short
         Dim NomeBase As String, SeparatoreDecimali As String, StrSearch As String, StrPagina As String, StrVar As String
         Dim NomeDellaPrimaSchedaFinale As String = NomeDellaPrimaScheda
 
@@ -814,10 +814,10 @@ err_label:
         ' Otherwise "@" is used.
         If TextFind_OOWriter_V1(CurrentDocument, "/1$") = True Then codice = "$"
 
-        codiceunico = codice & "1124" & codice
-        demoURL = codice & "1200" & codice
-        estensione = codice & "1203" & codice
-        path = codice & "1204" & codice
+        cod1124 = codice & "1124" & codice
+        cod1200 = codice & "1200" & codice
+        cod1203 = codice & "1203" & codice
+        cod1204 = codice & "1204" & codice
 
         ' This takes the character after "1" in the current culture's text for 1.5, which is ","
         ' for "1,5" and "." for "1.5".
@@ -885,13 +885,13 @@ err_label:
                 If Index0 > 0 Then
                     ' Come variabile excel
                     pippo = Left(dispth, Index0 - 1)
-                    If pippo = codiceunico Then
+                    If pippo = cod1124 Then
                         ' The value of this entry must be numeric, or CInt raises and the whole
                         ' fill stops in the error handler. The colour then applies to every later
                         ' page entry until another such line is read.
                         ColoreLetto = CInt(dum_text)
                     End If
-                    ErrInteger = ColoreLetto
+                    coloreDaInserire = ColoreLetto
                     nfoglioPrec = nfoglio
                     ' The page number is the digits after the slash minus nfoglioBase, and Val
                     ' stops at the first non-digit. With nfoglioBase 4 on the second document,
@@ -907,7 +907,7 @@ err_label:
                         seek_risp(Cnt_seek) = dum_text
                         If (TextFind_OOWriter_V1(CurrentDocument, dispth)) Then
                             seek_bool(Cnt_seek) = CStr(True)
-                            TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, ErrInteger)
+                            TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, coloreDaInserire)
                         End If
 
                         Cnt_seek = Cnt_seek + 1
@@ -928,24 +928,24 @@ err_label:
                         ' entry in the same position on page 1. Each page must list its fields in
                         ' the same order as page 1.
                         If Not primavolta And CBool(seek_bool(Cnt_file)) Then
-                            TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, ErrInteger)
+                            TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, coloreDaInserire)
                         End If
                         If Not primavolta Then
                             Cnt_file = Cnt_file + 1
                         End If
                     Else
-                        TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, ErrInteger)
+                        TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, coloreDaInserire)
                     End If
                     ' Come variabile di excel std.
                 Else
                     Cnt_note = Cnt_note + 1
                     notemp(Cnt_note) = dispth
                     filenotemp(Cnt_note) = dum_text
-                    If dispth = demoURL And dum_text <> "" Then
+                    If dispth = cod1200 And dum_text <> "" Then
                         NoteReplace_OOWriter_V1(CurrentDocument, dispth, dum_text)
-                    ElseIf dispth = estensione And dum_text <> "" Then
+                    ElseIf dispth = cod1203 And dum_text <> "" Then
                         FileReplace_OOWriter_V1(CurrentDocument, dispth, dum_text)
-                    ElseIf dispth = path And dum_text <> "" Then
+                    ElseIf dispth = cod1204 And dum_text <> "" Then
                         BitmapReplace_OO(CurrentDocument, dispth, dum_text)
                     Else
                         TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, 0)
