@@ -22,7 +22,7 @@ Module OOWriterReport_V1
         ' replaced.
         On Error GoTo err_label
 
-        Dim j As Short, flagAlNonVuoto As Object, TmpBitmapPos As Short
+        Dim j As Short, oShape As Object, TmpBitmapPos As Short
         Dim MaxValor As Double, MaxPosiz As Short, SumDrawPage As Object
 
         TmpBitmapPos = 0
@@ -31,12 +31,12 @@ Module OOWriterReport_V1
         MaxPosiz = SumDrawPage.getCount() - 1
         If (MaxPosiz > 0) Then
             For j = 0 To (SumDrawPage.getCount() - 1)
-                flagAlNonVuoto = SumDrawPage.getByIndex(j)
+                oShape = SumDrawPage.getByIndex(j)
                 If j = 0 Then
-                    MaxValor = flagAlNonVuoto.Size.Height
+                    MaxValor = oShape.Size.Height
                     TmpBitmapPos = 0
-                ElseIf MaxValor < flagAlNonVuoto.Size.Height Then
-                    MaxValor = flagAlNonVuoto.Size.Height
+                ElseIf MaxValor < oShape.Size.Height Then
+                    MaxValor = oShape.Size.Height
                     TmpBitmapPos = j
                 End If
             Next j
