@@ -17,19 +17,19 @@ Partial Module ExcelOOReport_V3
         Dim rngAddress As Object
         Dim arguments(0) As Object
         Dim sRowForeachList As Object
-        Dim sSubPageListCielingI() As String
+        Dim colorParts() As String
         Dim mergedcolumns() As Object
         Dim alltagFullList() As Object
         Dim alltagFullColList() As Object
-        Dim subFor3RowName As Object
+        Dim tagSections As Object
         Dim alltagSubList() As Object
 
         Dim templateRowList As Object
         Dim sSubNodeTag As Object
-        Dim subFor3RowNumber As Object
+        Dim myTagVal As Object
         Dim readedLine As String
         Dim pagestart As Boolean
-        Dim OkMerge As Object
+        Dim bFound As Object
         Dim needNewFile As Boolean
         Dim r As Short
         Dim BackColorCod As Short
@@ -49,22 +49,22 @@ Partial Module ExcelOOReport_V3
         Dim fixedRows1233 As String
         Dim fixedRows1232 As String
         Dim CanAdd As Boolean
-        Dim Flag4 As Boolean
-        Dim Flag2 As Boolean
-        Dim Flag3 As Boolean
-        Dim Flag1 As Boolean
+        Dim IsFooterRow As Boolean
+        Dim IsBodySeen As Boolean
+        Dim IsHeaderRow As Boolean
+        Dim IsHeaderSeen As Boolean
         Dim OOreportcursubpageaddpage As Boolean
         Dim FirstOfGroupPagePrinted As Boolean
         Dim CurrentRepeatableTitleKey As String
         Dim righe As Integer
         Dim rowStartOffset As Integer
-        Dim CheckDisp As Integer
+        Dim AvailableRows As Integer
         Dim mergedIndex As Short
         Dim MaxSubIndex As Integer
         Dim subGroupIndex As Integer
         Dim OOreportcurrentSub As Short
         Dim subColumnCounter As Integer
-        Dim CurrentPageSheetName_OO As String
+        Dim NomeDellaScheda As String
         Dim stringaTitoloFile As String
         Dim subFor5Counter As Integer
         Dim startrowglobal As Integer
@@ -76,15 +76,15 @@ Partial Module ExcelOOReport_V3
         Dim pagenumbervalueCieling As Short
         Dim oCursor As Object
         Dim workChar As String
-        Dim subForeachChar As Object
+        Dim tmpVAL As Object
         Dim stringaTagXLS As String
-        Dim strSubPageListCielingI As String
+        Dim newPageName As String
         Dim sSubNodeColumn As Short
         Dim lunghezza As Integer
         Dim RowBasicColor As Short
         Dim RowColor As Short
-        Dim subFor3Counter As Integer
-        Dim colorOk As Boolean
+        Dim SubRowIndex As Integer
+        Dim bContinue As Boolean
         Dim bs As Short
         Dim BackColorCodTemp As Short
         Dim substring As String
@@ -94,12 +94,12 @@ Partial Module ExcelOOReport_V3
         Dim rowname As String
         Dim stringaRangeDati As String
         Dim alltagFull As String
-        Dim stringaFindRowsList As String
+        Dim PrevTag As String
         Dim valore As String
         Dim alltag As String
         Dim blankcol As Short
-        Dim dateTemp As String
-        Dim SheetNamePage_OO As String
+        Dim tmpTAG As String
+        Dim CodeTemplate As String
         Dim objControllerTemp As Object
         Dim templateRowIndex As Integer
         Dim controllotipo As Boolean
@@ -156,9 +156,9 @@ Partial Module ExcelOOReport_V3
             ' A page number goes in front of the extension. Example: "Report.ods" with SubIndex 1
             ' becomes "Report1.ods". A name with no dot, or a dot in first position, is used as
             ' is.
-            CurrentPageSheetName_OO = Left(workChar, lunghezza - 1) & Trim(Str(SubIndex)) & Mid(workChar, lunghezza)
+            NomeDellaScheda = Left(workChar, lunghezza - 1) & Trim(Str(SubIndex)) & Mid(workChar, lunghezza)
         Else
-            CurrentPageSheetName_OO = workChar
+            NomeDellaScheda = workChar
         End If
 
         '###Finding the start column
@@ -389,7 +389,7 @@ Partial Module ExcelOOReport_V3
                     controllotipo = False
                 End If
                 ' The match is on the first four digits after "$" is removed, so any tag starting
-                ' with these digits gets flag 0. Flag 0 is later passed as OkMerge = False.
+                ' with these digits gets flag 0. Flag 0 is later passed as bFound = False.
                 If Left(Replace(rowname, "$", ""), 4) = "1128" Then
                     controllotipo = False
                 End If
@@ -543,7 +543,7 @@ Partial Module ExcelOOReport_V3
 
         ExcelOOReport_V1.templateSheet.Name = "Page " & SubIndex
 
-        stringaFindRowsList = ""
+        PrevTag = ""
 
 
         If MaxSubIndex > -1 And Not IsNothing(alltagFullList) Then
@@ -557,7 +557,7 @@ Partial Module ExcelOOReport_V3
                 ' Sub-template metrics are read again only when the template name differs from the
                 ' previous group's. Consecutive groups sharing a template reuse the values already
                 ' read.
-                If Trim(alltagFullList(MaxSubIndex)) <> Trim(stringaFindRowsList) Then
+                If Trim(alltagFullList(MaxSubIndex)) <> Trim(PrevTag) Then
                     ExcelOOReport_V1.tempSubtemplateSheet = curWorkbook.getSheets().getByName("$" & alltagFullList(MaxSubIndex) & "$")
 
                     fixedRows1232 = varOOGetHowManyFixedRows(ExcelOOReport_V1.tempSubtemplateSheet, "$1232$")
@@ -569,17 +569,17 @@ Partial Module ExcelOOReport_V3
                     rowIndex = varOOGetRangeRows(ExcelOOReport_V1.tempSubtemplateSheet, "$1232$")
 
                     rangeRows1233 = varOOGetRangeRows(ExcelOOReport_V1.tempSubtemplateSheet, "$1233$")
-                    SheetNamePage_OO = varOOGetTemplateRows(ExcelOOReport_V1.tempSubtemplateSheet)
+                    CodeTemplate = varOOGetTemplateRows(ExcelOOReport_V1.tempSubtemplateSheet)
                 End If
 
-                subFor3RowName = Split(alltagSubList(MaxSubIndex), "#")
+                tagSections = Split(alltagSubList(MaxSubIndex), "#")
                 rowStartOffset = 0
 
                 ' rowStartOffset ends as the number after "/" in the last tag of the group.
                 ' Example: "$1154$/1$;a;1#$1155$/2$;b;0" gives 2.
-                For Each subForeachChar In subFor3RowName
-                    If subForeachChar <> "" Then
-                        sSubNodeTag = Split(subForeachChar, ";")
+                For Each tmpVAL In tagSections
+                    If tmpVAL <> "" Then
+                        sSubNodeTag = Split(tmpVAL, ";")
 
                         If InStr(sSubNodeTag(0), "/") > 0 Then
                             'Prendo il valore a destra della barra'
@@ -596,13 +596,13 @@ Partial Module ExcelOOReport_V3
 
                 ' This is the number of rows left for the group. Example: EndCodeRow 40 and
                 ' GroupStartRow 12 leave 28.
-                CheckDisp = EndCodeRow - GroupStartRow
+                AvailableRows = EndCodeRow - GroupStartRow
 
                 ' canaddsub is False only before the very first group, so that group is placed on
                 ' Page 1 without a fit check. Every later group is tested against the rows left on
                 ' the page.
                 If canaddsub = True Then
-                    If reportOONeedNewFile(curWorkbook, CurrentRepeatableTitleKey, alltagFullList, MaxSubIndex, rowStartOffset, CheckDisp, stringaFindRowsList, insertrowonheader, rowIndex, fixedRows1233, insertrowonfooter) = True Then
+                    If reportOONeedNewFile(curWorkbook, CurrentRepeatableTitleKey, alltagFullList, MaxSubIndex, rowStartOffset, AvailableRows, PrevTag, insertrowonheader, rowIndex, fixedRows1233, insertrowonfooter) = True Then
 
                         newpage = True
                         pagestart = False
@@ -610,7 +610,7 @@ Partial Module ExcelOOReport_V3
                         canaddsub = False
                         GroupStartRow = 0
 
-                        strSubPageListCielingI = "Page " & SubIndex
+                        newPageName = "Page " & SubIndex
 
                         ' Before the page is closed, the page-level tags (records read before the
                         ' first group) are written into it with colour 0. Each finished page gets
@@ -621,18 +621,18 @@ Partial Module ExcelOOReport_V3
                                 'prendo il primo valore e lo spezzo sul ;
                                 sSubNodeTag = Split(sRowForeach, ";")
 
-                                OkMerge = True
+                                bFound = True
 
                                 If sSubNodeTag(2) = "0" Then
-                                    OkMerge = False
+                                    bFound = False
                                 End If
 
                                 '###Write Excel RAN Values into each SubPage/Sheet
-                                colorOk = varOOReplaceTextOnWorksheetV3(curWorkbook.getSheets().getByName(strSubPageListCielingI), sSubNodeTag(0), sSubNodeTag(1), 0, OkMerge)
+                                bContinue = varOOReplaceTextOnWorksheetV3(curWorkbook.getSheets().getByName(newPageName), sSubNodeTag(0), sSubNodeTag(1), 0, bFound)
                             End If
                         Next
 
-                        reportOODeleteCommands(curWorkbook, strSubPageListCielingI)
+                        reportOODeleteCommands(curWorkbook, newPageName)
 
                         If blnOOSingleFileReport = False Then
                             stringaTagXLS = ""
@@ -643,7 +643,7 @@ Partial Module ExcelOOReport_V3
                             curWorkbook.getCurrentController().Select(curWorkbook.getSheets().getByIndex(0))
                             curWorkbook.CurrentController.Select(curWorkbook.getSheets().getByIndex(0).getCellByPosition(1, 0))
 
-                            reportOOSave(desktop, MasterObjServiceManager, curWorkbook, CurrentPageSheetName_OO, NomeDellaPrimaScheda, SubIndex)
+                            reportOOSave(desktop, MasterObjServiceManager, curWorkbook, NomeDellaScheda, NomeDellaPrimaScheda, SubIndex)
 
                             ' curWorkbook is ByRef, so from here on the caller's reference points
                             ' to the newly loaded prototype.
@@ -669,9 +669,9 @@ Partial Module ExcelOOReport_V3
                             lunghezza = InStrRev(workChar, ".")
 
                             If lunghezza > 1 Then
-                                CurrentPageSheetName_OO = Left(workChar, lunghezza - 1) & Trim(Str(SubIndex)) & Mid(workChar, lunghezza)
+                                NomeDellaScheda = Left(workChar, lunghezza - 1) & Trim(Str(SubIndex)) & Mid(workChar, lunghezza)
                             Else
-                                CurrentPageSheetName_OO = workChar
+                                NomeDellaScheda = workChar
                             End If
 
 
@@ -689,8 +689,8 @@ Partial Module ExcelOOReport_V3
 
                             SubIndex = SubIndex + 1
 
-                            strSubPageListCielingI = "Page " & SubIndex
-                            curWorkbook.getSheets().copyByName("TEMPLATE", strSubPageListCielingI, 1)
+                            newPageName = "Page " & SubIndex
+                            curWorkbook.getSheets().copyByName("TEMPLATE", newPageName, 1)
 
                             'Legata allo spostamento
                             firstRowToRemove = StartCodeRow
@@ -704,7 +704,7 @@ Partial Module ExcelOOReport_V3
 
                             lastUsedRow = rngAddress.endrow
 
-                            mysheet = curWorkbook.getSheets().getByName(strSubPageListCielingI)
+                            mysheet = curWorkbook.getSheets().getByName(newPageName)
 
                             ' Rows are removed from the bottom up so each removal does not shift
                             ' the rows still to be removed. Only the rows above StartCodeRow
@@ -716,9 +716,9 @@ Partial Module ExcelOOReport_V3
                             StartCodeRow = 0
                         End If
 
-                        strSubPageListCielingI = "Page " & SubIndex
+                        newPageName = "Page " & SubIndex
 
-                        mysheet = curWorkbook.getSheets().getByName(strSubPageListCielingI)
+                        mysheet = curWorkbook.getSheets().getByName(newPageName)
 
                         If blnOOPrintHeaderOnlyFirstPage = False Then
                             If pagestart = False Then
@@ -742,16 +742,16 @@ Partial Module ExcelOOReport_V3
                             End If
                         End If
 
-                        strSubPageListCielingI = "Page " & SubIndex
+                        newPageName = "Page " & SubIndex
 
                         ' Unless pictures stay on the first page only, they are removed from each
                         ' new page. Otherwise the bitmap is placed again, either at the insert
                         ' point or through varOOAddBitmapSUM.
                         If blnOOBitmapOnlyFirstPage = False Then
-                            varOODeletePicture(curWorkbook, strSubPageListCielingI)
+                            varOODeletePicture(curWorkbook, newPageName)
                         Else
                             If blnOOBitmapInsertPoint = True Then
-                                varOOInsertBitmap(curWorkbook, curWorkbook.Sheets(strSubPageListCielingI), bs, r, cm, ae, readedLine)
+                                varOOInsertBitmap(curWorkbook, curWorkbook.Sheets(newPageName), bs, r, cm, ae, readedLine)
                             Else
                                 varOOAddBitmapSUM(MasterObjServiceManager, curWorkbook, readedLine)
                             End If
@@ -770,15 +770,15 @@ Partial Module ExcelOOReport_V3
                 If canaddsub = False Then
                     startrowglobal = GroupStartRow
                     CurrentRow = -1
-                    subFor3Counter = 1
+                    SubRowIndex = 1
 
                     canaddsub = True
                 End If
 
                 templateRowIndex = -1
-                subFor3Counter = 1
+                SubRowIndex = 1
 
-                templateRowList = Split(SheetNamePage_OO, "#")
+                templateRowList = Split(CodeTemplate, "#")
 
                 sSubNodeTag = Split(alltagSubList(MaxSubIndex), "#")
 
@@ -788,10 +788,10 @@ Partial Module ExcelOOReport_V3
                     startRowCheck = 1
                 End If
 
-                Flag1 = False
-                Flag2 = False
+                IsHeaderSeen = False
+                IsBodySeen = False
 
-                needNewFile = reportOONeedNewFile(curWorkbook, CurrentRepeatableTitleKey, alltagFullList, MaxSubIndex, rowStartOffset, CheckDisp, stringaFindRowsList, insertrowonheader, rowIndex, fixedRows1233, insertrowonfooter)
+                needNewFile = reportOONeedNewFile(curWorkbook, CurrentRepeatableTitleKey, alltagFullList, MaxSubIndex, rowStartOffset, AvailableRows, PrevTag, insertrowonheader, rowIndex, fixedRows1233, insertrowonfooter)
 
                 ' Rows past EndCodeRow are not written. The loop also ends when the template row
                 ' list is used up.
@@ -808,32 +808,32 @@ Partial Module ExcelOOReport_V3
 
                     CanAdd = True
 
-                    ' A 1231 row met before any other row is a header row (Flag3). Once a non-1231
-                    ' row has followed a header, every later 1231 row is a footer row (Flag4).
-                    ' Flag1 and Flag2 are reset for each group, so this split is made again per
-                    ' group.
+                    ' A 1231 row met before any other row is a header row (IsHeaderRow). Once a
+                    ' non-1231 row has followed a header, every later 1231 row is a footer row
+                    ' (IsFooterRow). IsHeaderSeen and IsBodySeen are reset for each group, so this
+                    ' split is made again per group.
                     If sRowForeachList(1) <> "1231" Then
-                        If Flag1 = True Then
-                            Flag2 = True
+                        If IsHeaderSeen = True Then
+                            IsBodySeen = True
                         End If
                     End If
-                    ' Flag 2 è quello per aggiungere le celle vuote'
+                    ' IsBodySeen è quello per aggiungere le celle vuote'
 
                     If sRowForeachList(1) = "1231" Then
-                        Flag3 = True
-                        Flag4 = False
+                        IsHeaderRow = True
+                        IsFooterRow = False
 
-                        If Flag2 = True Then
-                            Flag3 = False
-                            Flag4 = True
+                        If IsBodySeen = True Then
+                            IsHeaderRow = False
+                            IsFooterRow = True
                         End If
 
                         CanAdd = False
 
-                        ' Flag 3 e Flag 4 il 4 è cella zebrata del dettaglio Ao'
+                        ' IsHeaderRow e IsFooterRow, IsFooterRow è cella zebrata del dettaglio Ao'
 
-                        If Flag3 = True Then
-                            Flag1 = True
+                        If IsHeaderRow = True Then
+                            IsHeaderSeen = True
 
                             ' The header is repeated on a new page, or when this group's template
                             ' differs from the one whose header was written last.
@@ -851,7 +851,7 @@ Partial Module ExcelOOReport_V3
                         ' The footer is written when the next group uses another template, when
                         ' this is the last group, or when the remaining rows (EndCodeRow -
                         ' startrowglobal) call for a new page.
-                        If Flag4 = True Then
+                        If IsFooterRow = True Then
                             If MaxSubIndex < UBound(alltagFullList, 1) Then
                                 ' sub header group function
                                 If alltagFullList(MaxSubIndex) <> alltagFullList(MaxSubIndex + 1) Then
@@ -861,7 +861,7 @@ Partial Module ExcelOOReport_V3
                                 CanAdd = True
                             End If
 
-                            needNewFile = reportOONeedNewFile(curWorkbook, CurrentRepeatableTitleKey, alltagFullList, MaxSubIndex, rowStartOffset, EndCodeRow - startrowglobal, stringaFindRowsList, insertrowonheader, rowIndex, fixedRows1233, insertrowonfooter)
+                            needNewFile = reportOONeedNewFile(curWorkbook, CurrentRepeatableTitleKey, alltagFullList, MaxSubIndex, rowStartOffset, EndCodeRow - startrowglobal, PrevTag, insertrowonheader, rowIndex, fixedRows1233, insertrowonfooter)
 
                             If needNewFile = True Then
                                 CanAdd = True
@@ -882,12 +882,12 @@ Partial Module ExcelOOReport_V3
                     If CanAdd Then
 
                         If blnOOCopyPasteCreationMethod Then
-                            varOOCopyPaste(curWorkbook, alltagFullList, MaxSubIndex, sRowForeachList, SubIndex, strSubPageListCielingI, StartCodeColumn, startrowglobal)
+                            varOOCopyPaste(curWorkbook, alltagFullList, MaxSubIndex, sRowForeachList, SubIndex, newPageName, StartCodeColumn, startrowglobal)
                         Else
-                            varOOCreateTempSubTemplate(MasterObjServiceManager, curWorkbook, objControllerTemp, alltagFullList, MaxSubIndex, sRowForeachList, SubIndex, strSubPageListCielingI, StartCodeColumn, subFor3Counter)
+                            varOOCreateTempSubTemplate(MasterObjServiceManager, curWorkbook, objControllerTemp, alltagFullList, MaxSubIndex, sRowForeachList, SubIndex, newPageName, StartCodeColumn, SubRowIndex)
                         End If
 
-                        subFor3Counter = subFor3Counter + 1
+                        SubRowIndex = SubRowIndex + 1
                         startrowglobal = startrowglobal + 1
                     End If
 
@@ -912,45 +912,45 @@ Partial Module ExcelOOReport_V3
                 ' an error and ends in the handler.
                 For Each sRowForeach In sSubNodeTag
 
-                    subFor3RowNumber = Split(sRowForeach, ";")
+                    myTagVal = Split(sRowForeach, ";")
 
                     ' Tag "$1128$/1$" gives "1128" here. Its value must read "RGB(r,g,b)", and the
                     ' three parts are split on ",". The colour applies only to tags after it in
                     ' the same group, because it is reset to black for each group.
-                    If Mid(subFor3RowNumber(0), 2, 4) = "1128" Then
-                        dateTemp = Replace(Replace(subFor3RowNumber(1), ")", ""), "RGB(", "")
-                        sSubPageListCielingI = Split(dateTemp, ",")
+                    If Mid(myTagVal(0), 2, 4) = "1128" Then
+                        tmpTAG = Replace(Replace(myTagVal(1), ")", ""), "RGB(", "")
+                        colorParts = Split(tmpTAG, ",")
 
-                        BackColorCod = RGB(sSubPageListCielingI(0), sSubPageListCielingI(1), sSubPageListCielingI(2))
+                        BackColorCod = RGB(colorParts(0), colorParts(1), colorParts(2))
                     End If
 
                     'modifica: duplicate colour'
                     RowColor = BackColorCod
 
-                    If Mid(subFor3RowNumber(0), 2, 4) = "1154" Then
-                        RowColor = varOOFindRealRowColor(subFor3RowNumber(0), alltagSubList(MaxSubIndex))
+                    If Mid(myTagVal(0), 2, 4) = "1154" Then
+                        RowColor = varOOFindRealRowColor(myTagVal(0), alltagSubList(MaxSubIndex))
                     End If
 
-                    If Mid(subFor3RowNumber(0), 2, 4) = "1155" Then
-                        RowColor = varOOFindRealRowColor(subFor3RowNumber(0), alltagSubList(MaxSubIndex))
+                    If Mid(myTagVal(0), 2, 4) = "1155" Then
+                        RowColor = varOOFindRealRowColor(myTagVal(0), alltagSubList(MaxSubIndex))
                     End If
 
-                    OkMerge = True
-                    If subFor3RowNumber(2) = "0" Then
-                        OkMerge = False
+                    bFound = True
+                    If myTagVal(2) = "0" Then
+                        bFound = False
                     End If
 
-                    strSubPageListCielingI = "Page " & SubIndex
+                    newPageName = "Page " & SubIndex
 
                     ' The call repeats until it returns False. A call that kept returning True for
                     ' the same tag would never end this loop.
                     Do
                         If blnOOCopyPasteCreationMethod Then
-                            colorOk = varOOReplaceTextOnWorksheetV3(curWorkbook.getSheets().getByName(strSubPageListCielingI), subFor3RowNumber(0), subFor3RowNumber(1), RowColor, OkMerge)
+                            bContinue = varOOReplaceTextOnWorksheetV3(curWorkbook.getSheets().getByName(newPageName), myTagVal(0), myTagVal(1), RowColor, bFound)
                         Else
-                            colorOk = varOOReplaceTextOnWorksheetV3(curWorkbook.getSheets().getByName("TEMPSUBOO"), subFor3RowNumber(0), subFor3RowNumber(1), RowColor, OkMerge)
+                            bContinue = varOOReplaceTextOnWorksheetV3(curWorkbook.getSheets().getByName("TEMPSUBOO"), myTagVal(0), myTagVal(1), RowColor, bFound)
                         End If
-                    Loop While colorOk
+                    Loop While bContinue
                 Next
 
                 ' The next group starts on the row after the last one written.
@@ -960,11 +960,11 @@ Partial Module ExcelOOReport_V3
                 CurrentRepeatableTitleKey = alltagFullList(MaxSubIndex)
                 stringaTagXLS = stringaTagXLS & "!" & alltagFullList(MaxSubIndex) & "!"
 
-                stringaFindRowsList = Trim(alltagFullList(MaxSubIndex))
+                PrevTag = Trim(alltagFullList(MaxSubIndex))
             Next
         End If
 
-        strSubPageListCielingI = "Page " & SubIndex
+        newPageName = "Page " & SubIndex
 
         'Now Replace all Codes of any Sheet for a specific Page/Sheetname
         For Each sRowForeach In mergedcolumns
@@ -972,18 +972,18 @@ Partial Module ExcelOOReport_V3
                 'prendo il primo valore e lo spezzo sul ;
                 sSubNodeTag = Split(sRowForeach, ";")
 
-                OkMerge = True
+                bFound = True
 
                 If sSubNodeTag(2) = "0" Then
-                    OkMerge = False
+                    bFound = False
                 End If
 
                 '###Write Excel RAN Values into each SubPage/Sheet
-                colorOk = varOOReplaceTextOnWorksheetV3(curWorkbook.getSheets().getByName(strSubPageListCielingI), sSubNodeTag(0), sSubNodeTag(1), 0, OkMerge)
+                bContinue = varOOReplaceTextOnWorksheetV3(curWorkbook.getSheets().getByName(newPageName), sSubNodeTag(0), sSubNodeTag(1), 0, bFound)
             End If
         Next
 
-        reportOODeleteCommands(curWorkbook, strSubPageListCielingI)
+        reportOODeleteCommands(curWorkbook, newPageName)
 
         varOOClearSheets(curWorkbook)
 
@@ -1005,7 +1005,7 @@ Partial Module ExcelOOReport_V3
         curWorkbook.getCurrentController().Select(curWorkbook.getSheets().getByIndex(0))
         curWorkbook.CurrentController.Select(curWorkbook.getSheets().getByIndex(0).getCellByPosition(1, 0))
 
-        reportOOSave(desktop, MasterObjServiceManager, curWorkbook, CurrentPageSheetName_OO, NomeDellaPrimaScheda, SubIndex)
+        reportOOSave(desktop, MasterObjServiceManager, curWorkbook, NomeDellaScheda, NomeDellaPrimaScheda, SubIndex)
 
         Return curWorkbook
 
