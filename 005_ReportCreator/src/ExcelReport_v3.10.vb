@@ -39,7 +39,7 @@ Partial Module ExcelReport_V3
         Dim shOleObjName As String
         Dim AvailableRows, nWorksheet As Integer
         Dim nSection As Short
-        Dim ExcelSheetAttributes As String
+        Dim NomeDellaScheda As String
         Dim IsSamePageCode As Boolean
         Dim OleObj, PrevOleObj As Object
         Dim ShapeHeight As Integer
@@ -92,9 +92,9 @@ Partial Module ExcelReport_V3
         ' unchanged.
         cch = InStrRev(FilePrototipoNomeBase, ".", , vbBinaryCompare)
         If cch > 1 Then
-            ExcelSheetAttributes = Left(FilePrototipoNomeBase, cch - 1) & Trim(Str(PageNumber)) & Mid(FilePrototipoNomeBase, cch)
+            NomeDellaScheda = Left(FilePrototipoNomeBase, cch - 1) & Trim(Str(PageNumber)) & Mid(FilePrototipoNomeBase, cch)
         Else
-            ExcelSheetAttributes = FilePrototipoNomeBase
+            NomeDellaScheda = FilePrototipoNomeBase
         End If
 
         objPrevEndRowsHeight = 0
@@ -475,7 +475,7 @@ Partial Module ExcelReport_V3
 
                             Call varExcelReplaceBlankCodesOnAllWorksheets(FilePrototipo)
                             FilePrototipo.ActiveSheet.Range("A1").Select()
-                            Call reportExcelSave(FilePrototipo, ExcelSheetAttributes, NomeDellaPrimaScheda, PageNumber)
+                            Call reportExcelSave(FilePrototipo, NomeDellaScheda, NomeDellaPrimaScheda, PageNumber)
 
                             FilePrototipo.Close()
 
@@ -493,9 +493,9 @@ Partial Module ExcelReport_V3
 
                             cch = InStrRev(FilePrototipoNomeBase, ".", , vbBinaryCompare)
                             If cch > 1 Then
-                                ExcelSheetAttributes = Left(FilePrototipoNomeBase, cch - 1) & Trim(Str(PageNumber)) & Mid(FilePrototipoNomeBase, cch)
+                                NomeDellaScheda = Left(FilePrototipoNomeBase, cch - 1) & Trim(Str(PageNumber)) & Mid(FilePrototipoNomeBase, cch)
                             Else
-                                ExcelSheetAttributes = FilePrototipoNomeBase
+                                NomeDellaScheda = FilePrototipoNomeBase
                             End If
 
                             'apertura prototipo
@@ -889,7 +889,7 @@ Partial Module ExcelReport_V3
 
         FilePrototipo.ActiveSheet.Range("A1").Select()
 
-        Call reportExcelSave(FilePrototipo, ExcelSheetAttributes, NomeDellaPrimaScheda, PageNumber)
+        Call reportExcelSave(FilePrototipo, NomeDellaScheda, NomeDellaPrimaScheda, PageNumber)
 
         Exit Sub
 
