@@ -226,7 +226,7 @@ Module ExcelReport
         On Error GoTo err_Excel_AddBitmapSUM
         Dim IsVerticale As Boolean
         Dim immagine As Object
-        Dim OriginalMediumCalculated As Integer
+        Dim OriginalWidthCalculated As Integer
         Dim OriginalHeightCalculated As Integer
         Dim CurrentW As Excel.Worksheet
         Dim BitmapHeight As Double
@@ -282,7 +282,7 @@ Module ExcelReport
             CurrentW = CurrentWorkbook.Worksheets(sheetCounterClosest)
 
             OriginalHeightCalculated = CurrentW.Shapes.Item(shpCounterClosest).Height
-            OriginalMediumCalculated = CurrentW.Shapes.Item(shpCounterClosest).Width
+            OriginalWidthCalculated = CurrentW.Shapes.Item(shpCounterClosest).Width
             TargetLeft = CurrentW.Shapes.Item(shpCounterClosest).Left
             TargetTop = CurrentW.Shapes.Item(shpCounterClosest).Top
 
@@ -303,7 +303,7 @@ Module ExcelReport
             CurrentW.Shapes.Item(shpCounterClosest).Delete()
 
             FaktorH = immagine.Height / OriginalHeightCalculated
-            FaktorW = immagine.Width / OriginalMediumCalculated
+            FaktorW = immagine.Width / OriginalWidthCalculated
 
             ' Dividing by the larger ratio makes both sides fit. A 800x600 picture in a 200x100
             ' frame gives ratios 4 and 6; using 6 yields 133.3x100.
@@ -328,7 +328,7 @@ Module ExcelReport
             IsVerticale = False
             ' The picture is rotated when frame and picture disagree on orientation. A square
             ' frame counts as portrait.
-            If OriginalMediumCalculated > OriginalHeightCalculated Then
+            If OriginalWidthCalculated > OriginalHeightCalculated Then
                 If ImmagineWidth < ImmagineHeight Then
                     IsVerticale = True
                 End If
@@ -341,8 +341,8 @@ Module ExcelReport
             If IsVerticale Then
                 ' Left and Top describe the box before rotation. A 200x100 frame with a 75x100
                 ' picture gives Left = TargetLeft + 50 + 62.5.
-                immagine.Left = TargetLeft - ((OriginalHeightCalculated - OriginalMediumCalculated) / 2) + (OriginalMediumCalculated - BitmapWidth) / 2
-                immagine.Top = TargetTop - ((OriginalMediumCalculated - OriginalHeightCalculated) / 2) + (OriginalHeightCalculated - BitmapHeight) / 2
+                immagine.Left = TargetLeft - ((OriginalHeightCalculated - OriginalWidthCalculated) / 2) + (OriginalWidthCalculated - BitmapWidth) / 2
+                immagine.Top = TargetTop - ((OriginalWidthCalculated - OriginalHeightCalculated) / 2) + (OriginalHeightCalculated - BitmapHeight) / 2
                 immagine.IncrementRotation(-90)
             End If
         End If
@@ -625,7 +625,7 @@ err_Excel_ReplaceText_OnWorksheet_Originale:
         Dim PercorsoEstratto As Object
         Dim FilenameSP As String
         Dim temppath As String
-        Dim faxModem As String
+        Dim PrinterName As String
         Dim CounterSchedaInCorso As Int16
 
         Dim Workbook_Matrixs As Workbook_Matrixs_struct
@@ -641,8 +641,8 @@ err_Excel_ReplaceText_OnWorksheet_Originale:
         Dim retValue As Boolean
         Dim currentdas As String
 
-        Dim ws As Object
-        Dim nameArr As Object
+        Dim pdfExcelApp As Object
+        Dim pdfWorkbook As Object
         Dim Ws_Counter As Int16
         Dim wCounter As Int16
 
@@ -1024,14 +1024,14 @@ err_Excel_ReplaceText_OnWorksheet_Originale:
                     CurrentWorkbook.SaveAs(NomeDellaPrimaScheda_Temp, FileFormat:=Excel.XlFileFormat.xlHTML)
                 ElseIf OutputReportPDF Then
                     'Converte in PDF
-                    faxModem = "PDFCreator"
+                    PrinterName = "PDFCreator"
 
                     ' If this printer is absent, nothing is written for this file. Otherwise the
                     ' workbook is saved as .xls under the application's tmp folder and printed
                     ' from a second hidden Excel instance. The printer, not this code, decides
                     ' where the PDF is written. For example, "C:\out\scheda2.pdf" is saved as
                     ' "<app>/tmp/scheda2.xls".
-                    If PrinterExists(faxModem) Then
+                    If PrinterExists(PrinterName) Then
                         temppath = NomeDellaPrimaScheda_Temp
                         temppath = Replace(temppath, "\", "/")
 
@@ -1042,14 +1042,14 @@ err_Excel_ReplaceText_OnWorksheet_Originale:
 
                         CurrentWorkbook.SaveAs(FilenameSP)
 
-                        ws = CreateObject("Excel.Application")
-                        ws.Visible = False
-                        ws.Application.ScreenUpdating = False
-                        ws.Application.DisplayAlerts = False
-                        nameArr = ws.Workbooks.Open(FilenameSP, True, True)
-                        nameArr.PrintOut(Preview:=False, ActivePrinter:="PDFCreator")
-                        nameArr.Close()
-                        ws.Quit()
+                        pdfExcelApp = CreateObject("Excel.Application")
+                        pdfExcelApp.Visible = False
+                        pdfExcelApp.Application.ScreenUpdating = False
+                        pdfExcelApp.Application.DisplayAlerts = False
+                        pdfWorkbook = pdfExcelApp.Workbooks.Open(FilenameSP, True, True)
+                        pdfWorkbook.PrintOut(Preview:=False, ActivePrinter:="PDFCreator")
+                        pdfWorkbook.Close()
+                        pdfExcelApp.Quit()
                     End If
                 Else
                     CurrentWorkbook.SaveAs(NomeDellaPrimaScheda_Temp)
@@ -1166,8 +1166,8 @@ err_Excel_ReplaceText_OnWorksheet_Originale:
             ElseIf OutputReportHTML Then
                 CurrentWorkbook.SaveAs(NomeDellaPrimaScheda_Temp, FileFormat:=Excel.XlFileFormat.xlHTML)
             ElseIf OutputReportPDF Then
-                faxModem = "PDFCreator"
-                If PrinterExists(faxModem) Then
+                PrinterName = "PDFCreator"
+                If PrinterExists(PrinterName) Then
                     temppath = NomeDellaPrimaScheda_Temp
                     temppath = Replace(temppath, "\", "/")
 
@@ -1178,14 +1178,14 @@ err_Excel_ReplaceText_OnWorksheet_Originale:
 
                     CurrentWorkbook.SaveAs(FilenameSP)
 
-                    ws = CreateObject("Excel.Application")
-                    ws.Visible = False
-                    ws.Application.ScreenUpdating = False
-                    ws.Application.DisplayAlerts = False
-                    nameArr = ws.Workbooks.Open(FilenameSP, True, True)
-                    nameArr.PrintOut(Preview:=False, ActivePrinter:="PDFCreator")
-                    nameArr.Close()
-                    ws.Quit()
+                    pdfExcelApp = CreateObject("Excel.Application")
+                    pdfExcelApp.Visible = False
+                    pdfExcelApp.Application.ScreenUpdating = False
+                    pdfExcelApp.Application.DisplayAlerts = False
+                    pdfWorkbook = pdfExcelApp.Workbooks.Open(FilenameSP, True, True)
+                    pdfWorkbook.PrintOut(Preview:=False, ActivePrinter:="PDFCreator")
+                    pdfWorkbook.Close()
+                    pdfExcelApp.Quit()
                 End If
             Else
                 CurrentWorkbook.SaveAs(NomeDellaPrimaScheda_Temp)
@@ -1313,7 +1313,7 @@ err_Excel_CaricaFileEdAggiorna:
 
         Dim oServiceManager
         Dim oDispatcher
-        Dim oDocument
+        Dim oDesktop
         Dim dummy()
 
         ReDim dummy(4)
@@ -1402,13 +1402,13 @@ err_Excel_CaricaFileEdAggiorna:
                 If loadResult Then
                     ExcelApp_Prof = CreateObject("com.sun.star.ServiceManager")
 
-                    oDocument = ExcelApp_Prof.createInstance("com.sun.star.frame.Desktop")
+                    oDesktop = ExcelApp_Prof.createInstance("com.sun.star.frame.Desktop")
                     wdummy(0) = ExcelApp_Prof.Bridge_GetStruct("com.sun.star.beans.PropertyValue")
                     wdummy(0).Name = "Hidden"
                     wdummy(0).Value = False
-                    Load = oDocument.loadcomponentfromurl("file:///" + globalUltimaSchedaSalvata, "_blank", 0, wdummy)
+                    Load = oDesktop.loadcomponentfromurl("file:///" + globalUltimaSchedaSalvata, "_blank", 0, wdummy)
 
-                    oFrame = oDocument.ActiveFrame()
+                    oFrame = oDesktop.ActiveFrame()
                     eContainerf = oFrame.GetContainerWindow()
                     eContainerf.setvisible(True)
                 End If
