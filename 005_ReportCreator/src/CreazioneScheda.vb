@@ -400,7 +400,7 @@ Err_Message:
         Dim wordOpened As Boolean
         wordOpened = False
 
-        Dim anObject, wordApplication As Object
+        Dim anObject, wordDocument As Object
 
         Dim nomeRTF, nomeDelPrototipo As String
 
@@ -424,9 +424,9 @@ Err_Message:
         wasOpened = True
         ' The prototype opens read-only, so results are written only through SaveAs under new
         ' names.
-        wordApplication = anObject.Documents.Open(nomeDelPrototipo, True, True)
+        wordDocument = anObject.Documents.Open(nomeDelPrototipo, True, True)
         ' The output format comes from OutputReportHTML and OutputReportPDF, set by CaricaScheda.
-        CaricaFileEdAggiorna(wordApplication, intFilenumberCarica, anObject, nomeDelPrototipo, nomeRTF, converHTML)
+        CaricaFileEdAggiorna(wordDocument, intFilenumberCarica, anObject, nomeDelPrototipo, nomeRTF, converHTML)
 
         FileClose(intFilenumberCarica)
         wordOpened = False
@@ -504,7 +504,7 @@ Uscita:
         Dim LeftShapeOriginal, topShapeOriginal As Single
         Dim ccursorInLineShape As word.InlineShape ' rappresenta il documento in formato inline
         Dim shapeNewInline As word.Shape ' rappresenta lo shape che gestisce l'oggetto che si desidera sostituire
-        Dim HeigtNewImage As Boolean
+        Dim DaRuotare As Boolean
 
         If isInlineShape Then
             ' Identificazione delle proporzioni dell'oggetto originale da sostituire.
@@ -514,11 +514,11 @@ Uscita:
 
             ' Identificazione dell'ultima posizione del cursore deve essere inserito il nuovo elemento --> Indicazione  di
             ' inserimento di un nuovo elemento di tipo inline shape.
-            HeigtNewImage = BitmapDaRuotare(NameFile, WidthShapeOriginal, HeightShapeOriginal)
+            DaRuotare = BitmapDaRuotare(NameFile, WidthShapeOriginal, HeightShapeOriginal)
 
             ' The inline path is used unless the picture needs rotating and Versione3DInspect is
             ' set.
-            If Not HeigtNewImage Or Not Versione3DInspect Then
+            If Not DaRuotare Or Not Versione3DInspect Then
                 ' Generazione:
                 ' - del file nel caso in cui l'immagine non necessita di essere ruotata in quanto di altezza maggiore della
                 '   larghezza
@@ -561,7 +561,7 @@ Uscita:
                 shapeNewInline.Left = LeftShapeOriginal
                 shapeNewInline.Top = topShapeOriginal
 
-                If Not HeigtNewImage Then ' Caso in cui non è necessaria la rotazione dell'immagine
+                If Not DaRuotare Then ' Caso in cui non è necessaria la rotazione dell'immagine
                     shapeNew = CurrentDocument.Shapes.AddPicture(NameFile, False, True,
                                                                  LeftShapeOriginal, topShapeOriginal,
                                                                  WidthShapeOriginal, HeightShapeOriginal,
@@ -599,9 +599,9 @@ Uscita:
 
             ' Identificazione dell'ultima posizione del cursore deve essere inserito il nuovo elemento --> Indicazione
             '  di inserimento di un nuovo elemento di tipo shape.
-            HeigtNewImage = BitmapDaRuotare(NameFile, WidthShapeOriginal, HeightShapeOriginal)
+            DaRuotare = BitmapDaRuotare(NameFile, WidthShapeOriginal, HeightShapeOriginal)
 
-            If Not HeigtNewImage Then
+            If Not DaRuotare Then
                 ' Generazione del file nel caso in cui l'immagine non necessita di essere ruotata
                 ' Aggiunta di un elemento tipo bitmap all'oggetto ccorrente (word).
                 shapeNew = CurrentDocument.Shapes.AddPicture(NameFile, False, True, LeftShapeOriginal, _
@@ -646,9 +646,9 @@ Err_Message:
         ' Blocco che calcola l'immagine maggiore  se e' presente piu' di una immagine
         '
         Dim j As Short
-        Dim MaxHeigth As Short = 0
+        Dim maxIndexInline As Short = 0
         Dim HeightInshape As Double = -1
-        Dim WidthShape As Double
+        Dim HeightShape As Double
         Dim maxIndex As Short
         Dim MaxArray As Short
         Dim NrShapes As Short
@@ -662,13 +662,12 @@ Err_Message:
             For j = 1 To MaxArray
                 If j = 1 Then
                     HeightInshape = CurrentDocument.InlineShapes(j).Height
-                    ' MaxHeigth holds the index of the tallest inline shape, not a height. The
-                    ' strict "<" below keeps the first one on ties.
-                    MaxHeigth = 1
+                    ' The strict "<" below keeps the first one on ties.
+                    maxIndexInline = 1
                 Else
                     If HeightInshape < CurrentDocument.InlineShapes(j).Height Then
                         HeightInshape = CurrentDocument.InlineShapes(j).Height
-                        MaxHeigth = j
+                        maxIndexInline = j
                     End If
                 End If
             Next
@@ -677,19 +676,18 @@ Err_Message:
 
         ' Calcolo del valore massimo di eventuali shape
         maxIndex = 0
-        WidthShape = -1
+        HeightShape = -1
 
         NrShapes = CurrentDocument.Shapes.Count
         If NrShapes > 0 Then
 
             For j = 1 To NrShapes
                 If j = 1 Then
-                    ' WidthShape holds the tallest floating shape's height.
-                    WidthShape = CurrentDocument.Shapes(j).Height
+                    HeightShape = CurrentDocument.Shapes(j).Height
                     maxIndex = 1
                 Else
-                    If WidthShape < CurrentDocument.Shapes(j).Height Then
-                        WidthShape = CurrentDocument.Shapes(j).Height
+                    If HeightShape < CurrentDocument.Shapes(j).Height Then
+                        HeightShape = CurrentDocument.Shapes(j).Height
                         maxIndex = j
                     End If
                 End If
@@ -703,13 +701,13 @@ Err_Message:
         If NrShapes > 0 Or MaxArray > 0 Then
             ' -1 marks an empty collection, so the other kind wins. On equal heights the inline
             ' shape is replaced.
-            If WidthShape > HeightInshape Then
+            If HeightShape > HeightInshape Then
                 ' Se lo shape più grande è di tipo shape
                 j = maxIndex
                 SubstititeShape(CurrentDocument, j, False, NameFile)
 
             Else
-                j = MaxHeigth
+                j = maxIndexInline
                 SubstititeShape(CurrentDocument, j, True, NameFile)
             End If
 
