@@ -9,7 +9,7 @@ Module ExcelReport_V3
     Public Function varExcelGetHowManyFixedRows(ByRef wb As Object, ByRef wks As Object, ByVal Tag As String) As String
         On Error GoTo ErrorHandler
 
-        Dim lRow As Integer
+        Dim tagCol As Integer
         Dim lCol As Integer
         Dim nFixedRows As Integer
         Dim FoundRow As Integer
@@ -28,8 +28,8 @@ Module ExcelReport_V3
         Do While Trim$(r) <> ""
             ' Find starts after column A, so it gets the first non-empty cell to the right in this
             ' row, or wraps back to A when the row holds nothing else.
-            lRow = wks.Rows(nRow).Find(What:="*", After:=wks.Cells(nRow, 1), SearchDirection:=Excel.XlSearchDirection.xlNext, SearchOrder:=Excel.XlSearchOrder.xlByColumns).Column
-            tx = wks.Cells(nRow, lRow).Value
+            tagCol = wks.Rows(nRow).Find(What:="*", After:=wks.Cells(nRow, 1), SearchDirection:=Excel.XlSearchDirection.xlNext, SearchOrder:=Excel.XlSearchOrder.xlByColumns).Column
+            tx = wks.Cells(nRow, tagCol).Value
             If Trim$(r) = Tag Then
                 'Tag check
                 If InStr(tx, "/") > 0 Then

@@ -13,7 +13,7 @@ Partial Module ExcelReport_V3
 
         ' Int16 overflows past row 32767, which also jumps to ErrOp.
         Dim y, c, lastcolumn As Int16
-        Dim rowfound, colfound As Int16
+        Dim rowfound, nextRow As Int16
         Dim accessCode As String
         Dim stopriga As Boolean
         Dim rigavuota As Boolean
@@ -29,36 +29,36 @@ Partial Module ExcelReport_V3
 
         stopriga = True
         rigavuota = False
-        ' colfound holds a row number. Rows below the last value are scanned one at a time, and
-        ' the scan stops at the first row with no border in columns 1 to lastcolumn.
-        colfound = y
+        ' Rows below the last value are scanned one at a time, and the scan stops at the first
+        ' row with no border in columns 1 to lastcolumn.
+        nextRow = y
         Do While stopriga
-            colfound = colfound + 1
+            nextRow = nextRow + 1
             stopriga = False
             For c = 1 To lastcolumn
                 accessCode = varColNumConvert(c)
-                If wb.Worksheets("SUBXLS").Range(accessCode & colfound).Borders(XlBordersIndex.xlDiagonalDown).LineStyle <> Constants.xlNone Then
+                If wb.Worksheets("SUBXLS").Range(accessCode & nextRow).Borders(XlBordersIndex.xlDiagonalDown).LineStyle <> Constants.xlNone Then
                     stopriga = True
                 End If
-                If wb.Worksheets("SUBXLS").Range(accessCode & colfound).Borders(XlBordersIndex.xlDiagonalUp).LineStyle <> Constants.xlNone Then
+                If wb.Worksheets("SUBXLS").Range(accessCode & nextRow).Borders(XlBordersIndex.xlDiagonalUp).LineStyle <> Constants.xlNone Then
                     stopriga = True
                 End If
-                If wb.Worksheets("SUBXLS").Range(accessCode & colfound).Borders(XlBordersIndex.xlEdgeLeft).LineStyle <> Constants.xlNone Then
+                If wb.Worksheets("SUBXLS").Range(accessCode & nextRow).Borders(XlBordersIndex.xlEdgeLeft).LineStyle <> Constants.xlNone Then
                     stopriga = True
                 End If
-                If wb.Worksheets("SUBXLS").Range(accessCode & colfound).Borders(XlBordersIndex.xlEdgeTop).LineStyle <> Constants.xlNone Then
+                If wb.Worksheets("SUBXLS").Range(accessCode & nextRow).Borders(XlBordersIndex.xlEdgeTop).LineStyle <> Constants.xlNone Then
                     stopriga = True
                 End If
-                If wb.Worksheets("SUBXLS").Range(accessCode & colfound).Borders(XlBordersIndex.xlEdgeBottom).LineStyle <> Constants.xlNone Then
+                If wb.Worksheets("SUBXLS").Range(accessCode & nextRow).Borders(XlBordersIndex.xlEdgeBottom).LineStyle <> Constants.xlNone Then
                     stopriga = True
                 End If
-                If wb.Worksheets("SUBXLS").Range(accessCode & colfound).Borders(XlBordersIndex.xlEdgeRight).LineStyle <> Constants.xlNone Then
+                If wb.Worksheets("SUBXLS").Range(accessCode & nextRow).Borders(XlBordersIndex.xlEdgeRight).LineStyle <> Constants.xlNone Then
                     stopriga = True
                 End If
                 If stopriga = True Then Exit For
             Next
             If stopriga = True Then
-                y = colfound
+                y = nextRow
                 rigavuota = True
                 isSubXLSBottomValued = False
             End If

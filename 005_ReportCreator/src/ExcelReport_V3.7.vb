@@ -325,7 +325,7 @@ ErrorHandler:
 		Dim tmpheight As Integer
 		Dim tmpwidth As Integer
 		Dim tmpleft As Integer
-		Dim tmpright As Integer
+		Dim tmptop As Integer
 		Dim redefined As Boolean
 		
 		Dim typeIns As Short
@@ -372,7 +372,7 @@ ErrorHandler:
 			tmpheight = CInt(wks.Shapes.Item(maxshape).Height)
 			tmpwidth = CInt(wks.Shapes.Item(maxshape).Width)
 			tmpleft = CInt(wks.Shapes.Item(maxshape).Left)
-			tmpright = CInt(wks.Shapes.Item(maxshape).Top)
+			tmptop = CInt(wks.Shapes.Item(maxshape).Top)
 			varReadImageInfo(NameFile)
 
 			lastMatrixcolumns = m_Width
@@ -381,7 +381,7 @@ ErrorHandler:
 			typeIns = 2
 			
 			If typeIns = 2 Then
-				image = wks.Shapes.AddPicture(NameFile, MsoTriState.msoFalse, MsoTriState.msoTrue, tmpleft, tmpright, lastMatrixcolumns, lastMatrixRows)
+				image = wks.Shapes.AddPicture(NameFile, MsoTriState.msoFalse, MsoTriState.msoTrue, tmpleft, tmptop, lastMatrixcolumns, lastMatrixRows)
 			Else
 				image = wks.Shapes.AddOLEObject(ClassType:=System.Reflection.Missing.Value, Filename:=NameFile, Link:=False, DisplayAsIcon:=False)
 			End If
@@ -399,7 +399,7 @@ ErrorHandler:
 			End If
 			
 			image.Left = tmpleft
-			image.Top = tmpright
+			image.Top = tmptop
 			
 			currheight = image.Height
 			currwidth = image.Width
@@ -424,7 +424,7 @@ ErrorHandler:
 			End If
 			If redefined Then
 				image.Left = tmpleft - ((tmpheight - tmpwidth) / 2) + ((tmpwidth - currwidth) / 2)
-				image.Top = tmpright - ((tmpwidth - tmpheight) / 2) + ((tmpheight - currheight) / 2)
+				image.Top = tmptop - ((tmpwidth - tmpheight) / 2) + ((tmpheight - currheight) / 2)
 				image.IncrementRotation(-90)
 			End If
 			

@@ -31,7 +31,7 @@ err_:
 
         On Error GoTo err_
 
-        Dim reportlines As String, filedate As String
+        Dim pdffile As String, htmlfile As String
 
         Dim fldrs() As String
 
@@ -40,28 +40,28 @@ err_:
         End If
 
         If OutputReportHTML Then
-            filedate = Replace(NomeDellaPrimaScheda, "\", "/")
-            fldrs = Split(filedate, "/")
-            filedate = fldrs(UBound(fldrs))
+            htmlfile = Replace(NomeDellaPrimaScheda, "\", "/")
+            fldrs = Split(htmlfile, "/")
+            htmlfile = fldrs(UBound(fldrs))
             ' The first file keeps its bare name. Later ones get the number minus one:
             ' "Report.HTML" with number 3 becomes "Report2.HTML". The match is case-sensitive.
             If currentfilenumber - 1 > 0 Then
-                filedate = Replace(filedate, ".HTML", CStr(currentfilenumber - 1) & ".HTML")
+                htmlfile = Replace(htmlfile, ".HTML", CStr(currentfilenumber - 1) & ".HTML")
             End If
-            fldrs(UBound(fldrs)) = filedate
-            filedate = Join(fldrs, "/")
-            curWorkbook.SaveAs(filedate, xlHTML)
+            fldrs(UBound(fldrs)) = htmlfile
+            htmlfile = Join(fldrs, "/")
+            curWorkbook.SaveAs(htmlfile, xlHTML)
         End If
 
         If OutputReportPDF Then
             ' Without this printer, no PDF is produced and no error is raised.
             If varPrinterExists("PDFCreator") Then
                 NomeDellaScheda = Replace(NomeDellaScheda, ".xls", ".pdf")
-                reportlines = NomeDellaScheda
-                reportlines = Replace(reportlines, "\", "/")
-                fldrs = Split(reportlines, "/")
-                reportlines = My.Application.Info.DirectoryPath & "\tmp\" & fldrs(UBound(fldrs))
-                curWorkbook.SaveAs(reportlines)
+                pdffile = NomeDellaScheda
+                pdffile = Replace(pdffile, "\", "/")
+                fldrs = Split(pdffile, "/")
+                pdffile = My.Application.Info.DirectoryPath & "\tmp\" & fldrs(UBound(fldrs))
+                curWorkbook.SaveAs(pdffile)
                 curWorkbook.PrintOut(Preview:=False, ActivePrinter:="PDFCreator")
             End If
         End If
