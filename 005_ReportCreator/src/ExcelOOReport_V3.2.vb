@@ -66,7 +66,7 @@ Err_Handler:
         Dim ind As Short = -1
         Dim i As Short
         Dim indh As Integer = 0
-        Dim account
+        Dim shape
         Dim sheet
         Dim drawPage
 
@@ -74,9 +74,9 @@ Err_Handler:
         objDocController.setActiveSheet(sheet)
         drawPage = sheet.getDrawpage
         For i = 0 To drawPage.getCount - 1 'Shape
-            account = drawPage.getByIndex(i)
+            shape = drawPage.getByIndex(i)
             If ind = -1 Then
-                indh = account.Size.Height
+                indh = shape.Size.Height
                 ind = i
             ElseIf indh < drawPage.getByIndex(i).Size.Height Then
                 indh = drawPage.getByIndex(i).Size.Height
@@ -85,8 +85,8 @@ Err_Handler:
         Next i
         If ind > -1 Then
 
-            account = drawPage.getByIndex(ind)
-            account.dispose()
+            shape = drawPage.getByIndex(ind)
+            shape.dispose()
         End If
 
 

@@ -9,7 +9,7 @@ Partial Module ExcelOOReport_V3
 
         Dim objCellrangeaddress1
         Dim args(0)
-        Dim Dim_rowcount As String
+        Dim colLetter As String
         Dim rc, cc As Integer
         Dim m As Short
         Dim varOOCursor
@@ -71,8 +71,8 @@ Partial Module ExcelOOReport_V3
 
         'Imposto la dimensione delle colonne
         For m = 1 To 30
-            Dim_rowcount = varColNumConvert(m)
-            wsFoglioDest.Columns(Dim_rowcount & ":" & Dim_rowcount).Width = wsFoglioOrig.Columns(Dim_rowcount & ":" & Dim_rowcount).Width
+            colLetter = varColNumConvert(m)
+            wsFoglioDest.Columns(colLetter & ":" & colLetter).Width = wsFoglioOrig.Columns(colLetter & ":" & colLetter).Width
         Next m
 
         'Dati cancellati

@@ -238,31 +238,31 @@ errHandler:
 
         On Error GoTo errorHandler
         Dim nCellValue As Object
-        Dim nIndex As Boolean
-        Dim nFromNull As Boolean
+        Dim blnFound As Boolean
+        Dim blnFinished As Boolean
 
-        nFromNull = False
-        nIndex = False
+        blnFinished = False
+        blnFound = False
         Dim sReturnValue As String = ""
-        Dim nIndex2 As Short
+        Dim intRow As Short
 
-        nIndex2 = 1
-        Do While (Trim(CStr(wks.getCellByPosition(0, nIndex2).getstring)) <> "")
-            nCellValue = wks.getCellByPosition(0, nIndex2)
-            ' Once a matching run has ended, nFromNull blocks any later matches.
-            If (Trim(nCellValue.getstring) = Tag) And nFromNull = False Then
-                nIndex = True
+        intRow = 1
+        Do While (Trim(CStr(wks.getCellByPosition(0, intRow).getstring)) <> "")
+            nCellValue = wks.getCellByPosition(0, intRow)
+            ' Once a matching run has ended, blnFinished blocks any later matches.
+            If (Trim(nCellValue.getstring) = Tag) And blnFinished = False Then
+                blnFound = True
                 If (Trim(sReturnValue) <> "") Then
                     sReturnValue = sReturnValue & ";"
                 End If
 
-                sReturnValue = sReturnValue & CStr(nIndex2)
+                sReturnValue = sReturnValue & CStr(intRow)
             Else
-                If nIndex = True Then
-                    nFromNull = True
+                If blnFound = True Then
+                    blnFinished = True
                 End If
             End If
-            nIndex2 = nIndex2 + 1
+            intRow = intRow + 1
         Loop
 
         varOOGetHeaderRows = sReturnValue

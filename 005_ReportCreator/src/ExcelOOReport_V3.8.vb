@@ -49,26 +49,26 @@ Err_Handler:
     Public Sub templateOOFindCommands(ByRef curWorkbook As Object, ByVal shtTemplate As String)
         On Error GoTo Err_Handler
 
-        Dim pippo As Object
+        Dim wks As Object
 
         ' GESTIONE DELLA TEMPLATE: controllo se esiste un layout condizionale impostato nel sottoreport
-        pippo = curWorkbook.getSheets().getByName(shtTemplate)
+        wks = curWorkbook.getSheets().getByName(shtTemplate)
 
         ' These are module-level flags. If a lookup fails, the handler skips the rest and later
         ' flags keep their values from the previous template.
-        blnOOHeaderOnlyInFirstPage = varOOFindTextOnWorksheet(pippo, "$1223$")
-        blnOONewPageAfterSubTemplate = varOOFindTextOnWorksheet(pippo, "$1224$")
-        blnOOSingleFileReport = varOOFindTextOnWorksheet(pippo, "$1225$")
-        blnOOPrintHeaderOnlyFirstPage = varOOFindTextOnWorksheet(pippo, "$1226$")
+        blnOOHeaderOnlyInFirstPage = varOOFindTextOnWorksheet(wks, "$1223$")
+        blnOONewPageAfterSubTemplate = varOOFindTextOnWorksheet(wks, "$1224$")
+        blnOOSingleFileReport = varOOFindTextOnWorksheet(wks, "$1225$")
+        blnOOPrintHeaderOnlyFirstPage = varOOFindTextOnWorksheet(wks, "$1226$")
         ' Bitmaps appear on the first page only exactly when the header does.
         blnOOBitmapOnlyFirstPage = blnOOPrintHeaderOnlyFirstPage
-        blnOOCopyPasteCreationMethod = varOOFindTextOnWorksheet(pippo, "$1228$")
-        blnOOBitmapInsertPoint = varOOFindTextOnWorksheet(pippo, "$1229$")
+        blnOOCopyPasteCreationMethod = varOOFindTextOnWorksheet(wks, "$1228$")
+        blnOOBitmapInsertPoint = varOOFindTextOnWorksheet(wks, "$1229$")
 
-        rowOOBitmapInsertPoint = varOOFindTextRowOnWorksheet(pippo, "$1229$")
-        colOOBitmapInsertPoint = varOOFindTextColumnOnWorksheet(pippo, "$1229$")
-        widthOOBitmapInsert = varOOFindTextValueOnWorksheet(pippo, "1229W")
-        heightOOBitmapInsert = varOOFindTextValueOnWorksheet(pippo, "1229H")
+        rowOOBitmapInsertPoint = varOOFindTextRowOnWorksheet(wks, "$1229$")
+        colOOBitmapInsertPoint = varOOFindTextColumnOnWorksheet(wks, "$1229$")
+        widthOOBitmapInsert = varOOFindTextValueOnWorksheet(wks, "1229W")
+        heightOOBitmapInsert = varOOFindTextValueOnWorksheet(wks, "1229H")
 
         ' Whatever $1228$ says, the copy/paste method is always switched on.
         blnOOCopyPasteCreationMethod = True ' Temporary force to copy/paste method
@@ -90,28 +90,28 @@ Err_Handler:
     Public Sub reportOODeleteCommands(ByRef curWorkbook As Object, ByVal pname As String)
         On Error GoTo Err_Handler
 
-        Dim pippo As Object
+        Dim wks As Object
         Dim blnReplaced As Boolean
 
         ' GESTIONE DELLA Schema: rimuovo ogni traccia della formattazione condizionale impostata per il PDF
-        pippo = curWorkbook.getSheets().getByName(pname)
+        wks = curWorkbook.getSheets().getByName(pname)
 
         ' pdf template commands
-        blnReplaced = varOOReplaceTextOnWorksheetV3(pippo, "$1220$", "", 0, False, False, "")
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1220$", "", 0, False, False, "")
         ' Return values are ignored, so a marker that is not present is not an error.
-        blnReplaced = varOOReplaceTextOnWorksheetV3(pippo, "$1221$", "", 0, False, False, "")
-        blnReplaced = varOOReplaceTextOnWorksheetV3(pippo, "$1222$", "", 0, False, False, "")
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1221$", "", 0, False, False, "")
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1222$", "", 0, False, False, "")
 
         ' scheda template commands
-        blnReplaced = varOOReplaceTextOnWorksheetV3(pippo, "$1223$", "", 0, False, False, "") ' Force rows ONLY on first page
-        blnReplaced = varOOReplaceTextOnWorksheetV3(pippo, "$1224$", "", 0, False, False, "")  ' INSERT PAGE BREAK AFTER ANY SUB-TEMPLATE
-        blnReplaced = varOOReplaceTextOnWorksheetV3(pippo, "$1225$", "", 0, False, False, "")  ' Read configuration to handle printing layout to a single file
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1223$", "", 0, False, False, "") ' Force rows ONLY on first page
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1224$", "", 0, False, False, "")  ' INSERT PAGE BREAK AFTER ANY SUB-TEMPLATE
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1225$", "", 0, False, False, "")  ' Read configuration to handle printing layout to a single file
 
-        blnReplaced = varOOReplaceTextOnWorksheetV3(pippo, "$1226$", "", 0, False, False, "") ' Print header on first page only
-        blnReplaced = varOOReplaceTextOnWorksheetV3(pippo, "$1227$", "", 0, False, False, "")
-        blnReplaced = varOOReplaceTextOnWorksheetV3(pippo, "$1242$", "", 0, False, False, "")
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1226$", "", 0, False, False, "") ' Print header on first page only
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1227$", "", 0, False, False, "")
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1242$", "", 0, False, False, "")
 
-        blnReplaced = varOOReplaceTextOnWorksheetV3(pippo, "$1229$", "", 0, False, False, "") ' Enable/disable insert charts into report
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1229$", "", 0, False, False, "") ' Enable/disable insert charts into report
 
         Exit Sub
 Err_Handler:
