@@ -317,12 +317,12 @@ Err_Message:
             If index > 0 Then
                 nuovoPath = Microsoft.VisualBasic.Left(OLDriga, index - 1)
                 ' Configurazione del driver della stampante PDF creator e del path nel quale depositare il file pdf
-                rvalue = SUB1.RegOpenKeyEx(HKEY_CURRENT_USER, DIRECTORY_REG_KEY_PDFCREATOR, 0, -1, hKeyPDF)
+                rvalue = Program.RegOpenKeyEx(HKEY_CURRENT_USER, DIRECTORY_REG_KEY_PDFCREATOR, 0, -1, hKeyPDF)
 
                 ' Values are written only when the key opens. The folder is stored without a
                 ' trailing backslash.
                 If rvalue = ERROR_SUCCESS And hKeyPDF <> 0 Then
-                    rvalue = SUB1.RegSetValueEx(hKeyPDF, DIRECTORY_VALUE_NAME_PDFCREATOR, 0, REG_SZ, nuovoPath, Len(nuovoPath))
+                    rvalue = Program.RegSetValueEx(hKeyPDF, DIRECTORY_VALUE_NAME_PDFCREATOR, 0, REG_SZ, nuovoPath, Len(nuovoPath))
 
                     ' -- Solo il secondo lavoro ristabilisce il parametro di lancio di PDFCreator
                     ' Serve per passare informazioni all'utente il prmo lavoro e' per personalizzare nome e path, invece il
@@ -334,9 +334,9 @@ Err_Message:
                     Else
                         PrintPdfYES = "0" ' off
                     End If
-                    rvalue = SUB1.RegSetValueEx(hKeyPDF, AUTO_START_PROGRAM_PDFCREATOR, 0, REG_SZ, PrintPdfYES, Len(PrintPdfYES))
+                    rvalue = Program.RegSetValueEx(hKeyPDF, AUTO_START_PROGRAM_PDFCREATOR, 0, REG_SZ, PrintPdfYES, Len(PrintPdfYES))
                     ' Chiude la chiave
-                    rvalue = SUB1.RegCloseKey(hKeyPDF)
+                    rvalue = Program.RegCloseKey(hKeyPDF)
                 End If
             End If
         End If

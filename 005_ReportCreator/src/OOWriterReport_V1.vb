@@ -616,7 +616,7 @@ err_label:
             aProps(0).Name = "Hidden"
             aProps(0).Value = False
             CurrentDocument = ExcelOOReport_V1.desktop.Loadcomponentfromurl("file:///" & NomeDelPrototipo, "_blank", 0, aProps)
-            SUB1.Sleep(1000)
+            Program.Sleep(1000)
             If CurrentDocument Is Nothing Then OkToRun = False
         End If
 
@@ -702,7 +702,7 @@ err_label:
                 Kill(BitmapName)
                 Exit Do
 error_label1:
-                SUB1.Sleep(500)
+                Program.Sleep(500)
                 Application.DoEvents()
                 ' lo tento in automatico per 10 sec ogni 500 millisec
             Loop
@@ -744,7 +744,7 @@ error_label1:
                             demoURL = demoURL & Mid(sDocURL, i2, 1)
                         End If
                     Next i2
-                    SUB1.Sleep(5000)
+                    Program.Sleep(5000)
 
                     '9:
                     CurrentDocument = ExcelOOReport_V1.desktop.Loadcomponentfromurl("file:///" & demoURL, "_blank", 0, aProps)

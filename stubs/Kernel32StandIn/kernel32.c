@@ -1,5 +1,5 @@
 /* Stand-in for the Windows kernel32 library, which Mono finds here as libkernel32.so: the Sleep
-   function that ReportCreator declares (SUB1.vb) and its OpenOffice Writer report calls. */
+   function that ReportCreator declares (Program.vb) and its OpenOffice Writer report calls. */
 #include <time.h>
 
 void Sleep(unsigned int milliseconds)

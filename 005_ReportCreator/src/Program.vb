@@ -1,5 +1,5 @@
 Imports ReportCreator.CreazioneScheda
-Module SUB1
+Module Program
     ''' <summary>
     ''' This blocks the calling thread for dwMilSec milliseconds.
     ''' </summary>
