@@ -12,15 +12,14 @@ Partial Module ExcelReport_V3
 	Public Sub varReadImageInfo(ByVal sFileName As String)
 		On Error GoTo ErrorHandler : Dim lngFileNum As Short
 		Dim x As Integer
-		Const sNGLength As Integer = 65535
 		' Holds the first 65536 bytes (0 to 65535); every format below is read from this header
 		' only.
-		Dim sNG(0 To sNGLength) As Byte
+		Dim sNG(0 To BUFFERSIZE) As Byte
 		
 		' Cleared first so that a file with no recognised header leaves 0 sizes and itUNKNOWN.
 		m_Width = 0
 		m_Height = 0
-		m_Depth = CByte(0)
+		m_Depth = 0
 		m_ImageType = ExcelReport.eImageType.itUNKNOWN
 		
 		lngFileNum = FreeFile
@@ -84,7 +83,7 @@ Partial Module ExcelReport_V3
 			
 Find_FFD8: 
 			' Stopping 10 bytes short keeps every x + n read below inside the buffer.
-			If (sNG(x) = 255 And sNG(x + 1) = 216 And sNG(x + 2) = 255) Or x >= sNGLength - 10 Then
+			If (sNG(x) = 255 And sNG(x + 1) = 216 And sNG(x + 2) = 255) Or x >= BUFFERSIZE - 10 Then
 				GoTo Found_FFD8
 			Else
 				x = x + 1
@@ -93,7 +92,7 @@ Find_FFD8:
 			
 Found_FFD8: 
 			x = x + 2
-			If x >= sNGLength - 10 Then Exit Sub
+			If x >= BUFFERSIZE - 10 Then Exit Sub
 			
 Find_FFC0: 
 			If sNG(x) = 255 And sNG(x + 1) <> 255 Then
@@ -107,11 +106,11 @@ Find_FFC0:
 						' Skips the segment by its big-endian length, which counts the two length
 						' bytes.
 						x = x + varMultV2(sNG(x + 2), sNG(x + 1))
-						If x >= sNGLength - 10 Then Exit Sub
+						If x >= BUFFERSIZE - 10 Then Exit Sub
 				End Select
 			Else
 				x = x + 1
-				If x >= sNGLength - 10 Then Exit Sub
+				If x >= BUFFERSIZE - 10 Then Exit Sub
 			End If
 			GoTo Find_FFC0
 			
@@ -326,7 +325,7 @@ ErrorHandler:
 		Dim tmpheight As Integer
 		Dim tmpwidth As Integer
 		Dim tmpleft As Integer
-		Dim tmpright As Integer
+		Dim tmptop As Integer
 		Dim redefined As Boolean
 		
 		Dim typeIns As Short
@@ -373,7 +372,7 @@ ErrorHandler:
 			tmpheight = CInt(wks.Shapes.Item(maxshape).Height)
 			tmpwidth = CInt(wks.Shapes.Item(maxshape).Width)
 			tmpleft = CInt(wks.Shapes.Item(maxshape).Left)
-			tmpright = CInt(wks.Shapes.Item(maxshape).Top)
+			tmptop = CInt(wks.Shapes.Item(maxshape).Top)
 			varReadImageInfo(NameFile)
 
 			lastMatrixcolumns = m_Width
@@ -382,7 +381,7 @@ ErrorHandler:
 			typeIns = 2
 			
 			If typeIns = 2 Then
-				image = wks.Shapes.AddPicture(NameFile, MsoTriState.msoFalse, MsoTriState.msoTrue, tmpleft, tmpright, lastMatrixcolumns, lastMatrixRows)
+				image = wks.Shapes.AddPicture(NameFile, MsoTriState.msoFalse, MsoTriState.msoTrue, tmpleft, tmptop, lastMatrixcolumns, lastMatrixRows)
 			Else
 				image = wks.Shapes.AddOLEObject(ClassType:=System.Reflection.Missing.Value, Filename:=NameFile, Link:=False, DisplayAsIcon:=False)
 			End If
@@ -400,7 +399,7 @@ ErrorHandler:
 			End If
 			
 			image.Left = tmpleft
-			image.Top = tmpright
+			image.Top = tmptop
 			
 			currheight = image.Height
 			currwidth = image.Width
@@ -425,7 +424,7 @@ ErrorHandler:
 			End If
 			If redefined Then
 				image.Left = tmpleft - ((tmpheight - tmpwidth) / 2) + ((tmpwidth - currwidth) / 2)
-				image.Top = tmpright - ((tmpwidth - tmpheight) / 2) + ((tmpheight - currheight) / 2)
+				image.Top = tmptop - ((tmpwidth - tmpheight) / 2) + ((tmpheight - currheight) / 2)
 				image.IncrementRotation(-90)
 			End If
 			

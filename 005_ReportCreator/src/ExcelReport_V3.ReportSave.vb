@@ -25,14 +25,13 @@ err_:
         Call WriteErrorLog(Err.Number, Err.Description, Erl(), "reportExcelDeleteCommands")
     End Sub
 
-    'Rep 007 v.2.8.2 timbratura: spostata questa porzione in una routine separata
     Public Sub reportExcelSave(ByRef curWorkbook As Object, ByVal NomeDellaScheda As String, _
                                ByVal NomeDellaPrimaScheda As String, _
                                ByVal currentfilenumber As Short)
 
         On Error GoTo err_
 
-        Dim reportlines As String, filedate As String
+        Dim pdffile As String, htmlfile As String
 
         Dim fldrs() As String
 
@@ -40,32 +39,29 @@ err_:
             curWorkbook.SaveAs(NomeDellaScheda)
         End If
 
-        'rep005: aggiunge routine di gestione trasformazione in html
-        'v.2.5.3
         If OutputReportHTML Then
-            filedate = Replace(NomeDellaPrimaScheda, "\", "/")
-            fldrs = Split(filedate, "/")
-            filedate = fldrs(UBound(fldrs))
+            htmlfile = Replace(NomeDellaPrimaScheda, "\", "/")
+            fldrs = Split(htmlfile, "/")
+            htmlfile = fldrs(UBound(fldrs))
             ' The first file keeps its bare name. Later ones get the number minus one:
             ' "Report.HTML" with number 3 becomes "Report2.HTML". The match is case-sensitive.
             If currentfilenumber - 1 > 0 Then
-                filedate = Replace(filedate, ".HTML", CStr(currentfilenumber - 1) & ".HTML")
+                htmlfile = Replace(htmlfile, ".HTML", CStr(currentfilenumber - 1) & ".HTML")
             End If
-            fldrs(UBound(fldrs)) = filedate
-            filedate = Join(fldrs, "/")
-            ' 44 is Excel's HTML file format.
-            curWorkbook.SaveAs(filedate, CShort(44))
+            fldrs(UBound(fldrs)) = htmlfile
+            htmlfile = Join(fldrs, "/")
+            curWorkbook.SaveAs(htmlfile, xlHTML)
         End If
 
         If OutputReportPDF Then
             ' Without this printer, no PDF is produced and no error is raised.
             If varPrinterExists("PDFCreator") Then
                 NomeDellaScheda = Replace(NomeDellaScheda, ".xls", ".pdf")
-                reportlines = NomeDellaScheda
-                reportlines = Replace(reportlines, "\", "/")
-                fldrs = Split(reportlines, "/")
-                reportlines = My.Application.Info.DirectoryPath & "\tmp\" & fldrs(UBound(fldrs))
-                curWorkbook.SaveAs(reportlines)
+                pdffile = NomeDellaScheda
+                pdffile = Replace(pdffile, "\", "/")
+                fldrs = Split(pdffile, "/")
+                pdffile = My.Application.Info.DirectoryPath & "\tmp\" & fldrs(UBound(fldrs))
+                curWorkbook.SaveAs(pdffile)
                 curWorkbook.PrintOut(Preview:=False, ActivePrinter:="PDFCreator")
             End If
         End If
@@ -108,7 +104,7 @@ err_:
         vLen = vLen + maxrow
         If vLen > nfreerows Then reportExcelNeedNewFile = True
 
-        'rep003: aggiunta la possibilità di aprire un nuovo foglio se cambia l'oggetto di riferimento rispetto all'iterazione precedente
+        'aggiunta la possibilità di aprire un nuovo foglio se cambia l'oggetto di riferimento rispetto all'iterazione precedente
         If blnXLSNewPageAfterSubTemplate Then
             If Trim(arobj(nobj)) <> Trim(strprevobjtype) Then reportExcelNeedNewFile = True
         End If
