@@ -207,7 +207,7 @@ namespace JobManager
             {
                 _machiningInformations = list;
             }
-            private IEnumerator getEnumerator() => (IEnumerator)this;
+            private IEnumerator getEnumerator() => this;
 
             //MoveNext method of the enumerator and Current property
             public bool MoveNext()
