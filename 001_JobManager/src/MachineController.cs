@@ -1132,57 +1132,57 @@ public class MachineController
     }
 
     /// <summary>
-    /// The single output, named index here, receives the total remaining time of the queued jobs.
+    /// The single output receives the total remaining time of the queued jobs.
     /// </summary>
-    public bool GetTotalJobRemainingTime(ref uint index)
+    public bool GetTotalJobRemainingTime(ref uint seconds)
     {
         byte retVal = 0;
         switch (m_controllerType)
         {
             case MachineTypeEnum.DWX52D:
-                retVal = IDWX52DController.GetTotalJobRemainingTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DController.GetTotalJobRemainingTime(out seconds, m_controllerArrayRefIndex);
                 break;
 
             case MachineTypeEnum.DWX52DC:
-                retVal = IDWX52DCController.GetTotalJobRemainingTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DCController.GetTotalJobRemainingTime(out seconds, m_controllerArrayRefIndex);
                 break;
 
             case MachineTypeEnum.DWX52DCi:
-                retVal = IDWX52DCiController.GetTotalJobRemainingTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DCiController.GetTotalJobRemainingTime(out seconds, m_controllerArrayRefIndex);
                 break;
 
             default:
                 break;
         }
-        List<String> paramPassed = new List<String>() { string.Format("{0}", index) };
+        List<String> paramPassed = new List<String>() { string.Format("{0}", seconds) };
         WriteLogFileSync("GetTotalJobRemainingTime", paramPassed, string.Format("{0}", retVal));
         return Convert.ToBoolean(retVal);
     }
 
     /// <summary>
-    /// The single output, named index here, receives the total estimated time of the queued jobs.
+    /// The single output receives the total estimated time of the queued jobs.
     /// </summary>
-    public bool GetTotalJobEstimatedTime(ref uint index)
+    public bool GetTotalJobEstimatedTime(ref uint seconds)
     {
         byte retVal = 0;
         switch (m_controllerType)
         {
             case MachineTypeEnum.DWX52D:
-                retVal = IDWX52DController.GetTotalJobEstimatedTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DController.GetTotalJobEstimatedTime(out seconds, m_controllerArrayRefIndex);
                 break;
 
             case MachineTypeEnum.DWX52DC:
-                retVal = IDWX52DCController.GetTotalJobEstimatedTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DCController.GetTotalJobEstimatedTime(out seconds, m_controllerArrayRefIndex);
                 break;
 
             case MachineTypeEnum.DWX52DCi:
-                retVal = IDWX52DCiController.GetTotalJobEstimatedTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DCiController.GetTotalJobEstimatedTime(out seconds, m_controllerArrayRefIndex);
                 break;
 
             default:
                 break;
         }
-        List<String> paramPassed = new List<String>() { string.Format("{0}", index) };
+        List<String> paramPassed = new List<String>() { string.Format("{0}", seconds) };
         WriteLogFileSync("GetTotalJobEstimatedTime", paramPassed, string.Format("{0}", retVal));
         return Convert.ToBoolean(retVal);
     }

@@ -1021,53 +1021,53 @@ public class machineController
         WriteLogFileSync("GetJobElapsedTime", paramPassed, String.Format("{0}", retVal));
         return (Convert.ToBoolean(retVal));
     }
-    public Boolean GetTotalJobRemainingTime(ref UInt32 index)
+    public Boolean GetTotalJobRemainingTime(ref UInt32 seconds)
     {
         Byte retVal = 0;
         switch (m_controllerType)
         {
             case machineTypeEnum.DWX52D:
-                retVal = IDWX52DController.GetTotalJobRemainingTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DController.GetTotalJobRemainingTime(out seconds, m_controllerArrayRefIndex);
                 break;
 
             case machineTypeEnum.DWX52DC:
-                retVal = IDWX52DCController.GetTotalJobRemainingTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DCController.GetTotalJobRemainingTime(out seconds, m_controllerArrayRefIndex);
                 break;
 
             case machineTypeEnum.DWX52DCi:
-                retVal = IDWX52DCiController.GetTotalJobRemainingTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DCiController.GetTotalJobRemainingTime(out seconds, m_controllerArrayRefIndex);
                 break;
         }
 
         List<string> paramPassed = new List<string>
         {
-            String.Format("{0}", index),
+            String.Format("{0}", seconds),
         };
 
         WriteLogFileSync("GetTotalJobRemainingTime", paramPassed, String.Format("{0}", retVal));
         return (Convert.ToBoolean(retVal));
     }
-    public Boolean GetTotalJobEstimatedTime(ref UInt32 index)
+    public Boolean GetTotalJobEstimatedTime(ref UInt32 seconds)
     {
         Byte retVal = 0;
         switch (m_controllerType)
         {
             case machineTypeEnum.DWX52D:
-                retVal = IDWX52DController.GetTotalJobEstimatedTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DController.GetTotalJobEstimatedTime(out seconds, m_controllerArrayRefIndex);
                 break;
 
             case machineTypeEnum.DWX52DC:
-                retVal = IDWX52DCController.GetTotalJobEstimatedTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DCController.GetTotalJobEstimatedTime(out seconds, m_controllerArrayRefIndex);
                 break;
 
             case machineTypeEnum.DWX52DCi:
-                retVal = IDWX52DCiController.GetTotalJobEstimatedTime(out index, m_controllerArrayRefIndex);
+                retVal = IDWX52DCiController.GetTotalJobEstimatedTime(out seconds, m_controllerArrayRefIndex);
                 break;
         }
 
         List<string> paramPassed = new List<string>
         {
-            String.Format("{0}", index),
+            String.Format("{0}", seconds),
         };
 
         WriteLogFileSync("GetTotalJobEstimatedTime", paramPassed, String.Format("{0}", retVal));
