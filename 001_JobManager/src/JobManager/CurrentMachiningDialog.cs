@@ -167,18 +167,18 @@ namespace JobManager
                 int currentSimpleStatus = (int)m_currentMachineController.GetSimpleStatus();
                 int currentOperationStatus = (int)m_currentMachineController.GetOperationStatus();
                 string stString = "";
-                Color backcolor = Color.Red;
+                Color statusColor = Color.Red;
 
-                m_currentMachineController.GetMachineStatusString(currentSimpleStatus, ref stString, ref backcolor);
+                m_currentMachineController.GetMachineStatusString(currentSimpleStatus, ref stString, ref statusColor);
                 if (UtilityFunctions.logToFile)
                     UtilityFunctions.WriteLogFileSync(String.Format("MACHINE NAME: {0} - Getting simple status: {1}", m_currentMachineController._machineName, stString));
 
-                SetLabelTextAndColor(stString, backcolor, MachineStatusInfo);
-                m_currentMachineController.GetOperationStatusString(currentOperationStatus, ref stString, ref backcolor);
+                SetLabelTextAndColor(stString, statusColor, MachineStatusInfo);
+                m_currentMachineController.GetOperationStatusString(currentOperationStatus, ref stString, ref statusColor);
                 if (UtilityFunctions.logToFile)
                     UtilityFunctions.WriteLogFileSync(String.Format("MACHINE NAME: {0} - Getting operation status: {1}", m_currentMachineController._machineName, stString));
 
-                SetLabelTextAndColor(stString, backcolor, OperationStatusInfo);
+                SetLabelTextAndColor(stString, statusColor, OperationStatusInfo);
 
                 // if delete order requested 
                 if (deleteNecessary)
@@ -644,16 +644,16 @@ namespace JobManager
                     UtilityFunctions.WriteLogFileSync(String.Format("MACHINE NAME: {0} - Getting operation status: {1}", m_currentMachineController._machineName, currentOperationStatus));
 
                 string stString = "";
-                Color backcolor = Color.Red;
-                m_currentMachineController.GetMachineStatusString(currentSimpleStatus, ref stString, ref backcolor);
+                Color statusColor = Color.Red;
+                m_currentMachineController.GetMachineStatusString(currentSimpleStatus, ref stString, ref statusColor);
                 MachineStatusInfo.Text = stString;
-                MachineStatusInfo.ForeColor = backcolor;
+                MachineStatusInfo.ForeColor = statusColor;
 
                 stString = "";
-                backcolor = Color.Red;
-                m_currentMachineController.GetOperationStatusString(currentOperationStatus, ref stString, ref backcolor);
+                statusColor = Color.Red;
+                m_currentMachineController.GetOperationStatusString(currentOperationStatus, ref stString, ref statusColor);
                 OperationStatusInfo.Text = stString;
-                OperationStatusInfo.ForeColor = backcolor;
+                OperationStatusInfo.ForeColor = statusColor;
 
                 // Unlike the timer tick, SetUI also blanks the current-job panel when the
                 // operation has finished.
