@@ -18,7 +18,7 @@ Partial Module ExcelOOReport_V3
         Dim arguments(0) As Object
         Dim sRowForeachList As Object
         Dim colorParts() As String
-        Dim mergedcolumns() As Object
+        Dim mergedcolumns(0) As Object
         Dim alltagFullList() As Object
         Dim alltagFullColList() As Object
         Dim tagSections As Object
@@ -32,7 +32,7 @@ Partial Module ExcelOOReport_V3
         Dim bFound As Object
         Dim needNewFile As Boolean
         Dim r As Short
-        Dim BackColorCod As Short
+        Dim BackColorCod As Integer
         Dim colorForCellThisYear As Short
         Dim colorForSUBThisYear As Short
         Dim SubIndex As Short
@@ -82,7 +82,7 @@ Partial Module ExcelOOReport_V3
         Dim sSubNodeColumn As Short
         Dim lunghezza As Integer
         Dim RowBasicColor As Short
-        Dim RowColor As Short
+        Dim RowColor As Integer
         Dim SubRowIndex As Integer
         Dim bContinue As Boolean
         Dim bs As Short
@@ -726,7 +726,7 @@ Partial Module ExcelOOReport_V3
                                     varOODeleteShapesInRange(curWorkbook, mysheet, 0, StartCodeRowGlobal)
 
                                     ' Devo Eliminare dalla riga 0 tutte le righe fino a StartCodeRowGlobal
-                                    If StartCodeRowGlobal >= 0 Then
+                                    If StartCodeRowGlobal > 0 Then
                                         ' With StartCodeRowGlobal rows removed from the top, the
                                         ' new page's groups start at row 0.
                                         mysheet.Rows.removeByIndex(0, StartCodeRowGlobal)
@@ -908,20 +908,21 @@ Partial Module ExcelOOReport_V3
                 'Now Replace all Codes of any Sheet for a specific Page/Sheetname
                 sSubNodeTag = Split(alltagSubList(MaxSubIndex), "#")
 
-                ' Each group needs at least one tag. An empty entry has no field 2, so it raises
-                ' an error and ends in the handler.
+                ' A group with no tags leaves an empty entry, which is skipped.
                 For Each sRowForeach In sSubNodeTag
+                    If CStr(sRowForeach) = "" Then Continue For
 
                     myTagVal = Split(sRowForeach, ";")
 
                     ' Tag "$1128$/1$" gives "1128" here. Its value must read "RGB(r,g,b)", and the
                     ' three parts are split on ",". The colour applies only to tags after it in
-                    ' the same group, because it is reset to black for each group.
+                    ' the same group, because it is reset to black for each group. The parts go in
+                    ' reverse order, as in varOOFindRealRowColor, since UNO reads a colour as 0xRRGGBB.
                     If Mid(myTagVal(0), 2, 4) = "1128" Then
                         tmpTAG = Replace(Replace(myTagVal(1), ")", ""), "RGB(", "")
                         colorParts = Split(tmpTAG, ",")
 
-                        BackColorCod = RGB(colorParts(0), colorParts(1), colorParts(2))
+                        BackColorCod = RGB(colorParts(2), colorParts(1), colorParts(0))
                     End If
 
                     'modifica: duplicate colour'
