@@ -159,7 +159,7 @@ Err_Handler:
 
         Dim find As Integer
         start = 0
-        find = 0
+        find = -1
 
         ras = 0
 
@@ -192,7 +192,7 @@ Err_Handler:
         End While
 
 
-        If Not IsNothing(find) Then
+        If find >= 0 Then
             testoRiga = ""
             col = startColumn + 1
             While col <= EndColumn
