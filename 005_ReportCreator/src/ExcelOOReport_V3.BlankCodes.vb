@@ -76,7 +76,7 @@ Partial Module ExcelOOReport_V3
         Next m
 
         'Dati cancellati
-        wsdest.getColumns.removeByIndex(cc + 1, 30)
+        wsdest.getColumns.removeByIndex(cc, 30)
 
         Exit Sub
 FoglioErrore:
