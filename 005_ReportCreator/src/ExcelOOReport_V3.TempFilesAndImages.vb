@@ -271,6 +271,7 @@ Errore:
         Position.x = Cell.Position.x
         Position.y = Cell.Position.y
         img.SetPosition(Position)
+        varOOInsertBitmap = True
         Exit Function
 Errore:
         CreazioneScheda.WriteErrorLog(Err.Number, Err.Description, CStr(Erl), "varOOInsertBitmap")
