@@ -211,6 +211,7 @@ Partial Module ExcelOOReport_V3
                 oImageGraphic.RotateAngle = -9000
             End If
 
+            nFound = True
         End If
 
 
