@@ -13,13 +13,13 @@ Module ExcelOOReport_V3
         Dim ntotrow As Short
 
         ' Counts semicolon-separated entries: "3;4;5" gives 3, and an empty string gives 0.
-        ntotrow = UBound(Split(fixedRows, ";")) + 1
+        ntotrow = countRows(fixedRows)
         If lastobject <> arobj(nobj) Then
-            ntotrow = ntotrow + UBound(Split(headerRows, ";")) + 1
+            ntotrow = ntotrow + countRows(headerRows)
         End If
         If nobj < UBound(arobj) Then
             If arobj(nobj) <> arobj(nobj + 1) Then
-                ntotrow = ntotrow + UBound(Split(footerRows, ";")) + 1
+                ntotrow = ntotrow + countRows(footerRows)
             End If
         End If
         ' Dynamic rows are capped at hmDynamicRows. A non-numeric value jumps to errHand.
@@ -42,6 +42,11 @@ Module ExcelOOReport_V3
 errHand:
         Call CreazioneScheda.WriteErrorLog(CStr(Err.Number), Err.Description, CStr(Erl()), "reportOONeedNewFile")
 
+    End Function
+
+    Function countRows(ByVal rows As String) As Integer
+        If rows = "" Then Return 0
+        Return UBound(Split(rows, ";")) + 1
     End Function
 
     Public Sub varOOSortSheets(ByRef wb As Object)

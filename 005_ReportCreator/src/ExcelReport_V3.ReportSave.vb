@@ -87,13 +87,13 @@ err_:
         ' Rows needed = fixed rows + header rows if the object changes + footer rows if the next
         ' one differs + data rows. For example, "1;2" fixed, "3" header, "9;10" footer and 5 data
         ' rows need 10 rows, so 8 free rows means a new sheet.
-        vLen = UBound(Split(fixedRows, ";")) + 1
-        If lastobject <> arobj(nobj) Then vLen = vLen + UBound(Split(headerRows, ";")) + 1
+        vLen = countRows(fixedRows)
+        If lastobject <> arobj(nobj) Then vLen = vLen + countRows(headerRows)
 
         ' The footer is only counted when a next element exists, so the last element never reads
         ' past the array.
         If nobj < UBound(arobj) Then
-            If arobj(nobj) <> arobj(nobj + 1) Then vLen = vLen + UBound(Split(footerRows, ";")) + 1
+            If arobj(nobj) <> arobj(nobj + 1) Then vLen = vLen + countRows(footerRows)
         End If
 
 
