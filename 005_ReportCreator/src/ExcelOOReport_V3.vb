@@ -251,14 +251,14 @@ errorHandler:
                 End If
             Else
                 CurrentContent = rngFound.getstring
-                If CurrentContent = TextToFind Then
+                If String.Compare(CurrentContent, TextToFind, True) = 0 Then
                     rngFound.setstring(TextToReplacement)
                 Else
-                    For i = 0 To CurrentContent.Length - 1
+                    For i = 0 To CurrentContent.Length - TextToFind.Length
                         ' Only the first occurrence in the cell is replaced on this pass, e.g.
                         ' "Tot $X$ / $X$" becomes "Tot 5 / $X$" and the loop returns to this cell
                         ' for the second one.
-                        If CurrentContent.Substring(i, TextToFind.Length) = TextToFind Then
+                        If String.Compare(CurrentContent.Substring(i, TextToFind.Length), TextToFind, True) = 0 Then
                             If i = 0 Then
                                 CurrentContentReplaced = TextToReplacement & Mid(CurrentContent, i + 1 + TextToFind.Length)
                             Else
