@@ -1059,7 +1059,7 @@ Err_Message:
             j = 1
             m = 1
 
-            Do While Not EOF(IndiceDelFileDaCaricare) And Not flagRunning
+            Do While (Not EOF(IndiceDelFileDaCaricare) Or condizione) And Not flagRunning
                 ' condizione is True only right after a new group was opened. The code/value pair
                 ' read last, the one that overflowed the previous group, is reused here instead of
                 ' reading two more lines.

@@ -103,7 +103,7 @@ errore:
 			N_Pagina = N_Pagina + 1
 			temp = 1
 			temp1 = 1
-			Do While EOF(IndiceDelFileDaCaricare) = False And bNuovaScheda = False
+			Do While (EOF(IndiceDelFileDaCaricare) = False Or DoPaginaAttiva) And bNuovaScheda = False
 				' The pair that overflowed the previous sheet is still held in linea and
 				' CampoMemo, so it is handled again on the new sheet instead of reading a new
 				' pair.

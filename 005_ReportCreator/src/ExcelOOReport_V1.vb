@@ -250,10 +250,7 @@ Err_varOOMultV1:
 
                     If Replacement_successful Then
                         .getCellByPosition(ColonnaCorrente, RigaCorrente).setstring(tempvar)
-                        ' The cache gets only the replacement, not the full new cell text. Other
-                        ' placeholders in the same cell drop out of the cache and are no longer
-                        ' found.
-                        Worksheet_Matrix.arrayContents(counterIndex) = TextToReplacement
+                        Worksheet_Matrix.arrayContents(counterIndex) = Replace(CStr(Worksheet_Matrix.arrayContents(counterIndex)), TextToFind, TextToReplacement)
                     End If
                 End If
 
@@ -1142,7 +1139,7 @@ mem_err:
             TextToFind_RealCounter = 1
             NameDest_Counter = 1
 
-            While (EOF(IndiceDelFileDaCaricare) = False) And (Not NomeDellaSchedaTrovata)
+            While (EOF(IndiceDelFileDaCaricare) = False Or all_righetrovate) And (Not NomeDellaSchedaTrovata)
 
                 'Looping for a CounterSchedaInCorso number of times if greather than 1 reading stessa riga
 

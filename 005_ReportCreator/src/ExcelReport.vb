@@ -292,11 +292,19 @@ Module ExcelReport
 
             ImmagineWidth = m_Width
             ImmagineHeight = m_Height
+            If ImmagineWidth = 0 Or ImmagineHeight = 0 Then
+                ImmagineWidth = -1
+                ImmagineHeight = -1
+            End If
             ImageType = 2 'indica che è un'immagine, 1 indica che è un OLE Object
             If ImageType = 2 Then
                 immagine = CurrentW.Shapes.AddPicture(NameFile, False, True, TargetLeft, TargetTop, ImmagineWidth, ImmagineHeight)
             Else
                 immagine = CurrentW.Shapes.AddOLEObject(, NameFile, False, False)
+            End If
+            If ImmagineWidth < 0 Then
+                ImmagineWidth = immagine.Width
+                ImmagineHeight = immagine.Height
             End If
 
             ' The frame's size and position were saved above, so it can be deleted before scaling.
@@ -768,7 +776,7 @@ err_Excel_ReplaceText_OnWorksheet_Originale:
             ' raises an end-of-file error, which the handler logs before the sub ends. When
             ' VieneReplicato is set, the pair read at the end of the previous file is used instead
             ' of reading a new one.
-            While Not EOF(IndiceDelFileDaCaricare) And Not NuovaSchedaDoveInserire
+            While (Not EOF(IndiceDelFileDaCaricare) Or VieneReplicato) And Not NuovaSchedaDoveInserire
 
                 'Nella copia successiva viene riutilizzata la riga rimasta in sospeso
                 If CounterSchedaInCorso > 1 And VieneReplicato Then
@@ -1419,8 +1427,18 @@ err_Excel_CaricaFileEdAggiorna:
         loadval = Nothing
         Exit Function
 
-' Any error ends here with False and nothing logged. File number 1 may stay open.
+' Any error ends here with False and nothing logged. File number 1 is closed and the
+' spreadsheet instance is ended.
 err_CaricaScheda_EXCEL:
+        On Error Resume Next
+        FileClose(IndicedelFileDaAprire)
+        If Not ExcelApp Is Nothing Then
+            If CaricataExcel Then
+                ExcelApp.Quit()
+            Else
+                ExcelApp.Terminate()
+            End If
+        End If
 
     End Function
 
@@ -1592,7 +1610,7 @@ err_Excel_FindText_IntoMatrix:
                 Else
                     ReturnValue_Replcace = .Cells(RowFound, ColumnFound).Replace(TextToFind, TextToReplacement)
                     If ReturnValue_Replcace Then
-                        Worksheet_Matrix.arrayContents("" & iCounter & "") = TextToReplacement
+                        Worksheet_Matrix.arrayContents("" & iCounter & "") = Replace(CStr(Worksheet_Matrix.arrayContents("" & iCounter & "")), TextToFind, TextToReplacement)
                     End If
                 End If
 

@@ -848,7 +848,7 @@ err_label:
             Index = Index + 1
             Cnt_seek = 1
             Cnt_file = 1
-            While Not EOF(IndiceDelFileDaCaricare) And Not primavolta
+            While (Not EOF(IndiceDelFileDaCaricare) Or rigaGiaLetta) And Not primavolta
                 ' When the last pass stopped on an entry past the template's last page, that entry
                 ' was already read. It is reused here rather than reading a new pair, so it
                 ' becomes a page-1 entry of the new document.

@@ -36,7 +36,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         ' The picture file goes in as it is when PNG or JPEG, else turned into PNG; Left, Top,
-        ' Width and Height are in points.
+        ' Width and Height are in points, and a Width or Height of -1 keeps the file's own size.
         Public Function AddPicture(ByVal Filename As String, ByVal LinkToFile As Object, ByVal SaveWithDocument As Object, _
                                    ByVal Left As Double, ByVal Top As Double, ByVal Width As Double, ByVal Height As Double) As Shape
             Dim data = File.ReadAllBytes(Filename)
@@ -47,6 +47,12 @@ Namespace Microsoft.Office.Interop.Excel
                 Using image = System.Drawing.Image.FromStream(New MemoryStream(data)), png As New MemoryStream()
                     image.Save(png, System.Drawing.Imaging.ImageFormat.Png)
                     data = png.ToArray()
+                End Using
+            End If
+            If Width < 0 OrElse Height < 0 Then
+                Using image = System.Drawing.Image.FromStream(New MemoryStream(data))
+                    If Width < 0 Then Width = image.Width * 72 / image.HorizontalResolution
+                    If Height < 0 Then Height = image.Height * 72 / image.VerticalResolution
                 End Using
             End If
             Dim drawing = If(sheet.Sheet.DrawingPatriarch, sheet.Sheet.CreateDrawingPatriarch())
