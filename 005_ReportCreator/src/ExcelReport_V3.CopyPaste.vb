@@ -23,7 +23,7 @@ Partial Module ExcelReport_V3
         Dim strColLettSx As String
         Dim strColLettDx As String
 
-        Dim lAW As Short
+        Dim lAW As Double
 
 
         wb.Sheets("$" & arobj(nobj) & "$").Select()
