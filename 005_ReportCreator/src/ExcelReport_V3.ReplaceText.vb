@@ -97,7 +97,7 @@ ErrorHandler:
             ' is set.
             If ValueIsNumber = True And TextToReplacement <> "" Then
                 'REPLACE number
-                ws.Cells(rngFindCell.Row, rngFindCell.Column) = Val(TextToReplacement)
+                CurrentWorksheet.Cells(rngFindCell.Row, rngFindCell.Column) = Val(TextToReplacement)
                 bReplaced = True
             Else
                 'REPLACE string
@@ -114,9 +114,9 @@ ErrorHandler:
                 dotrim = True
                 ' nr and nc are Short, so a used range beyond 32767 rows or columns overflows into
                 ' the error handler.
-                For nr = rngFindCell.Row To CurrentWorksheet.UsedRange.Rows.Count
+                For nr = rngFindCell.Row To CurrentWorksheet.UsedRange.Row + CurrentWorksheet.UsedRange.Rows.Count - 1
                     If nr <> rngFindCell.Row Then
-                        s = ws.Cells(nr, rngFindCell.Column).Value
+                        s = CurrentWorksheet.Cells(nr, rngFindCell.Column).Value
                         ' Rows below are cleared only when their cell in the found column contains
                         ' CarattereDiRicerca; rows without it are kept, and the scan goes on past
                         ' them.
@@ -130,8 +130,8 @@ ErrorHandler:
                     End If
                     If dotrim = True Then
                         'EMTPY TO THE END
-                        For nc = rngFindCell.Column To CurrentWorksheet.UsedRange.Columns.Count
-                            CurrentWorksheet.UsedRange.Cells(nr, nc) = ""
+                        For nc = rngFindCell.Column To CurrentWorksheet.UsedRange.Column + CurrentWorksheet.UsedRange.Columns.Count - 1
+                            CurrentWorksheet.Cells(nr, nc) = ""
                         Next
                     End If
                 Next
