@@ -7,7 +7,7 @@ Partial Module ExcelReport_V3
         ' reading the row.
         wb.Sheets("$" & arobj(nobj) & "$").Select()
         eApp.Range("B" & arars(0) & ":CC" & arars(0)).Copy()
-        Dim x As Short = eApp.Range("B" & arars(0) & ":CC" & arars(0)).RowHeight
+        Dim x As Double = eApp.Range("B" & arars(0) & ":CC" & arars(0)).RowHeight
         wb.Worksheets("TEMPSUBXLS").Select()
         Dim startcolumn As String = varColNumConvert(0 + StartCodeColumn)
         Dim endcolumn As String = varColNumConvert(25 + StartCodeColumn)
