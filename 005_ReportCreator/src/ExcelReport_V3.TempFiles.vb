@@ -90,29 +90,30 @@ err_direx:
 
         Dim guid As String
         Dim str As String
+        Dim dtNow As Date = VB.Now
 
         ' Builds year, month, day, hour, minute and second, each part padded to two digits, so
         ' month 3 becomes 03. Calls within the same second get the same value, and Now is read
-        ' again for each part.
-        guid = CStr(Year(VB.Now))
+        ' once for all parts.
+        guid = CStr(Year(dtNow))
 
-        str = CStr(Month(VB.Now))
+        str = CStr(Month(dtNow))
         If CShort(str) <= 9 Then str = "0" & str
         guid = guid & str
 
-        str = CStr(Day(VB.Now))
+        str = CStr(Day(dtNow))
         If CShort(str) <= 9 Then str = "0" & str
         guid = guid & str
 
-        str = CStr(Hour(VB.Now))
+        str = CStr(Hour(dtNow))
         If CShort(str) <= 9 Then str = "0" & str
         guid = guid & str
 
-        str = CStr(Minute(VB.Now))
+        str = CStr(Minute(dtNow))
         If CShort(str) <= 9 Then str = "0" & str
         guid = guid & str
 
-        str = CStr(Second(VB.Now))
+        str = CStr(Second(dtNow))
         If CShort(str) <= 9 Then str = "0" & str
         guid = guid & str
 
