@@ -174,6 +174,7 @@ ErrorHandler:
 		End If
 		image.Left = ws.Cells(rowBitmap, colBitmap).Left
 		image.Top = ws.Cells(rowBitmap, colBitmap).Top
+		retVal = True
 		
 		varExcelInsertBitmap = retVal
 		Exit Function
@@ -227,8 +228,8 @@ ErrorHandler:
 			CanDelete = False
 			' Shapes whose top lies from the top of startrow to the top of endrow, inclusive, are
 			' deleted. A row of 0 or less counts as position 0.
-			If ws.Shapes.Item(i).Top >= CShort(startYRange) Then
-				If ws.Shapes.Item(i).Top <= CShort(endYRange) Then
+			If ws.Shapes.Item(i).Top >= startYRange Then
+				If ws.Shapes.Item(i).Top <= endYRange Then
 					CanDelete = True
 				End If
 			End If
@@ -377,6 +378,10 @@ ErrorHandler:
 
 			lastMatrixcolumns = m_Width
 			lastMatrixRows = m_Height
+			If lastMatrixcolumns = 0 Or lastMatrixRows = 0 Then
+				lastMatrixcolumns = -1
+				lastMatrixRows = -1
+			End If
 
 			typeIns = 2
 			
@@ -384,6 +389,10 @@ ErrorHandler:
 				image = wks.Shapes.AddPicture(NameFile, MsoTriState.msoFalse, MsoTriState.msoTrue, tmpleft, tmptop, lastMatrixcolumns, lastMatrixRows)
 			Else
 				image = wks.Shapes.AddOLEObject(ClassType:=System.Reflection.Missing.Value, Filename:=NameFile, Link:=False, DisplayAsIcon:=False)
+			End If
+			If lastMatrixcolumns < 0 Then
+				lastMatrixcolumns = image.Width
+				lastMatrixRows = image.Height
 			End If
 			wks.Shapes.Item(maxshape).Delete()
 			rateoH = image.Height / tmpheight
@@ -427,6 +436,7 @@ ErrorHandler:
 				image.Top = tmptop - ((tmpwidth - tmpheight) / 2) + ((tmpheight - currheight) / 2)
 				image.IncrementRotation(-90)
 			End If
+			varExcelAddBitmapSUM_OOWriter_V1 = True
 			
 		End If
 		If indxwrk > 0 Then
