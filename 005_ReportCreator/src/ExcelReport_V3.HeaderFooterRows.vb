@@ -124,8 +124,8 @@ ErrorHandler:
         colXLSBitmapInsertPoint = varExcelFindTextColumnOnWorksheet(curWorkbook.Worksheets(shtTemplate), "$1229$")
         ' Width and height are read from cells tagged 1229W and 1229H, and the marker text is then
         ' stripped away.
-        widthXLSBitmapInsert = varExcelFindTextValueOnWorksheet(curWorkbook.Worksheets(shtTemplate), "1229W")
-        heightXLSBitmapInsert = CShort(varExcelFindTextValueOnWorksheet(curWorkbook.Worksheets(shtTemplate), "1229H"))
+        widthXLSBitmapInsert = CShort(Replace(Replace(CStr(varExcelFindTextValueOnWorksheet(curWorkbook.Worksheets(shtTemplate), "1229W")), "$", ""), "1229W", ""))
+        heightXLSBitmapInsert = CShort(Replace(Replace(CStr(varExcelFindTextValueOnWorksheet(curWorkbook.Worksheets(shtTemplate), "1229H")), "$", ""), "1229H", ""))
         widthXLSBitmapInsert = Replace(widthXLSBitmapInsert, "$", "")
         widthXLSBitmapInsert = Replace(widthXLSBitmapInsert, "1229W", "")
         heightXLSBitmapInsert = CShort(Replace(heightXLSBitmapInsert, "$", ""))
