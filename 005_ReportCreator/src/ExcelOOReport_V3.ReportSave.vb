@@ -109,7 +109,7 @@ Err_Handler:
 
         blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1226$", "", 0, False, False, "") ' Print header on first page only
         blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1227$", "", 0, False, False, "")
-        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1242$", "", 0, False, False, "")
+        blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1228$", "", 0, False, False, "")
 
         blnReplaced = varOOReplaceTextOnWorksheetV3(wks, "$1229$", "", 0, False, False, "") ' Enable/disable insert charts into report
 

@@ -18,7 +18,7 @@ Partial Module ExcelReport_V3
         esito = varExcelReplaceTextOnWorksheetV3(curWorkbook.Worksheets(pname), "$1225$", "")
         esito = varExcelReplaceTextOnWorksheetV3(curWorkbook.Worksheets(pname), "$1226$", "")
         esito = varExcelReplaceTextOnWorksheetV3(curWorkbook.Worksheets(pname), "$1227$", "")
-        esito = varExcelReplaceTextOnWorksheetV3(curWorkbook.Worksheets(pname), "$1242$", "")
+        esito = varExcelReplaceTextOnWorksheetV3(curWorkbook.Worksheets(pname), "$1228$", "")
         esito = varExcelReplaceTextOnWorksheetV3(curWorkbook.Worksheets(pname), "$1229$", "")
         Exit Sub
 err_:
