@@ -14,7 +14,7 @@ Partial Module ExcelReport_V3
 
         Dim dummy As Object
         Dim colorParts() As String
-        Dim myCMD() As Object
+        Dim myCMD(0) As Object
         Dim myTAG() As Object
         Dim tagSections As Object
         Dim n2030Val() As Object
@@ -43,7 +43,7 @@ Partial Module ExcelReport_V3
         Dim IsSamePageCode As Boolean
         Dim OleObj, PrevOleObj As Object
         Dim ShapeHeight As Integer
-        Dim ShapeTop As Short
+        Dim ShapeTop As Integer
         Dim FilePrototipoNomeBase As String
         Dim tmpVAL As Object
         Dim nSlash As Short
@@ -727,6 +727,7 @@ Partial Module ExcelReport_V3
 
                 myFields = Split(n2030Val(nWorksheet), "#")
                 For Each oItem In myFields
+                    If CStr(oItem) = "" Then Continue For
                     myTagVal = Split(oItem, ";")
 
                     'colore pagina
