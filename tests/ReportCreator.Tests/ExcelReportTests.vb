@@ -77,6 +77,32 @@ Public Class ExcelReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' Faults on plain input: a cell with two codes, a last pair that starts the next file, and a picture
+    ' whose size the program cannot read from its header (TIFF), which keeps the file's own size.
+    <Fact>
+    Public Sub V1FillsTwoCodesInACellTheLastPairAndAnUnreadPicture()
+        Dim folder = NewFolder()
+        Dim template = WriteTemplate(Path.Combine(folder, "template.xls"), True, {"Sheet1", "A1=@100@ / @1005@", "A3=@1301@/1@", "A4=@1301@/2@"})
+        Dim picture = Path.Combine(folder, "picture.tif")
+        Using bitmap As New System.Drawing.Bitmap(200, 120)
+            bitmap.Save(picture, System.Drawing.Imaging.ImageFormat.Tiff)
+        End Using
+
+        Dim log = RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "base.xls"), picture, "@100@", "ACME", "@1005@", "Plant 3",
+                                            "@1301@/1@", "Bolt", "@1301@/2@", "Nut", "@1301@/3@", "Gear"))
+
+        Assert.Equal("", log)
+        Dim first = ReadSheets(Path.Combine(folder, "base.xls")).Single()
+        Dim second = ReadSheets(Path.Combine(folder, "base2.xls")).Single()
+        Assert.Equal({"ACME / Plant 3", "Bolt", "Nut"}, {Cell(first, "A1"), Cell(first, "A3"), Cell(first, "A4")})
+        Assert.Equal({"ACME / Plant 3", "Gear"}, {Cell(second, "A1"), Cell(second, "A3")})
+        Dim shapes = CObj(first.DrawingPatriarch).GetShapes()
+        Assert.Equal(1, shapes.Count)
+        Dim anchor As IClientAnchor = shapes(0).Anchor
+        Assert.True(anchor.Col2 > anchor.Col1 AndAlso anchor.Row2 > anchor.Row1)
+        Directory.Delete(folder, True)
+    End Sub
+
     <Fact>
     Public Sub V1WritesHtml()
         Dim folder = NewFolder()
@@ -125,6 +151,23 @@ Public Class ExcelReportTests
         For Each row As IRow In page
             Assert.All(row.Cells, Sub(c) Assert.DoesNotContain("$", c.ToString()))
         Next
+        Directory.Delete(folder, True)
+    End Sub
+
+    ' A script of objects only (no global code), the last one with no codes, on a page whose first row
+    ' is empty, so that its used range does not start at A1.
+    <Fact>
+    Public Sub V3TakesAScriptOfObjectsOnlyOnAPageBelowRowOne()
+        Dim folder = NewFolder()
+        Dim template = WriteTemplate(Path.Combine(folder, "template.xls"), False,
+                                     {"Report", "A2=$1220$", "A3=$1228$", "A5=$1221$", "A20=$1222$"},
+                                     {"$PART$", "A1=$1232$", "B1=$1301$/1$", "C1=$6$/1$"})
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "base.xls"), Path.Combine(folder, "none.bmp"),
+                                  "@1121@", "PART", "@1120@", "S1", "@1301@", "Bolt", "@6@", "1.5", "@1121@", "PART", "@1120@", "S2"))
+
+        Dim page = ReadSheets(Path.Combine(folder, "base1.xls")).Single()
+        Assert.Equal({"Bolt", 1.5, Nothing, Nothing}, {Cell(page, "A5"), Cell(page, "B5"), Cell(page, "A6"), Cell(page, "B6")})
         Directory.Delete(folder, True)
     End Sub
 

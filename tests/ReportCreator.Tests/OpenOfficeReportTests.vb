@@ -74,6 +74,20 @@ Public Class OpenOfficeReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' A cell with two codes, and a last pair that starts the next file.
+    <Fact>
+    Public Sub CalcV1FillsTwoCodesInACellAndTheLastPair()
+        Dim folder = NewFolder()
+        Dim template = WritePackage(Path.Combine(folder, "template.ods"), "spreadsheet", "<office:spreadsheet>" &
+                                    Sheet("Report", "Title;@1006@ / @1007@", "Item;@1102@/1@", "Item;@1102@/2@") & "</office:spreadsheet>")
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.ods"), Path.Combine(folder, "none.png"), "@1006@", "ACME", "@1007@", "Plant 3",
+                                  "@1102@/1@", "Bolt", "@1102@/2@", "Nut", "@1102@/3@", "Gear"))
+
+        Assert.Equal({"[Report]", "Title;ACME / Plant 3", "Item;Gear", "Item"}, SheetRows(Path.Combine(folder, "report2.ods")))
+        Directory.Delete(folder, True)
+    End Sub
+
     <Fact>
     Public Sub CalcHtmlOutputHoldsTheSheets()
         Dim folder = NewFolder()
@@ -104,6 +118,38 @@ Public Class OpenOfficeReportTests
         ' One file, numbered, that keeps only the page: the markers are gone, the sub-template sheets too.
         Assert.Equal({"[Page 1]", ";Title;ACME", "", "Bolt;#1.5", "Nut;#0.2", "", ""}, SheetRows(Path.Combine(folder, "report1.ods")))
         Assert.False(File.Exists(Path.Combine(folder, "report2.ods")))
+        Directory.Delete(folder, True)
+    End Sub
+
+    ' A script of items only (no page-level code), the first in a colour given as RGB(r,g,b), the last
+    ' with no codes.
+    <Fact>
+    Public Sub CalcV3TakesAScriptOfItemsOnlyWithAColour()
+        Dim folder = NewFolder()
+        Dim template = WritePackage(Path.Combine(folder, "template.ods"), "spreadsheet", "<office:spreadsheet>" &
+                                    Sheet("Report", "$1220$;Title", "$1221$", "", "", "", "$1222$") &
+                                    Sheet("$ITEM$", "$1232$;$99$/1$;$60$/1$") & "</office:spreadsheet>")
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.ods"), Path.Combine(folder, "none.png"),
+                                  "@1121@", "ITEM", "@1120@", "G1", "@1128@", "RGB(0,0,255)", "@99@", "Bolt", "@60@", "1.5",
+                                  "@1121@", "ITEM", "@1120@", "G2"))
+
+        Assert.Equal({"[Page 1]", ";Title", "", "Bolt;#1.5", "", "", ""}, SheetRows(Path.Combine(folder, "report1.ods")))
+        Dim report = Content(Path.Combine(folder, "report1.ods"))
+        Dim boltStyle = report.Descendants(TableNs + "table-cell").Single(Function(cell) cell.Value = "Bolt").Attribute(TableNs + "style-name").Value
+        Assert.Equal("#0000ff", report.Descendants(StyleNs + "style").Single(Function(style) style.Attribute(StyleNs + "name").Value = boltStyle).Element(StyleNs + "text-properties").Attribute(FoNs + "color").Value)
+        Directory.Delete(folder, True)
+    End Sub
+
+    ' The last pair of the script is the one that starts the next file.
+    <Fact>
+    Public Sub WriterWritesTheLastPairWhenItStartsTheNextFile()
+        Dim folder = NewFolder()
+        Dim template = WritePackage(Path.Combine(folder, "template.odt"), "text", "<office:text><text:p>Item @5@/1@</text:p><text:p>Item @5@/2@</text:p></office:text>")
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.doc"), Path.Combine(folder, "none.png"), "@5@/1@", "Bolt", "@5@/2@", "Nut", "@5@/3@", "Gear"))
+
+        Assert.Equal({"Item Gear", "Item "}, Content(Path.Combine(folder, "report2.odt")).Descendants(TextNs + "p").Select(Function(p) p.Value))
         Directory.Delete(folder, True)
     End Sub
 

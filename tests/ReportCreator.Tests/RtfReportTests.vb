@@ -40,4 +40,17 @@ Public Class RtfReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' The last pair of the script is the one that starts the next file.
+    <Fact>
+    Public Sub WritesTheLastPairWhenItStartsTheNextFile()
+        Dim folder = NewFolder()
+        Dim template = Path.Combine(folder, "template.rtf")
+        File.WriteAllText(template, "{\rtf1\ansi\deff0{\fonttbl{\f0 Arial;}}" & vbLf & "\pard Item @5@/1@\par" & vbLf & "Item @5@/2@\par" & vbLf & "}")
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.doc"), Path.Combine(folder, "none.bmp"), "@5@/1@", "Bolt", "@5@/2@", "Nut", "@5@/3@", "Gear"))
+
+        Assert.Contains("Item Gear", File.ReadAllText(Path.Combine(folder, "report2.doc")))
+        Directory.Delete(folder, True)
+    End Sub
+
 End Class

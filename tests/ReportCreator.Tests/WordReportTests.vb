@@ -84,6 +84,18 @@ Public Class WordReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' The last pair of the script is the one that starts the next file.
+    <Fact>
+    Public Sub WritesTheLastPairWhenItStartsTheNextFile()
+        Dim folder = NewFolder()
+        Dim template = WriteTemplate(folder, {200}, "Item @5@/1@", "Item @5@/2@")
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.doc"), WritePicture(folder), "@5@/1@", "Bolt", "@5@/2@", "Nut", "@5@/3@", "Gear"))
+
+        Assert.Equal("Item Gear", Read(Path.Combine(folder, "report2.doc")).Paragraphs(0).Text)
+        Directory.Delete(folder, True)
+    End Sub
+
     ' One paragraph a line, "|" starting a new run, then one paragraph for each placeholder picture,
     ' 100 points wide and as tall as given.
     Private Shared Function WriteTemplate(ByVal folder As String, ByVal heights() As Integer, ByVal ParamArray lines() As String) As String
