@@ -58,7 +58,7 @@ err_label:
         On Error GoTo err_label
 
         Dim bPagina As Boolean = False
-        Dim SearchItem As Object, CellaDiTesto As String, NumeroDelFile As Short, pippo As String
+        Dim SearchItem As Object, CellaDiTesto As String, NumeroDelFile As Short, riga As String
         Dim SearchDescriptor As Object
 
         SearchDescriptor = CurrentDocument.createSearchDescriptor
@@ -78,10 +78,10 @@ err_label:
 
             ' Leggo il file riga alla volta e sommo le ed aggiungo l'a-capo
             Do While Not EOF(NumeroDelFile)
-                pippo = LineInput(NumeroDelFile)
+                riga = LineInput(NumeroDelFile)
                 ' Chr(13) ends each line so that every file line becomes its own paragraph in the
                 ' document.
-                CellaDiTesto &= pippo & Chr(13)
+                CellaDiTesto &= riga & Chr(13)
             Loop
             FileClose(NumeroDelFile)
 
@@ -299,7 +299,7 @@ err_label:
         On Error GoTo err_label
 
         Dim foundShape As Object, Height As Single, Width As Single
-        Dim foundT As String, ListOfBmp As Object, pippo As String, UrlFileBmp As String
+        Dim foundT As String, ListOfBmp As Object, UrlPrecedente As String, UrlFileBmp As String
         Dim SumDrawPage As Object
 
         UrlFileBmp = "file:///" & NameFile
@@ -311,7 +311,7 @@ err_label:
         If Not (ListOfBmp Is Nothing) Then foundT = ListOfBmp.getByName("MAINPICTURE")
         SumDrawPage = CurrentDocument.getDrawpage()
         foundShape = SumDrawPage.getByIndex(Index)
-        pippo = foundShape.graphicurl
+        UrlPrecedente = foundShape.graphicurl
         foundShape.graphicurl = foundT
         ListOfBmp.removeByName("MAINPICTURE")
         Height = foundShape.Size.Height
@@ -780,7 +780,7 @@ err_label:
         Dim current_text As String, Index As Short, Cnt As Short
         Dim aProps(0) As Object, finito As Boolean, Index0 As Short, dum_text As String, rigaGiaLetta As Boolean
         Dim nfoglio As Short, nfoglioPrec As Short, nfoglioBase As Short, i As Short, primavolta As Boolean, codice As String
-        Dim pippo As String, dispth As String, cod1204 As String, cod1203 As String, cod1200 As String, cod1124 As String
+        Dim PrefissoDelSuffisso As String, dispth As String, cod1204 As String, cod1203 As String, cod1200 As String, cod1124 As String
         Dim notemp() As String, filenotemp() As String, seek_search() As String, seek_bool() As String, seek_risp() As String
         Dim Cnt_note As Short, Cnt_seek As Short, Cnt_file As Short, DiffMax As Short
         Dim ColoreLetto As Integer, coloreDaInserire As Integer, PosChiocciola As Short, IndicePunto As Short
@@ -884,8 +884,8 @@ err_label:
                 ' va nel modo multi file e aggiunge lo /X alla fine di ogni cognome o nome (tutto tranne i numeri)
                 If Index0 > 0 Then
                     ' Come variabile excel
-                    pippo = Left(dispth, Index0 - 1)
-                    If pippo = cod1124 Then
+                    PrefissoDelSuffisso = Left(dispth, Index0 - 1)
+                    If PrefissoDelSuffisso = cod1124 Then
                         ' The value of this entry must be numeric, or CInt raises and the whole
                         ' fill stops in the error handler. The colour then applies to every later
                         ' page entry until another such line is read.
@@ -899,11 +899,11 @@ err_label:
                     ' rebuilt as "$Nome/2$" so that it matches the template's own placeholders.
                     nfoglio = CShort(Val(Mid(dispth, Index0 + 1)) - nfoglioBase)
                     If Index > 1 Then
-                        dispth = pippo & "/" & Trim(Str(nfoglio)) & codice
+                        dispth = PrefissoDelSuffisso & "/" & Trim(Str(nfoglio)) & codice
                     End If
                     If nfoglio = 1 Then
                         ' la prima volta lo copia e basta anche perche' il file e' 1
-                        seek_search(Cnt_seek) = pippo
+                        seek_search(Cnt_seek) = PrefissoDelSuffisso
                         seek_risp(Cnt_seek) = dum_text
                         If (TextFind_OOWriter_V1(CurrentDocument, dispth)) Then
                             seek_bool(Cnt_seek) = CStr(True)
