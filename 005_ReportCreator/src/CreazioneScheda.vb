@@ -946,7 +946,7 @@ Err_Message:
         Dim pos As Short
         Dim index As Short
         Dim i1 As Short
-        Dim str1, str11, str2 As String
+        Dim NomeBase, SeparatoreDecimali, PrefissoDelSuffisso As String
         ' Colore con cui scrivere il testo sostituito
         Dim valoreDaInserire As Integer
         Dim j As Short
@@ -1024,7 +1024,7 @@ Err_Message:
         cod1204 = testoImmagine & "1204" & testoImmagine
 
         ' Separatore dei decimali del sistema
-        str11 = Mid(CStr(1.5), InStr(CStr(1.5), "1") + 1, 1)
+        SeparatoreDecimali = Mid(CStr(1.5), InStr(CStr(1.5), "1") + 1, 1)
 
         ' Ciclo che individua il numero di pagine presenti nel documento.
         gruppoDatiNew2 = 1
@@ -1084,12 +1084,12 @@ Err_Message:
                 End If
 
                 ' condizione decimali
-                If Not str11 = "." Then
+                If Not SeparatoreDecimali = "." Then
                     ' The codes listed here are compared in their "@" form. For any other code
-                    ' only the first "." of the value becomes str11, the separator CStr gives for
-                    ' 1.5 in the current culture: with "," the value "12.5" becomes "12,5".
+                    ' only the first "." of the value becomes SeparatoreDecimali, the separator CStr
+                    ' gives for 1.5 in the current culture: with "," the value "12.5" becomes "12,5".
                     If RigaDaCaricare <> "@99@" And RigaDaCaricare <> "@1200@" And RigaDaCaricare <> "@1203@" And RigaDaCaricare <> "@1204@" And RigaDaCaricare <> "@1205@" Then
-                        Word_FormatNumericalString(coloreRigaDaCaricare, str11)
+                        Word_FormatNumericalString(coloreRigaDaCaricare, SeparatoreDecimali)
                     End If
                 End If
 
@@ -1099,12 +1099,12 @@ Err_Message:
 
                 If pos > 0 Then
                     ' Blocco che si esegue se c'è il simbolo di inizio pagina "/"
-                    str2 = Microsoft.VisualBasic.Left(riga2, pos - 1)
+                    PrefissoDelSuffisso = Microsoft.VisualBasic.Left(riga2, pos - 1)
                     ' A paged code whose prefix is cod1124 sets the colour for this and every
                     ' later paged replacement until the next such line. Before any such line the
                     ' colour is 0, which leaves the text colour unchanged. A non-numeric value
                     ' makes CInt fail and ends the run through the handler.
-                    If str2 = cod1124 Then
+                    If PrefissoDelSuffisso = cod1124 Then
                         ' Colore del testo da inserire
                         valoreDaInserire = CInt(coloreRigaDaCaricare)
                     End If
@@ -1117,7 +1117,7 @@ Err_Message:
                     ' "@5@/2@". Val reads only the leading digits after "/".
                     valoreZeroOriginale = CShort(Val(Mid(riga2, pos + 1)) - Netto)
                     If ForGruppi > 1 Then
-                        riga2 = str2 & "/" & Trim(Str(valoreZeroOriginale)) & testoImmagine
+                        riga2 = PrefissoDelSuffisso & "/" & Trim(Str(valoreZeroOriginale)) & testoImmagine
                     End If
 
                     ' Page-1 codes are recorded with their values, and AbilitazioneCar marks those
@@ -1125,7 +1125,7 @@ Err_Message:
                     ' index j.
                     If valoreZeroOriginale = 1 Then
                         ' Aggiornamento del vettore delle note con il testo da inserire
-                        vectNoteA(j) = str2
+                        vectNoteA(j) = PrefissoDelSuffisso
                         vectdescNoteA(j) = coloreRigaDaCaricare
 
                         ' Individuazione della posizione da modiicare
@@ -1233,24 +1233,24 @@ Err_Message:
             ' handler ends the run. For example, "C:\out\rep.doc" gives "C:\out\rep.html" for
             ' group 1 and "C:\out\rep2.html" for group 2.
             index = InStrRev(NomeDellaPrimaScheda, ".")
-            str1 = Microsoft.VisualBasic.Left(NomeDellaPrimaScheda, index - 1)
+            NomeBase = Microsoft.VisualBasic.Left(NomeDellaPrimaScheda, index - 1)
 
             If ForGruppi = 1 Then
                 ' HTML takes precedence over PDF when both were requested.
                 If OutputReportHTML Then
-                    NamePlot = str1 + ".html"
+                    NamePlot = NomeBase + ".html"
                 ElseIf OutputReportPDF Then
-                    NamePlot = str1 + ".pdf"
+                    NamePlot = NomeBase + ".pdf"
                 Else
-                    NamePlot = str1 + ".doc"
+                    NamePlot = NomeBase + ".doc"
                 End If
             Else
                 If OutputReportHTML Then
-                    NamePlot = str1 + Trim(Str(ForGruppi)) + ".html"
+                    NamePlot = NomeBase + Trim(Str(ForGruppi)) + ".html"
                 ElseIf OutputReportPDF Then
-                    NamePlot = str1 + Trim(Str(ForGruppi)) + ".pdf"
+                    NamePlot = NomeBase + Trim(Str(ForGruppi)) + ".pdf"
                 Else
-                    NamePlot = str1 + Trim(Str(ForGruppi)) + ".doc"
+                    NamePlot = NomeBase + Trim(Str(ForGruppi)) + ".doc"
                 End If
             End If
 
@@ -1311,11 +1311,11 @@ Err_Message:
                 End If
 
                 If OutputReportHTML Then
-                    NamePlot = str1 + Trim(Str(ForGruppi + 1)) + ".html"
+                    NamePlot = NomeBase + Trim(Str(ForGruppi + 1)) + ".html"
                 ElseIf OutputReportPDF Then
-                    NamePlot = str1 + Trim(Str(ForGruppi)) + ".pdf"
+                    NamePlot = NomeBase + Trim(Str(ForGruppi)) + ".pdf"
                 Else
-                    NamePlot = str1 + Trim(Str(ForGruppi + 1)) + ".doc"
+                    NamePlot = NomeBase + Trim(Str(ForGruppi + 1)) + ".doc"
                 End If
                 ' The filled group is closed and the prototype is reopened read-only. The picture
                 ' and every page-less code are then applied again, so each group file carries the
