@@ -23,14 +23,14 @@ Partial Module ExcelReport_V3
         Dim strColLettSx As String
         Dim strColLettDx As String
 
-        Dim lAW As Double
+        Dim rowHeight As Double
 
 
         wb.Sheets("$" & arobj(nobj) & "$").Select()
         eApp.Range("B" & arars(0) & ":AA" & arars(0)).Copy()
 
 
-        lAW = eApp.Range("B" & arars(0) & ":AA" & arars(0)).RowHeight
+        rowHeight = eApp.Range("B" & arars(0) & ":AA" & arars(0)).RowHeight
 
 
         pname = "Page " & currentfilenumber
@@ -51,7 +51,7 @@ Partial Module ExcelReport_V3
 
 
         ' Row height is not carried by a paste, so it is set here.
-        eApp.Range(strColLettSx & arow & ":" & strColLettDx & arow).RowHeight = lAW
+        eApp.Range(strColLettSx & arow & ":" & strColLettDx & arow).RowHeight = rowHeight
 
         '' Corpo 
         wb.Sheets("$" & arobj(nobj) & "$").Select()

@@ -7,14 +7,14 @@ Partial Module ExcelReport_V3
         ' reading the row.
         wb.Sheets("$" & arobj(nobj) & "$").Select()
         eApp.Range("B" & arars(0) & ":CC" & arars(0)).Copy()
-        Dim x As Double = eApp.Range("B" & arars(0) & ":CC" & arars(0)).RowHeight
+        Dim rowHeight As Double = eApp.Range("B" & arars(0) & ":CC" & arars(0)).RowHeight
         wb.Worksheets("TEMPSUBXLS").Select()
         Dim startcolumn As String = varColNumConvert(0 + StartCodeColumn)
         Dim endcolumn As String = varColNumConvert(25 + StartCodeColumn)
         eApp.Range("A" & arow).Select()
         wb.Sheets("TEMPSUBXLS").Paste()
         ' Pasting a partial row does not carry its height, so the saved height is set again.
-        eApp.Range(startcolumn & arow & ":" & endcolumn & arow).RowHeight = x
+        eApp.Range(startcolumn & arow & ":" & endcolumn & arow).RowHeight = rowHeight
         If arow = 1 Then
             For i As Short = 1 To 30
                 Dim k As String = varColNumConvert(i + 1)
