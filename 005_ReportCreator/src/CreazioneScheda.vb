@@ -948,10 +948,10 @@ Err_Message:
         Dim i1 As Short
         Dim NomeBase, SeparatoreDecimali, PrefissoDelSuffisso As String
         ' Colore con cui scrivere il testo sostituito
-        Dim valoreDaInserire As Integer
+        Dim ColoreLetto As Integer
         Dim j As Short
         Dim m As Short
-        Dim valoreOriginale, valoreZeroOriginale As Short
+        Dim nfoglioPrec, nfoglio As Short
         Dim NamePlot As String
         ' File da stampare in formato pdf
         Dim fPath As Object
@@ -974,24 +974,24 @@ Err_Message:
         Dim trovato As Boolean
         Dim flagRunning As Boolean
 
-        Dim condizione As Boolean
+        Dim rigaGiaLetta As Boolean
 
         Dim vectNoteA() As String
         Dim vectdescNoteA() As String
         Dim AbilitazioneCar() As Boolean
         Dim vectCodiceEseguitaA(), vectdescCodiceEseguitaA() As String
 
-        Dim countPage, count2, gruppoDatiNew2 As Short
+        Dim countPage, DiffMax, gruppoDatiNew2 As Short
 
-        Dim testoImmagine, cod1124 As String
+        Dim codice, cod1124 As String
         Dim cod1200, cod1203, cod1204 As String
-        Dim temp1, temp2, stringa As String
+        Dim StrSearch, StrPagina, StrVar As String
 
         ' Individuazione dell'array con il nome delle note e delle stringhe che vengono fuori nella definizione dell array che
         ' rappresenta le note caricate all'interno del file.
         Const lenghtVariable As Short = 300
 
-        valoreZeroOriginale = 0
+        nfoglio = 0
         ' Index 0 of these arrays is never used; the counters start at 1.
         ReDim vectNoteA(lenghtVariable)
         ReDim vectdescNoteA(lenghtVariable)
@@ -1010,47 +1010,47 @@ Err_Message:
         Next
 
         ' Identificazione del carattere  di identificazione dei caratteri speciali collocati nel sottoprogramma VB6
-        testoImmagine = "@"
+        codice = "@"
         ' Ricerca della stringa di idenificazione del simbolo di segnalazione dei caratteri $
         If TextFind(CurrentDocument, "/1$") Then
             ' estabilisco dunque che il carattere di identificazione non è @ ma $
-            testoImmagine = "$"
+            codice = "$"
         End If
 
         ' Individuazione specifica di tre/quattro parametri da individuare all'interno del foglio di lavoro.
-        cod1124 = testoImmagine & "1124" & testoImmagine
-        cod1200 = testoImmagine & "1200" & testoImmagine
-        cod1203 = testoImmagine & "1203" & testoImmagine
-        cod1204 = testoImmagine & "1204" & testoImmagine
+        cod1124 = codice & "1124" & codice
+        cod1200 = codice & "1200" & codice
+        cod1203 = codice & "1203" & codice
+        cod1204 = codice & "1204" & codice
 
         ' Separatore dei decimali del sistema
         SeparatoreDecimali = Mid(CStr(1.5), InStr(CStr(1.5), "1") + 1, 1)
 
         ' Ciclo che individua il numero di pagine presenti nel documento.
         gruppoDatiNew2 = 1
-        ' count2 ends at the highest page number reachable in unbroken sequence from 1. If the
-        ' template holds "/2@" and "/3@" but not "/4@", count2 is 3, and a "/5@" after the gap is
+        ' DiffMax ends at the highest page number reachable in unbroken sequence from 1. If the
+        ' template holds "/2@" and "/3@" but not "/4@", DiffMax is 3, and a "/5@" after the gap is
         ' not counted.
-        count2 = 1
+        DiffMax = 1
         trovato = True
         Do While trovato
 
             gruppoDatiNew2 = gruppoDatiNew2 + 1
 
-            temp1 = "/" & Trim(Str(gruppoDatiNew2)) & testoImmagine
+            StrSearch = "/" & Trim(Str(gruppoDatiNew2)) & codice
             ' Valutazioni sul contenuto della pagina che è presente nella document windows perchè il blocco possa continuare.
-            trovato = TextFind(CurrentDocument, temp1)
+            trovato = TextFind(CurrentDocument, StrSearch)
             If trovato Then
                 ' Incrementazione del counter del numero di pagina trovato
-                count2 = count2 + 1
+                DiffMax = DiffMax + 1
             End If
         Loop
 
-        Dim Netto, index3 As Short
+        Dim nfoglioBase, PosChiocciola As Short
         Dim ForGruppi As Short = 0
 
-        Netto = 0
-        condizione = False
+        nfoglioBase = 0
+        rigaGiaLetta = False
         flagRunning = True
 
         Do While flagRunning
@@ -1059,12 +1059,12 @@ Err_Message:
             j = 1
             m = 1
 
-            Do While (Not EOF(IndiceDelFileDaCaricare) Or condizione) And Not flagRunning
-                ' condizione is True only right after a new group was opened. The code/value pair
+            Do While (Not EOF(IndiceDelFileDaCaricare) Or rigaGiaLetta) And Not flagRunning
+                ' rigaGiaLetta is True only right after a new group was opened. The code/value pair
                 ' read last, the one that overflowed the previous group, is reused here instead of
                 ' reading two more lines.
-                If ForGruppi > 1 And condizione Then
-                    condizione = False
+                If ForGruppi > 1 And rigaGiaLetta Then
+                    rigaGiaLetta = False
                 Else
                     ' Lettura delle righe su cui viene eseguita la Function di aggiornamento del sottoprogramma.
                     RigaDaCaricare = LineInput(IndiceDelFileDaCaricare)
@@ -1072,15 +1072,15 @@ Err_Message:
                 End If
 
                 ' Trasformazione di eventuali caratteri speciali
-                If Not testoImmagine = "@" Then
+                If Not codice = "@" Then
                     ' Script codes are written with "@". When the template uses "$", every "@" of
                     ' the code line is changed so the code matches the template.
                     Do
-                        index3 = InStr(RigaDaCaricare, "@")
-                        If index3 > 0 Then
-                            Mid(RigaDaCaricare, index3, 1) = testoImmagine
+                        PosChiocciola = InStr(RigaDaCaricare, "@")
+                        If PosChiocciola > 0 Then
+                            Mid(RigaDaCaricare, PosChiocciola, 1) = codice
                         End If
-                    Loop Until Not index3 > 0
+                    Loop Until Not PosChiocciola > 0
                 End If
 
                 ' condizione decimali
@@ -1106,24 +1106,24 @@ Err_Message:
                     ' makes CInt fail and ends the run through the handler.
                     If PrefissoDelSuffisso = cod1124 Then
                         ' Colore del testo da inserire
-                        valoreDaInserire = CInt(coloreRigaDaCaricare)
+                        ColoreLetto = CInt(coloreRigaDaCaricare)
                     End If
-                    Dim coloreDaInserire As Integer = valoreDaInserire
+                    Dim coloreDaInserire As Integer = ColoreLetto
                     ' inizializzo la vaiabile pagina
-                    valoreOriginale = valoreZeroOriginale
+                    nfoglioPrec = nfoglio
                     ' Page numbers are made local to the current group by subtracting the pages
-                    ' already used by earlier groups. With count2 = 3, for example, Netto is 3 in
-                    ' the second group, so the line "@5@/5@" gives page 2 and is rebuilt below as
-                    ' "@5@/2@". Val reads only the leading digits after "/".
-                    valoreZeroOriginale = CShort(Val(Mid(riga2, pos + 1)) - Netto)
+                    ' already used by earlier groups. With DiffMax = 3, for example, nfoglioBase is
+                    ' 3 in the second group, so the line "@5@/5@" gives page 2 and is rebuilt below
+                    ' as "@5@/2@". Val reads only the leading digits after "/".
+                    nfoglio = CShort(Val(Mid(riga2, pos + 1)) - nfoglioBase)
                     If ForGruppi > 1 Then
-                        riga2 = PrefissoDelSuffisso & "/" & Trim(Str(valoreZeroOriginale)) & testoImmagine
+                        riga2 = PrefissoDelSuffisso & "/" & Trim(Str(nfoglio)) & codice
                     End If
 
                     ' Page-1 codes are recorded with their values, and AbilitazioneCar marks those
                     ' present in the template. Later pages and the clean-up below rely on this
                     ' index j.
-                    If valoreZeroOriginale = 1 Then
+                    If nfoglio = 1 Then
                         ' Aggiornamento del vettore delle note con il testo da inserire
                         vectNoteA(j) = PrefissoDelSuffisso
                         vectdescNoteA(j) = coloreRigaDaCaricare
@@ -1135,16 +1135,16 @@ Err_Message:
                         End If
                         j = j + 1
 
-                    ElseIf valoreZeroOriginale > 1 Then ' caso pagine superiore ad uno
-                        If valoreZeroOriginale > valoreOriginale Then
-                            ' A page number beyond the last page the template holds (count2) means
+                    ElseIf nfoglio > 1 Then ' caso pagine superiore ad uno
+                        If nfoglio > nfoglioPrec Then
+                            ' A page number beyond the last page the template holds (DiffMax) means
                             ' this group is full. Reading stops, the line is kept for the next
-                            ' group through condizione, and valoreZeroOriginale drops back to the
+                            ' group through rigaGiaLetta, and nfoglio drops back to the
                             ' last page that was really filled.
-                            If valoreZeroOriginale > count2 Then
+                            If nfoglio > DiffMax Then
                                 flagRunning = True
                                 ' Caso nessuna pagina surperiore
-                                valoreZeroOriginale = valoreZeroOriginale - 1
+                                nfoglio = nfoglio - 1
                             Else
                                 ' Entering a new page restarts the position counter that pairs its
                                 ' codes with those of page 1.
@@ -1202,15 +1202,15 @@ Err_Message:
                 ' Pages after the last one filled are emptied. For each page-1 code found in the
                 ' template, its copy with the unused page suffix is removed: with last page 2 and
                 ' template pages up to 4, "@5@/3@" and "@5@/4@" disappear.
-                temp2 = "/" & Trim(Str(valoreZeroOriginale + gruppoDatiNew2)) & testoImmagine
+                StrPagina = "/" & Trim(Str(nfoglio + gruppoDatiNew2)) & codice
                 gruppoDatiNew2 = gruppoDatiNew2 + 1
                 ' Eliminazione del testo delle pagine successive non utilizzate
-                trovato = TextFind(CurrentDocument, temp2)
+                trovato = TextFind(CurrentDocument, StrPagina)
                 If trovato Then
                     For i1 = 1 To j
                         If AbilitazioneCar(i1) Then
-                            stringa = vectNoteA(i1) & temp2
-                            TextReplace(CurrentDocument, stringa, "", 0)
+                            StrVar = vectNoteA(i1) & StrPagina
+                            TextReplace(CurrentDocument, StrVar, "", 0)
                         End If
                     Next i1
                 End If
@@ -1219,7 +1219,7 @@ Err_Message:
 
             ' If any marker character is still in the document, each page-1 prefix left standing
             ' alone gets the page-1 value.
-            trovato = TextFind(CurrentDocument, testoImmagine)
+            trovato = TextFind(CurrentDocument, codice)
 
             ' Pulizia delle informazioni che si riferiscono alle informazioni della tabella in quanto inutili dopo che sono
             ' memorizzate nella tabella.
@@ -1320,7 +1320,7 @@ Err_Message:
                 ' The filled group is closed and the prototype is reopened read-only. The picture
                 ' and every page-less code are then applied again, so each group file carries the
                 ' same values as the first. The pending script line is processed in the next pass
-                ' because condizione is set.
+                ' because rigaGiaLetta is set.
                 CurrentDocument.Close()
 
                 ' Caso di generazione della pagina successiva
@@ -1332,9 +1332,9 @@ Err_Message:
                 Next
 
                 ' Incrmentazione della lunghezza della pagina.
-                Netto = Netto + count2
+                nfoglioBase = nfoglioBase + DiffMax
                 ' La riga gia' letta va elaborata nel gruppo successivo
-                condizione = True
+                rigaGiaLetta = True
 
             ElseIf OutputReportHTML Then
                 CurrentDocument.SaveAs(NamePlot, FileFormat:=word.WdSaveFormat.wdFormatHTML)
