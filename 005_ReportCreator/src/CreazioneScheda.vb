@@ -164,9 +164,9 @@ Err_Message:
         On Error GoTo Err_Message
 
         Dim intFilenumberCarica As Short
-        Dim OLDriga As String
-        Dim NEWRiga As String
-        Dim estensione As String
+        Dim nomeRTF As String
+        Dim nomeDelPrototipo As String
+        Dim PathWordPad As String
         Dim sgn As Short
         ' Al fine di individuare l'estensione di nome del file di lavoro
         Dim ExcelOption As Boolean = False
@@ -198,13 +198,13 @@ Err_Message:
 
         ' Lettura della prima riga --> Individuazione del tipo di applicativo da utilizzare per l'elaborazione di
         ' caricamento.
-        NEWRiga = LineInput(intFilenumberCarica)
-        OLDriga = LineInput(intFilenumberCarica)
+        nomeDelPrototipo = LineInput(intFilenumberCarica)
+        nomeRTF = LineInput(intFilenumberCarica)
 
         FileClose(intFilenumberCarica)
 
         ' Individuazione della schede master, excel
-        sgn = InStr(NEWRiga, ".xls")
+        sgn = InStr(nomeDelPrototipo, ".xls")
         ' The first line names the template. .xls, .odt and .ods select the spreadsheet path for
         ' now; the checks below can still change this.
         If sgn > 0 Then
@@ -212,19 +212,19 @@ Err_Message:
         End If
 
         ' Individuazione della schede master .odt (gestita come scheda master excel)
-        sgn = InStr(NEWRiga, ".odt")
+        sgn = InStr(nomeDelPrototipo, ".odt")
         If sgn > 0 Then
             ExcelOption = True
         End If
 
         ' Individuazione della schede master .ods (gestita come scheda master excel)
-        sgn = InStr(NEWRiga, ".ods")
+        sgn = InStr(nomeDelPrototipo, ".ods")
         If sgn > 0 Then
             ExcelOption = True
         End If
 
         ' controlliamo se bisogna creare degli output in formato html
-        sgn = InStr(OLDriga, ".htm")
+        sgn = InStr(nomeRTF, ".htm")
         ' The second line names the output, and ".htm" also matches ".html". HTML output keeps the
         ' result hidden in Word. If PDF is also requested, it also turns PDFCreator's start option
         ' off below.
@@ -235,7 +235,7 @@ Err_Message:
         End If
 
         ' controlliamo se bisogna creare degli output in formato pdf
-        sgn = InStr(OLDriga, ".pdf")
+        sgn = InStr(nomeRTF, ".pdf")
         If sgn > 0 Then
             ' Ci accertiamo che il sistema di reporting ha cominciato la generazione degli output in formato PDF
             OutputReportPDF = True
@@ -246,11 +246,11 @@ Err_Message:
             ' Apertura della scheda --> lettura della prima riga.
             intFilenumberCarica = 1
             FileOpen(intFilenumberCarica, nomeDelFileDaCaricare, OpenMode.Input)
-            NEWRiga = LineInput(intFilenumberCarica)
+            nomeDelPrototipo = LineInput(intFilenumberCarica)
             ' Chiusura della scheda.
             FileClose(intFilenumberCarica)
 
-            sgn = InStr(NEWRiga, ".doc")
+            sgn = InStr(nomeDelPrototipo, ".doc")
             ' A first line that also contains ".doc" goes to Word instead.
             If sgn > 0 Then
                 ' Ci accertiamo che in realta’ non si sta tentando il riempimento di schede WORD con indicazione di
@@ -266,13 +266,13 @@ Err_Message:
 
         ' Lettura della prima riga --> Individuazione del tipo di applicativo da utilizzare per l'elaborazione di
         ' caricamento.
-        NEWRiga = LineInput(intFilenumberCarica)
-        OLDriga = LineInput(intFilenumberCarica)
+        nomeDelPrototipo = LineInput(intFilenumberCarica)
+        nomeRTF = LineInput(intFilenumberCarica)
 
         FileClose(intFilenumberCarica)
 
         ' Individuazione della schede master OOWriterOption
-        sgn = InStr(NEWRiga, ".odt")
+        sgn = InStr(nomeDelPrototipo, ".odt")
         ' .odt is checked last, so it ends on the OOWriter path even though it was flagged as
         ' Excel above.
         If sgn > 0 Then
@@ -312,10 +312,10 @@ Err_Message:
         Dim hKeyPDF As Integer
         If OutputReportPDF Then
             ' Creo la directory nella quale stipo le infomazioni relative alla generazione del progetto in formato Word.
-            index = InStrRev(OLDriga, "\")
+            index = InStrRev(nomeRTF, "\")
             ' Without a backslash in the output name, the PDFCreator settings are left unchanged.
             If index > 0 Then
-                nuovoPath = Microsoft.VisualBasic.Left(OLDriga, index - 1)
+                nuovoPath = Microsoft.VisualBasic.Left(nomeRTF, index - 1)
                 ' Configurazione del driver della stampante PDF creator e del path nel quale depositare il file pdf
                 rvalue = Program.RegOpenKeyEx(HKEY_CURRENT_USER, DIRECTORY_REG_KEY_PDFCREATOR, 0, -1, hKeyPDF)
 
@@ -351,7 +351,7 @@ Err_Message:
 
         Else
             ' Caso in cui si genera un report in formato WORDPAD o WORD
-            estensione = "C:\Program Files\Windows NT\Accessories\wordpad.exe"
+            PathWordPad = "C:\Program Files\Windows NT\Accessories\wordpad.exe"
 
             ' Se la generazione con WORD non va a buon fine carichiamo la scheda con WORDPAD
             If Not CaricaScheda_WORD(nomeDelFileDaCaricare, caricaRisultato, stampaRisultato, SchedaSalvataOnLine) Then
@@ -362,7 +362,7 @@ Err_Message:
                     caricaRisultato = True
                 End If
 
-                CaricaScheda_RTF(nomeDelFileDaCaricare, estensione, caricaRisultato)
+                CaricaScheda_RTF(nomeDelFileDaCaricare, PathWordPad, caricaRisultato)
 
             End If
 
@@ -396,9 +396,9 @@ Err_Message:
     Public Function CaricaScheda_WORD(ByVal nomeDelFileDaCaricare As String, ByVal loadResult As Boolean, _
                                       ByVal printResult As Boolean, ByVal converHTML As Boolean) As Boolean
 
-        Dim wasOpened As Boolean = False
-        Dim wordOpened As Boolean
-        wordOpened = False
+        Dim wordOpened As Boolean = False
+        Dim scriptOpened As Boolean
+        scriptOpened = False
 
         Dim anObject, wordDocument As Object
 
@@ -417,11 +417,11 @@ Err_Message:
         FileOpen(intFilenumberCarica, nomeDelFileDaCaricare, OpenMode.Input)
         nomeDelPrototipo = LineInput(intFilenumberCarica)
         nomeRTF = LineInput(intFilenumberCarica)
-        wordOpened = True
+        scriptOpened = True
 
         anObject = CreateObject("Word.Application", "")
         anObject.Visible = False
-        wasOpened = True
+        wordOpened = True
         ' The prototype opens read-only, so results are written only through SaveAs under new
         ' names.
         wordDocument = anObject.Documents.Open(nomeDelPrototipo, True, True)
@@ -429,7 +429,7 @@ Err_Message:
         CaricaFileEdAggiorna(wordDocument, intFilenumberCarica, anObject, nomeDelPrototipo, nomeRTF, converHTML)
 
         FileClose(intFilenumberCarica)
-        wordOpened = False
+        scriptOpened = False
 
         ' ActiveDocument is the last group's document, which may be a reopened copy of the
         ' prototype.
@@ -465,11 +465,11 @@ Err_Message:
         WriteErrorLog(CStr(Err.Number), Err.Description, CStr(Erl), "CaricaScheda_WORD")
         CaricaScheda_WORD = False
 
-        If wasOpened = True Then
+        If wordOpened = True Then
             anObject.Quit(False)
         End If
 
-        If wordOpened = True Then
+        If scriptOpened = True Then
             FileClose(intFilenumberCarica)
         End If
 
