@@ -597,7 +597,6 @@ err_label:
         true_doc = True ' inizializzo le variabili
         ExcelReport.globalBitmapName = BitmapName
 
-        ' 1:
         MasterObjServiceManager = CreateObject("com.sun.star.ServiceManager")
 
         If MasterObjServiceManager Is Nothing Then
@@ -610,7 +609,6 @@ err_label:
             End If
             aProps(0) = MasterObjServiceManager.Bridge_GetStruct("com.sun.star.beans.PropertyValue")
         End If
-        ' 2:
 
         If OkToRun = True Then
             aProps(0).Name = "Hidden"
@@ -635,7 +633,6 @@ err_label:
                 ExcelOOReport_V1.owindow.setvisible(False)
             End If
         End If
-        ' 3:
         If OkToRun = True Then
             ExcelOOReport_V1.objDocController = CurrentDocument.getCurrentController
             If ExcelOOReport_V1.objDocController Is Nothing Then OkToRun = False
@@ -647,7 +644,6 @@ err_label:
 
         noPrototipo = True ' ha aperto il prototipo senza errori
 
-        ' 4:
         If OkToRun = True Then
             sDocURL = CaricaFileEdAggiorna_OOWriter_V1(MasterObjServiceManager, CurrentDocument, IndiceDelFileDaCaricare, NomeDelPrototipo, NomeDellaPrimaScheda, BitmapName)
         End If
@@ -655,7 +651,6 @@ err_label:
         FileClose(IndiceDelFileDaCaricare)
         true_doc = False ' Dopo la chiusura del formo false perche' il file non e' piu aperto
 
-        ' 5:
         If OkToRun = True Then
             If printResult = True Then
                 oStarBasicDispatches = MasterObjServiceManager.createInstance("com.sun.star.frame.DispatchHelper")
@@ -676,7 +671,6 @@ err_label:
             End If
         End If
 
-        ' 6:
         If Not ExcelOOReport_V1.owindow Is Nothing Then ExcelOOReport_V1.owindow.Visible = False
         ' Cleanup runs whether or not the fill succeeded, so no office process is left running.
         If Not CurrentDocument Is Nothing Then CurrentDocument.Close(True)
@@ -692,7 +686,6 @@ err_label:
 
         Dim ora_save As Single
 
-        ' 7:
         If Not Dir(BitmapName, FileAttribute.Normal) = "" Then
             ora_save = Timer
             On Error GoTo cancel_err
@@ -709,7 +702,6 @@ error_label1:
             On Error GoTo err_label
         End If
 
-        ' 8:
         If loadResult = True And OkToRun = True Then
 
             ' The first report is reopened only when it was stored as an office document; HTML and
@@ -746,7 +738,6 @@ error_label1:
                     Next i2
                     Program.Sleep(5000)
 
-                    '9:
                     CurrentDocument = ExcelOOReport_V1.desktop.Loadcomponentfromurl("file:///" & demoURL, "_blank", 0, aProps)
                 End If
             End If
@@ -778,7 +769,7 @@ err_label:
         On Error GoTo err_label
 
         Dim current_text As String, Index As Short, Cnt As Short
-        Dim aProps(0) As Object, finito As Boolean, Index0 As Short, dum_text As String, rigaGiaLetta As Boolean
+        Dim aProps(0) As Object, finito As Boolean, Index0 As Short, valore As String, rigaGiaLetta As Boolean
         Dim nfoglio As Short, nfoglioPrec As Short, nfoglioBase As Short, i As Short, primavolta As Boolean, codice As String
         Dim PrefissoDelSuffisso As String, dispth As String, cod1204 As String, cod1203 As String, cod1200 As String, cod1124 As String
         Dim notemp() As String, filenotemp() As String, seek_search() As String, seek_bool() As String, seek_risp() As String
@@ -857,7 +848,7 @@ err_label:
                 Else
                     ' Cerca le variabili nel testo
                     current_text = LineInput(IndiceDelFileDaCaricare)
-                    dum_text = LineInput(IndiceDelFileDaCaricare)
+                    valore = LineInput(IndiceDelFileDaCaricare)
                 End If
 
                 ' se e' un prototipo di excel lavora in modo diverso
@@ -876,7 +867,7 @@ err_label:
 
 
                 If SeparatoreDecimali <> "." AndAlso (current_text <> "@99@" And current_text <> "@1200@" And current_text <> "@1203@" And current_text <> "@1204@" And current_text <> "@1205@") Then
-                    OOWriter_FormatNumericalString(dum_text, SeparatoreDecimali)
+                    OOWriter_FormatNumericalString(valore, SeparatoreDecimali)
                 End If
 
                 dispth = current_text
@@ -889,7 +880,7 @@ err_label:
                         ' The value of this entry must be numeric, or CInt raises and the whole
                         ' fill stops in the error handler. The colour then applies to every later
                         ' page entry until another such line is read.
-                        ColoreLetto = CInt(dum_text)
+                        ColoreLetto = CInt(valore)
                     End If
                     coloreDaInserire = ColoreLetto
                     nfoglioPrec = nfoglio
@@ -904,10 +895,10 @@ err_label:
                     If nfoglio = 1 Then
                         ' la prima volta lo copia e basta anche perche' il file e' 1
                         seek_search(Cnt_seek) = PrefissoDelSuffisso
-                        seek_risp(Cnt_seek) = dum_text
+                        seek_risp(Cnt_seek) = valore
                         If (TextFind_OOWriter_V1(CurrentDocument, dispth)) Then
                             seek_bool(Cnt_seek) = CStr(True)
-                            TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, coloreDaInserire)
+                            TextReplace_OOWriter_V1(CurrentDocument, dispth, valore, coloreDaInserire)
                         End If
 
                         Cnt_seek = Cnt_seek + 1
@@ -928,27 +919,27 @@ err_label:
                         ' entry in the same position on page 1. Each page must list its fields in
                         ' the same order as page 1.
                         If Not primavolta And CBool(seek_bool(Cnt_file)) Then
-                            TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, coloreDaInserire)
+                            TextReplace_OOWriter_V1(CurrentDocument, dispth, valore, coloreDaInserire)
                         End If
                         If Not primavolta Then
                             Cnt_file = Cnt_file + 1
                         End If
                     Else
-                        TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, coloreDaInserire)
+                        TextReplace_OOWriter_V1(CurrentDocument, dispth, valore, coloreDaInserire)
                     End If
                     ' Come variabile di excel std.
                 Else
                     Cnt_note = Cnt_note + 1
                     notemp(Cnt_note) = dispth
-                    filenotemp(Cnt_note) = dum_text
-                    If dispth = cod1200 And dum_text <> "" Then
-                        NoteReplace_OOWriter_V1(CurrentDocument, dispth, dum_text)
-                    ElseIf dispth = cod1203 And dum_text <> "" Then
-                        FileReplace_OOWriter_V1(CurrentDocument, dispth, dum_text)
-                    ElseIf dispth = cod1204 And dum_text <> "" Then
-                        BitmapReplace_OO(CurrentDocument, dispth, dum_text)
+                    filenotemp(Cnt_note) = valore
+                    If dispth = cod1200 And valore <> "" Then
+                        NoteReplace_OOWriter_V1(CurrentDocument, dispth, valore)
+                    ElseIf dispth = cod1203 And valore <> "" Then
+                        FileReplace_OOWriter_V1(CurrentDocument, dispth, valore)
+                    ElseIf dispth = cod1204 And valore <> "" Then
+                        BitmapReplace_OO(CurrentDocument, dispth, valore)
                     Else
-                        TextReplace_OOWriter_V1(CurrentDocument, dispth, dum_text, 0)
+                        TextReplace_OOWriter_V1(CurrentDocument, dispth, valore, 0)
                     End If
                 End If
             End While
