@@ -146,31 +146,29 @@ ErrorHandler:
 		
 		Dim retVal As Boolean
 		Dim image As Object
-		Dim lastMatrixRows As Integer
-		Dim lastMatrixcolumns As Integer
+		Dim ImmagineHeight As Integer
+		Dim ImmagineWidth As Integer
 		
 		retVal = False
 		
-		Dim TmpRange As Worksheet
-		TmpRange = ws
 		Dim typeIns As Short = 2
 		
 		varReadImageInfo(NameFile)
 
-		lastMatrixcolumns = m_Width
-		lastMatrixRows = m_Height
+		ImmagineWidth = m_Width
+		ImmagineHeight = m_Height
 		
 		' Zero or negative sizes fall back to the pixel size read from the file, which is then
 		' passed as points.
-		If iwidth > 0 Then lastMatrixcolumns = iwidth
-		If iheight > 0 Then lastMatrixRows = iheight
+		If iwidth > 0 Then ImmagineWidth = iwidth
+		If iheight > 0 Then ImmagineHeight = iheight
 		ws.Activate()
 		ws.Cells(rowBitmap, colBitmap).Select()
 		If typeIns = 2 Then
 			' Added at 0,0 and then moved onto the target cell's top-left corner.
-			image = TmpRange.Shapes.AddPicture(NameFile, MsoTriState.msoFalse, MsoTriState.msoTrue, 0, 0, lastMatrixcolumns, lastMatrixRows)
+			image = ws.Shapes.AddPicture(NameFile, MsoTriState.msoFalse, MsoTriState.msoTrue, 0, 0, ImmagineWidth, ImmagineHeight)
 		Else
-			image = TmpRange.Shapes.AddOLEObject(ClassType:=System.Reflection.Missing.Value, Filename:=NameFile, Link:=False, DisplayAsIcon:=False)
+			image = ws.Shapes.AddOLEObject(ClassType:=System.Reflection.Missing.Value, Filename:=NameFile, Link:=False, DisplayAsIcon:=False)
 		End If
 		image.Left = ws.Cells(rowBitmap, colBitmap).Left
 		image.Top = ws.Cells(rowBitmap, colBitmap).Top
@@ -318,9 +316,9 @@ ErrorHandler:
 		On Error GoTo ErrorHandler : Dim image As Object
 		
 		Dim wks As Worksheet
-		Dim rateoH As Double
-		Dim rateoW As Double
-		Dim rato As Double
+		Dim FaktorH As Double
+		Dim FaktorW As Double
+		Dim Faktor As Double
 		Dim currheight As Double
 		Dim currwidth As Double
 		Dim tmpheight As Integer
@@ -331,19 +329,19 @@ ErrorHandler:
 		
 		Dim typeIns As Short
 		
-		Dim lastMatrixRows As Integer
-		Dim lastMatrixcolumns As Integer
-		Dim maxheight As Short
-		Dim maxindex As Short
-		Dim maxshape As Short
+		Dim ImmagineHeight As Integer
+		Dim ImmagineWidth As Integer
+		Dim shpMaxHeight As Short
+		Dim sheetCounterClosest As Short
+		Dim shpCounterClosest As Short
 		Dim i As Short
 		Dim indxwrk As Short
 		
 		
 		varExcelAddBitmapSUM_OOWriter_V1 = False
-		maxheight = 0
-		maxindex = 0
-		maxshape = 0
+		shpMaxHeight = 0
+		sheetCounterClosest = 0
+		shpCounterClosest = 0
 		indxwrk = 0
 		For i = 1 To CurrentWorkbook.Worksheets.Count
 			wks = CurrentWorkbook.Worksheets(i)
@@ -351,60 +349,60 @@ ErrorHandler:
 			wks.Activate()
 			For j As Short = 1 To wks.Shapes.Count
 				wks.Shapes.Item(j).Select()
-				If maxshape = 0 Then
-					maxheight = CShort(wks.Shapes.Item(j).Height)
-					maxindex = i
-					maxshape = j
+				If shpCounterClosest = 0 Then
+					shpMaxHeight = CShort(wks.Shapes.Item(j).Height)
+					sheetCounterClosest = i
+					shpCounterClosest = j
 				Else
 					' Strict comparison, so on ties the first tallest shape found in sheet order
 					' is kept.
-					If maxheight < wks.Shapes.Item(j).Height Then
-						maxheight = CShort(wks.Shapes.Item(j).Height)
-						maxindex = i
-						maxshape = j
+					If shpMaxHeight < wks.Shapes.Item(j).Height Then
+						shpMaxHeight = CShort(wks.Shapes.Item(j).Height)
+						sheetCounterClosest = i
+						shpCounterClosest = j
 					End If
 				End If
 			Next 
 		Next 
 		
-		If maxindex > 0 And maxshape > 0 Then
+		If sheetCounterClosest > 0 And shpCounterClosest > 0 Then
 			
-			wks = CurrentWorkbook.Worksheets(maxindex)
-			tmpheight = CInt(wks.Shapes.Item(maxshape).Height)
-			tmpwidth = CInt(wks.Shapes.Item(maxshape).Width)
-			tmpleft = CInt(wks.Shapes.Item(maxshape).Left)
-			tmptop = CInt(wks.Shapes.Item(maxshape).Top)
+			wks = CurrentWorkbook.Worksheets(sheetCounterClosest)
+			tmpheight = CInt(wks.Shapes.Item(shpCounterClosest).Height)
+			tmpwidth = CInt(wks.Shapes.Item(shpCounterClosest).Width)
+			tmpleft = CInt(wks.Shapes.Item(shpCounterClosest).Left)
+			tmptop = CInt(wks.Shapes.Item(shpCounterClosest).Top)
 			varReadImageInfo(NameFile)
 
-			lastMatrixcolumns = m_Width
-			lastMatrixRows = m_Height
-			If lastMatrixcolumns = 0 Or lastMatrixRows = 0 Then
-				lastMatrixcolumns = -1
-				lastMatrixRows = -1
+			ImmagineWidth = m_Width
+			ImmagineHeight = m_Height
+			If ImmagineWidth = 0 Or ImmagineHeight = 0 Then
+				ImmagineWidth = -1
+				ImmagineHeight = -1
 			End If
 
 			typeIns = 2
 			
 			If typeIns = 2 Then
-				image = wks.Shapes.AddPicture(NameFile, MsoTriState.msoFalse, MsoTriState.msoTrue, tmpleft, tmptop, lastMatrixcolumns, lastMatrixRows)
+				image = wks.Shapes.AddPicture(NameFile, MsoTriState.msoFalse, MsoTriState.msoTrue, tmpleft, tmptop, ImmagineWidth, ImmagineHeight)
 			Else
 				image = wks.Shapes.AddOLEObject(ClassType:=System.Reflection.Missing.Value, Filename:=NameFile, Link:=False, DisplayAsIcon:=False)
 			End If
-			If lastMatrixcolumns < 0 Then
-				lastMatrixcolumns = image.Width
-				lastMatrixRows = image.Height
+			If ImmagineWidth < 0 Then
+				ImmagineWidth = image.Width
+				ImmagineHeight = image.Height
 			End If
-			wks.Shapes.Item(maxshape).Delete()
-			rateoH = image.Height / tmpheight
-			rateoW = image.Width / tmpwidth
+			wks.Shapes.Item(shpCounterClosest).Delete()
+			FaktorH = image.Height / tmpheight
+			FaktorW = image.Width / tmpwidth
 			
 			' Dividing by the larger ratio fits the picture inside the old shape's box while
 			' keeping its aspect ratio. For example, a 200x100 box and a 400x100 picture give
 			' ratio 2 and a size of 200x50.
-			If rateoH > rateoW Then
-				rato = rateoH
+			If FaktorH > FaktorW Then
+				Faktor = FaktorH
 			Else
-				rato = rateoW
+				Faktor = FaktorW
 			End If
 			
 			image.Left = tmpleft
@@ -413,8 +411,8 @@ ErrorHandler:
 			currheight = image.Height
 			currwidth = image.Width
 			
-			currheight = currheight / rato
-			currwidth = currwidth / rato
+			currheight = currheight / Faktor
+			currwidth = currwidth / Faktor
 			
 			image.Height = currheight
 			image.Width = currwidth
@@ -423,11 +421,11 @@ ErrorHandler:
 			' degrees about its centre. Left and Top are offset so the turned picture stays
 			' centred in the box.
 			If tmpwidth > tmpheight Then
-				If lastMatrixcolumns < lastMatrixRows Then
+				If ImmagineWidth < ImmagineHeight Then
 					redefined = True
 				End If
 			Else
-				If lastMatrixcolumns > lastMatrixRows Then
+				If ImmagineWidth > ImmagineHeight Then
 					redefined = True
 				End If
 			End If
