@@ -64,17 +64,17 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
         Dim arr1, temp, tempColor As Object
-        Dim arr2, strRicerca, strColor, strcodereal As String
-        Dim RigaReal As Integer
+        Dim arr2, strRicerca, strInfo, strcodereal As String
+        Dim nPos As Integer
         Dim n As Short
 
         varOOFindRealRowColor = 0
 
         strcodereal = Mid(strCell, 2, 4)
 
-        RigaReal = InStr(strCell, "/")
+        nPos = InStr(strCell, "/")
         ' This takes the text after "/" minus its last character, so "$1154$/7$" gives "7".
-        strColor = Mid(strCell, RigaReal + 1, Len(strCell) - RigaReal - 1)
+        strInfo = Mid(strCell, nPos + 1, Len(strCell) - nPos - 1)
         ' Only codes 1154 and 1155 are mapped. Any other code yields the key "$$/7$" for that
         ' example.
         If strcodereal = "1154" Then
@@ -84,7 +84,7 @@ ErrorHandler:
             strRicerca = "1157"
         End If
 
-        strRicerca = "$" & strRicerca & "$/" & strColor & "$"
+        strRicerca = "$" & strRicerca & "$/" & strInfo & "$"
 
         ' Entries split on "#", and key and value on ";". The first key that matches
         ' case-insensitively wins.

@@ -152,18 +152,18 @@ Err_Handler:
 
         Dim excelRange, rangeAddress, EndColumn, startColumn, col As Object
         Dim text, text2, check, testoRiga, txt As String
-        Dim row_ As Short
+        Dim myPos As Short
 
-        Dim va, nas As String
-        Dim start, ras As Integer
+        Dim tx As String
+        Dim nFixedRows, nRow As Integer
 
-        Dim find As Integer
-        start = 0
-        find = -1
+        Dim FoundRow As Integer
+        nFixedRows = 0
+        FoundRow = -1
 
-        ras = 0
+        nRow = 0
 
-        text = wks.getCellByPosition(0, ras).getstring()
+        text = wks.getCellByPosition(0, nRow).getstring()
 
         ' Scanning stops at the first blank cell in column A.
         While Trim(text) <> ""
@@ -177,46 +177,45 @@ Err_Handler:
 
             col = startColumn
             While col <= EndColumn
-                check = wks.getCellByPosition(col, ras).getstring()
+                check = wks.getCellByPosition(col, nRow).getstring()
                 If Trim(text) = Tag Then
                     If InStr(check, "/") > 0 Then
-                        find = ras
+                        FoundRow = nRow
                         Exit While
                     End If
                 End If
                 col = col + 1
             End While
-            ras = ras + 1
-            text = wks.getCellByPosition(0, ras).getstring()
-            text2 = wks.getCellByPosition(1, ras).getstring()
+            nRow = nRow + 1
+            text = wks.getCellByPosition(0, nRow).getstring()
+            text2 = wks.getCellByPosition(1, nRow).getstring()
         End While
 
 
-        If find >= 0 Then
+        If FoundRow >= 0 Then
             testoRiga = ""
             col = startColumn + 1
             While col <= EndColumn
-                txt = wks.getCellByPosition(col, find).getstring()
+                txt = wks.getCellByPosition(col, FoundRow).getstring()
                 If Trim(txt) <> "" Then
                     testoRiga = txt
                     Exit While
                 End If
                 col = col + 1
             End While
-            va = testoRiga
-            row_ = InStr(va, "/")
+            myPos = InStr(testoRiga, "/")
             ' For "x/$12", this takes "$12"; removing "$" leaves 12. Text that is not numeric
             ' returns 0.
-            nas = Mid(va, row_ + 1, Len(va) - row_ + 1)
-            nas = Replace(nas, "$", "")
-            If IsNumeric(nas) Then start = CInt(nas)
+            tx = Mid(testoRiga, myPos + 1, Len(testoRiga) - myPos + 1)
+            tx = Replace(tx, "$", "")
+            If IsNumeric(tx) Then nFixedRows = CInt(tx)
 
 
         Else
-            start = 0
+            nFixedRows = 0
         End If
 
-        varOOGetHowManyFixedRows = start
+        varOOGetHowManyFixedRows = nFixedRows
 
 
 Exit_Function:
