@@ -191,12 +191,12 @@ Err_varOOMultV1:
         Dim ContenutoCella$
         Dim ToAll As Boolean
 
-        Dim tempvar$
-        Dim ColonnaCellaTemp As Short
+        Dim NuovoContenutoCella$
+        Dim iRow As Short
         Dim ColonnaDaSvuotare As Short
         Dim Replacement_successful As Boolean = False
 
-        Dim ControlloOk As Boolean 'flag solo temporaneo per backward compatibility
+        Dim EmptyToEndCheck As Boolean 'flag solo temporaneo per backward compatibility
 
         Dim RigaCorrente As Short
         Dim ultimaRigaFoglioCorrente, ultimaColonnaCorrente As Integer
@@ -242,14 +242,14 @@ Err_varOOMultV1:
                     ' returned, which stops the caller's loop.
                     ContenutoCella = .getCellByPosition(ColonnaCorrente, RigaCorrente).getstring()
 
-                    tempvar = Replace(ContenutoCella, TextToFind, TextToReplacement)
+                    NuovoContenutoCella = Replace(ContenutoCella, TextToFind, TextToReplacement)
                     Replacement_successful = False
-                    If ContenutoCella <> tempvar Then
+                    If ContenutoCella <> NuovoContenutoCella Then
                         Replacement_successful = True
                     End If
 
                     If Replacement_successful Then
-                        .getCellByPosition(ColonnaCorrente, RigaCorrente).setstring(tempvar)
+                        .getCellByPosition(ColonnaCorrente, RigaCorrente).setstring(NuovoContenutoCella)
                         Worksheet_Matrix.arrayContents(counterIndex) = Replace(CStr(Worksheet_Matrix.arrayContents(counterIndex)), TextToFind, TextToReplacement)
                     End If
                 End If
@@ -261,44 +261,44 @@ Err_varOOMultV1:
 
                 If Replacement_successful And EmptyToEnd = True Then
 
-                    ControlloOk = True
-                    ' ColonnaCellaTemp runs over row numbers from the hit down to the last used
+                    EmptyToEndCheck = True
+                    ' iRow runs over row numbers from the hit down to the last used
                     ' row. The hit row is always cleared. A lower row is cleared from the found
                     ' column to the last used column only if its cell in that column contains
                     ' CarattereDiRicerca; rows without it are skipped and do not stop the walk.
-                    For ColonnaCellaTemp = RigaCorrente To ultimaRigaFoglioCorrente
+                    For iRow = RigaCorrente To ultimaRigaFoglioCorrente
 
-                        If ColonnaCellaTemp = RigaCorrente Then
-                            ControlloOk = True
+                        If iRow = RigaCorrente Then
+                            EmptyToEndCheck = True
                         Else
 
-                            ContenutoCella = .getCellByPosition(ColonnaCorrente, ColonnaCellaTemp).getstring()
+                            ContenutoCella = .getCellByPosition(ColonnaCorrente, iRow).getstring()
 
                             If InStr(ContenutoCella, CarattereDiRicerca) > 0 Then
-                                ControlloOk = True
+                                EmptyToEndCheck = True
                             Else
-                                ControlloOk = False
+                                EmptyToEndCheck = False
                             End If
 
-                            counterIndex = (ColonnaCellaTemp * Worksheet_Matrix.columnsCounter) + ColonnaCorrente
+                            counterIndex = (iRow * Worksheet_Matrix.columnsCounter) + ColonnaCorrente
                             Worksheet_Matrix.arrayContents(counterIndex) = ""
                         End If
 
 
-                        If ControlloOk Then
+                        If EmptyToEndCheck Then
 
                             For ColonnaDaSvuotare = ColonnaCorrente To ultimaColonnaCorrente
 
-                                CurrentWorksheet.getCellByPosition(ColonnaDaSvuotare, ColonnaCellaTemp).setstring("")
+                                CurrentWorksheet.getCellByPosition(ColonnaDaSvuotare, iRow).setstring("")
 
-                                counterIndex = (ColonnaCellaTemp * Worksheet_Matrix.columnsCounter) + ColonnaDaSvuotare
+                                counterIndex = (iRow * Worksheet_Matrix.columnsCounter) + ColonnaDaSvuotare
                                 Worksheet_Matrix.arrayContents(counterIndex) = ""
 
                             Next ColonnaDaSvuotare
 
                         End If
 
-                    Next ColonnaCellaTemp
+                    Next iRow
 
                 End If
 
@@ -325,9 +325,7 @@ mem_err:
 
         On Error GoTo mem_err
 
-        Dim Risultato As Boolean = OOCalc_ReplaceText_OnWorksheet_Optimizer(CurrentWorksheet, TextToFind, TextToReplacement, TextColor, ValueIsNumber, EmptyToEnd, CarattereDiRicerca, Worksheet_Matrix)
-
-        Return Risultato
+        Return OOCalc_ReplaceText_OnWorksheet_Optimizer(CurrentWorksheet, TextToFind, TextToReplacement, TextColor, ValueIsNumber, EmptyToEnd, CarattereDiRicerca, Worksheet_Matrix)
 
 mem_err:
         CreazioneScheda.WriteErrorLog(Err.Number, Err.Description, Erl, "OOCalc_ReplaceText_OnWorksheet")
@@ -342,7 +340,7 @@ mem_err:
 
         On Error GoTo mem_err
 
-        Dim JndexIndex, IndexIndex As Short
+        Dim ultimoFoglio, indiceFoglio As Short
         Dim counterSheets As Short
 
         Dim foglio
@@ -351,12 +349,12 @@ mem_err:
 
         found = False 'Identifies the macro if find anything
 
-        JndexIndex = curWorkbook.getSheets.Count - 1
+        ultimoFoglio = curWorkbook.getSheets.Count - 1
         counterSheets = 0
 
-        For IndexIndex = 0 To JndexIndex
+        For indiceFoglio = 0 To ultimoFoglio
 
-            foglio = curWorkbook.getSheets.getByIndex(IndexIndex)
+            foglio = curWorkbook.getSheets.getByIndex(indiceFoglio)
 
             If Trim(UCase(foglio.Name)) <> "LEGEND FIELDS" Then
 
@@ -364,13 +362,13 @@ mem_err:
                 ' Repeats until the sheet has no more matches, since each call changes one cell.
                 ' The sheet is activated through the module-level objDocController, which must
                 ' already be set.
-                Do While OOCalc_ReplaceText_OnWorksheet(foglio, TextToFind, TextToReplacement, TextColor, ValueIsNumber, EmptyToEnd, CarattereDiRicerca, Workbook_Matrixs.arrayMatrixs(IndexIndex))
+                Do While OOCalc_ReplaceText_OnWorksheet(foglio, TextToFind, TextToReplacement, TextColor, ValueIsNumber, EmptyToEnd, CarattereDiRicerca, Workbook_Matrixs.arrayMatrixs(indiceFoglio))
                     found = True
                 Loop
 
             End If
 
-        Next IndexIndex
+        Next indiceFoglio
 
         'Setto il primo foglio come attivo
         objDocController.setActiveSheet(curWorkbook.getSheets.getByIndex(counterSheets))
@@ -743,15 +741,11 @@ OOCalc_FindText_OnAllMatrixs_Err:
     End Function
 
     Private Function OOCalc_FindText_OnAllWorksheets(ByRef curWorkbook As Object, ByVal TextToFind$, ByRef Workbook_Matrixs As Workbook_Matrixs_struct) As Boolean
-        Dim AllFounded As Boolean
-
         On Error GoTo OOCalc_FindText_OnAllWorksheets_Err
 
         ' Searches the cached matrices in substring mode; curWorkbook is not read. Results reflect
         ' only changes made through the replace routines, which update the cache.
-        AllFounded = OOCalc_FindText_OnAllMatrixs(TextToFind, Workbook_Matrixs, False)
-
-        Return AllFounded
+        Return OOCalc_FindText_OnAllMatrixs(TextToFind, Workbook_Matrixs, False)
 
 OOCalc_FindText_OnAllWorksheets_Err:
         CreazioneScheda.WriteErrorLog(Err.Number, Err.Description, Erl, "OOCalc_FindText_OnAllWorksheets")

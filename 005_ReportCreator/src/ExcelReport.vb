@@ -398,14 +398,14 @@ err_Excel_AddBitmapSUM:
     ''' Otherwise Excel searches cell values. The two can disagree on formula cells.
     ''' </summary>
     Private Function Excel_FindText_OnAllWorksheets(ByVal CurrentWorkbook As Object, ByVal TextToFind As String, ByRef Workbook_Matrixs As Workbook_Matrixs_struct) As Boolean
-        Dim EnableOptimizer_ByMatrix_Work As Boolean
+        Dim FindWholeText As Boolean
         Dim ReturnedValue As Boolean
 
-        EnableOptimizer_ByMatrix_Work = False
+        FindWholeText = False
 
         ReturnedValue = False
         If EnableOptimizer_ByMatrix = True Then
-            ReturnedValue = Excel_FindText_OnAllMatrixs(TextToFind, Workbook_Matrixs, EnableOptimizer_ByMatrix_Work)
+            ReturnedValue = Excel_FindText_OnAllMatrixs(TextToFind, Workbook_Matrixs, FindWholeText)
         Else
             ReturnedValue = Excel_FindText_OnAllWorksheets_Originale(CurrentWorkbook, TextToFind)
         End If
