@@ -1234,11 +1234,11 @@ err_Excel_CaricaFileEdAggiorna:
         Dim WasRunning As Boolean
         Dim CaricataExcel As Boolean
         Dim Aperto As Boolean
-        Dim loadval As Object
-        Dim Load As Object
+        Dim CurrentWorkbook As Object
+        Dim oDocument As Object
         Dim oFrame As Object
-        Dim wstr As String
-        Dim wdummy()
+        Dim NomeDelPrototipo As String
+        Dim aProps()
         Dim IndicedelFileDaAprire As Int16
         Dim bContainer As Object
         Dim eContainerf As Object
@@ -1253,34 +1253,34 @@ err_Excel_CaricaFileEdAggiorna:
         IndicedelFileDaAprire = 1
 
         FileOpen(IndicedelFileDaAprire, nomeDelFileDaCaricare, OpenMode.Input)
-        wstr = LineInput(IndicedelFileDaAprire)
+        NomeDelPrototipo = LineInput(IndicedelFileDaAprire)
 
         globalBitmapName = LineInput(IndicedelFileDaAprire)
         Aperto = True
 
-        ReDim wdummy(0)
+        ReDim aProps(0)
 
         ' Only the extension chooses the application: .ods goes to Calc, anything else to Excel.
-        If UCase(Right(wstr, 4)) = ".ODS" Then
+        If UCase(Right(NomeDelPrototipo, 4)) = ".ODS" Then
 
 
             ExcelApp_Prof = CreateObject("com.sun.star.ServiceManager")
             ExcelApp = ExcelApp_Prof.createInstance("com.sun.star.frame.Desktop")
 
-            wdummy(0) = ExcelApp_Prof.Bridge_GetStruct("com.sun.star.beans.PropertyValue")
+            aProps(0) = ExcelApp_Prof.Bridge_GetStruct("com.sun.star.beans.PropertyValue")
             ' The document is loaded with Hidden False, but its window is hidden right after
             ' loading.
-            wdummy(0).Name = "Hidden"
-            wdummy(0).Value = False
-            Load = (ExcelApp.Loadcomponentfromurl("file:///" + wstr, "_blank", 0, wdummy))
+            aProps(0).Name = "Hidden"
+            aProps(0).Value = False
+            oDocument = (ExcelApp.Loadcomponentfromurl("file:///" + NomeDelPrototipo, "_blank", 0, aProps))
             oFrame = ExcelApp.ActiveFrame()
             eContainerf = oFrame.GetContainerWindow()
             eContainerf.setvisible(False)
 
-            If Not varOOCheckV3(Load) Then
-                bContainer = OOCalc_CaricaFileEdAggiorna_V1(ExcelApp_Prof, ExcelApp, oFrame, eContainerf, Load, IndicedelFileDaAprire, wstr, globalBitmapName, False)
+            If Not varOOCheckV3(oDocument) Then
+                bContainer = OOCalc_CaricaFileEdAggiorna_V1(ExcelApp_Prof, ExcelApp, oFrame, eContainerf, oDocument, IndicedelFileDaAprire, NomeDelPrototipo, globalBitmapName, False)
             Else
-                bContainer = OOCalc_CaricaFileEdAggiorna_V3(ExcelApp_Prof, ExcelApp, oFrame, eContainerf, Load, IndicedelFileDaAprire, wstr, globalBitmapName)
+                bContainer = OOCalc_CaricaFileEdAggiorna_V3(ExcelApp_Prof, ExcelApp, oFrame, eContainerf, oDocument, IndicedelFileDaAprire, NomeDelPrototipo, globalBitmapName)
             End If
 
             FileClose(IndicedelFileDaAprire)
@@ -1301,17 +1301,17 @@ err_Excel_CaricaFileEdAggiorna:
 
             CaricataExcel = True
             ' This first workbook is opened writable. The sub saves results only through SaveAs.
-            loadval = (ExcelApp.Workbooks.Open(wstr))
+            CurrentWorkbook = (ExcelApp.Workbooks.Open(NomeDelPrototipo))
 
-            If Not varExcelCheckV3(ExcelApp, loadval) Then
-                Call Excel_CaricaFileEdAggiorna(ExcelApp, loadval, IndicedelFileDaAprire, wstr, globalBitmapName, converHTML)
+            If Not varExcelCheckV3(ExcelApp, CurrentWorkbook) Then
+                Call Excel_CaricaFileEdAggiorna(ExcelApp, CurrentWorkbook, IndicedelFileDaAprire, NomeDelPrototipo, globalBitmapName, converHTML)
                 FileClose(IndicedelFileDaAprire)
 
                 FileClose(IndicedelFileDaAprire)
 
                 Aperto = False
             Else
-                Call Excel_CaricaFileEdAggiorna_V3(ExcelApp, loadval, IndicedelFileDaAprire, wstr, globalBitmapName, converHTML)
+                Call Excel_CaricaFileEdAggiorna_V3(ExcelApp, CurrentWorkbook, IndicedelFileDaAprire, NomeDelPrototipo, globalBitmapName, converHTML)
                 FileClose(IndicedelFileDaAprire)
 
                 Aperto = False
@@ -1331,13 +1331,13 @@ err_Excel_CaricaFileEdAggiorna:
                 ExcelApp.Visible = False
                 ExcelApp.Quit
                 ExcelApp = Nothing
-                loadval = Nothing
+                CurrentWorkbook = Nothing
             End If
             If OutputReportPDF Then
                 ExcelApp.Visible = False
                 ExcelApp.Quit
                 ExcelApp = Nothing
-                loadval = Nothing
+                CurrentWorkbook = Nothing
             End If
             If Not OutputReportHTML And Not OutputReportPDF Then
                 If printResult Then
@@ -1352,7 +1352,7 @@ err_Excel_CaricaFileEdAggiorna:
                     ExcelApp.Visible = False
                     ExcelApp.Quit
                     ExcelApp = Nothing
-                    loadval = Nothing
+                    CurrentWorkbook = Nothing
 
                 End If
             End If
@@ -1401,7 +1401,7 @@ err_Excel_CaricaFileEdAggiorna:
             oDispatcher = Nothing
             oFrame = Nothing
             eContainerf = Nothing
-            Load = Nothing
+            oDocument = Nothing
             ' Ends the Calc desktop. For display, a new service manager is created below.
             ExcelApp.Terminate()
             ExcelApp = Nothing
@@ -1411,10 +1411,10 @@ err_Excel_CaricaFileEdAggiorna:
                     ExcelApp_Prof = CreateObject("com.sun.star.ServiceManager")
 
                     oDesktop = ExcelApp_Prof.createInstance("com.sun.star.frame.Desktop")
-                    wdummy(0) = ExcelApp_Prof.Bridge_GetStruct("com.sun.star.beans.PropertyValue")
-                    wdummy(0).Name = "Hidden"
-                    wdummy(0).Value = False
-                    Load = oDesktop.loadcomponentfromurl("file:///" + globalUltimaSchedaSalvata, "_blank", 0, wdummy)
+                    aProps(0) = ExcelApp_Prof.Bridge_GetStruct("com.sun.star.beans.PropertyValue")
+                    aProps(0).Name = "Hidden"
+                    aProps(0).Value = False
+                    oDocument = oDesktop.loadcomponentfromurl("file:///" + globalUltimaSchedaSalvata, "_blank", 0, aProps)
 
                     oFrame = oDesktop.ActiveFrame()
                     eContainerf = oFrame.GetContainerWindow()
@@ -1424,7 +1424,7 @@ err_Excel_CaricaFileEdAggiorna:
         End If
 
         CaricaScheda_EXCEL = CaricataExcel
-        loadval = Nothing
+        CurrentWorkbook = Nothing
         Exit Function
 
 ' Any error ends here with False and nothing logged. File number 1 is closed and the
