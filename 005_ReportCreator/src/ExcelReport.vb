@@ -1444,8 +1444,7 @@ err_CaricaScheda_EXCEL:
 
     ''' <summary>
     ''' Copies Formula text rather than values, so matrix searches see formulas as typed. The index
-    ''' is built as a string and converted back to Int16, so more than 32767 cells overflows and the
-    ''' handler stops the copy.
+    ''' is an Int16, so more than 32767 cells overflows and the handler stops the copy.
     ''' </summary>
     Private Sub Excel_From_Worksheet_To_Matrix(ByRef CurrentWorksheet As Excel.Worksheet, ByRef WS_Matrix As Worksheet_Matrix_struct)
         On Error GoTo err_Excel_From_Worksheet_To_Matrix
@@ -1459,7 +1458,7 @@ err_CaricaScheda_EXCEL:
         'Costruttore
         For index_iteration = 1 To WS_Matrix.rowsCounter
             For index_test = 1 To WS_Matrix.columnsCounter
-                index_constructor = "" + Trim(Str((index_iteration - 1) * WS_Matrix.columnsCounter + index_test)) + ""
+                index_constructor = (index_iteration - 1) * WS_Matrix.columnsCounter + index_test
                 WS_Matrix.arrayContents(index_constructor) = CurrentWorksheet.UsedRange.Cells(index_iteration, index_test).Formula
             Next
         Next
@@ -1483,7 +1482,7 @@ err_Excel_From_Worksheet_To_Matrix:
         'Costruttore
         For index_iteration = 1 To WS_Matrix.rowsCounter
             For index_test = 1 To WS_Matrix.columnsCounter
-                index_constructor = "" & Trim(Str((index_iteration - 1) * WS_Matrix.columnsCounter + index_test)) & ""
+                index_constructor = (index_iteration - 1) * WS_Matrix.columnsCounter + index_test
                 CurrentWorksheet.UsedRange.Cells(index_iteration, index_test) = WS_Matrix.arrayContents(index_constructor)
             Next
         Next
@@ -1518,7 +1517,7 @@ err_Excel_From_Matrix_To_Worksheet:
 
         For index_iteration = 1 To WS_Matrix.rowsCounter
             For index_test = 1 To WS_Matrix.columnsCounter
-                index_constructor = "" & Trim(Str((index_iteration - 1) * WS_Matrix.columnsCounter + index_test)) & ""
+                index_constructor = (index_iteration - 1) * WS_Matrix.columnsCounter + index_test
                 actualCellText = WS_Matrix.arrayContents(index_constructor)
                 If actualCellText <> "" Then
                     If FindWholeText Then
@@ -1594,7 +1593,7 @@ err_Excel_FindText_IntoMatrix:
         ' RowFound and ColumnFound are relative to UsedRange, the same base that .Cells uses
         ' below.
         If Excel_FindText_IntoMatrix(Worksheet_Matrix, TextToFind, RowFound, ColumnFound, FindWholeText) Then
-            iCounter = "" & ((RowFound - 1) * Worksheet_Matrix.columnsCounter + ColumnFound) & ""
+            iCounter = (RowFound - 1) * Worksheet_Matrix.columnsCounter + ColumnFound
 
             On Error GoTo err_Excel_ReplaceText_OnWorksheet_Optimizer
             With CurrentWorksheet.UsedRange
@@ -1605,12 +1604,12 @@ err_Excel_FindText_IntoMatrix:
                     ' The matrix entry takes the new value, so the next search no longer finds
                     ' TextToFind unless the replacement contains it. This is what ends the
                     ' caller's loop.
-                    Worksheet_Matrix.arrayContents("" & iCounter & "") = TextToReplacement
+                    Worksheet_Matrix.arrayContents(iCounter) = TextToReplacement
 
                 Else
                     ReturnValue_Replcace = .Cells(RowFound, ColumnFound).Replace(TextToFind, TextToReplacement)
                     If ReturnValue_Replcace Then
-                        Worksheet_Matrix.arrayContents("" & iCounter & "") = Replace(CStr(Worksheet_Matrix.arrayContents("" & iCounter & "")), TextToFind, TextToReplacement)
+                        Worksheet_Matrix.arrayContents(iCounter) = Replace(CStr(Worksheet_Matrix.arrayContents(iCounter)), TextToFind, TextToReplacement)
                     End If
                 End If
 
@@ -1629,14 +1628,14 @@ err_Excel_FindText_IntoMatrix:
                             Else
                                 EmptyToEndCheck = False
                             End If
-                            iCounter = "" & ((iRow - 1) * Worksheet_Matrix.columnsCounter + ColumnFound) & ""
-                            Worksheet_Matrix.arrayContents("" & iCounter & "") = ""
+                            iCounter = (iRow - 1) * Worksheet_Matrix.columnsCounter + ColumnFound
+                            Worksheet_Matrix.arrayContents(iCounter) = ""
                         End If
                         If EmptyToEndCheck Then
                             For iColumn = ColumnFound To CurrentWorksheet.UsedRange.Columns.Count
                                 CurrentWorksheet.UsedRange.Cells(iRow, iColumn) = ""
-                                iCounter = "" & ((iRow - 1) * Worksheet_Matrix.columnsCounter + iColumn) & ""
-                                Worksheet_Matrix.arrayContents("" & iCounter & "") = ""
+                                iCounter = (iRow - 1) * Worksheet_Matrix.columnsCounter + iColumn
+                                Worksheet_Matrix.arrayContents(iCounter) = ""
                             Next
                         End If
                     Next
