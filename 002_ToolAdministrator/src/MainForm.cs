@@ -1014,18 +1014,18 @@ namespace ToolAdministrator
 
                 // The current cell is saved because ClearUI and setGui rewrite every cell. It is
                 // restored after the archive has been sorted back into position order.
-                int tableIndexCurrentCell = this.toolTable.CurrentCell.ColumnIndex;
-                int tableIndexCurrentRow = this.toolTable.CurrentCell.RowIndex;
+                int currentColumnIndex = this.toolTable.CurrentCell.ColumnIndex;
+                int currentRowIndex = this.toolTable.CurrentCell.RowIndex;
 
                 // The edited tool is found again by ID, because the swaps and re-adds above may
                 // have moved its index.
-                int indexCurrentCell = m_toolArchive.SearchToolByID(oldTool.ID);
+                int editedToolIndex = m_toolArchive.SearchToolByID(oldTool.ID);
 
                 // Twins share life, name and material. Changes made to one are copied to every
                 // tool of its group in both the archive and the table.
-                SetTwinToolLifesEqual(m_toolArchive.At(indexCurrentCell));
-                SetTwinToolNameEqual(oldTool, m_toolArchive.At(indexCurrentCell));
-                SetTwinMaterialEqual(oldTool, m_toolArchive.At(indexCurrentCell));
+                SetTwinToolLifesEqual(m_toolArchive.At(editedToolIndex));
+                SetTwinToolNameEqual(oldTool, m_toolArchive.At(editedToolIndex));
+                SetTwinMaterialEqual(oldTool, m_toolArchive.At(editedToolIndex));
                 UpdatePercentageOfTools();
 
                 ClearUI();
@@ -1036,7 +1036,7 @@ namespace ToolAdministrator
                 SetWorkLabelColor();
 
                 //Restore indexes
-                toolTable.CurrentCell = toolTable[tableIndexCurrentCell, tableIndexCurrentRow];
+                toolTable.CurrentCell = toolTable[currentColumnIndex, currentRowIndex];
                 SetLockedValues();
                 RefreshGUI();
 
@@ -1654,7 +1654,7 @@ namespace ToolAdministrator
         /// </summary>
         private bool LoadToolsInfoInMachine()
         {
-            bool bSomeNewToolsFound = false;
+            bool bAnyToolInMachine = false;
             MachineDialogInfo_Progress DialogProgressBar = new MachineDialogInfo_Progress();
             try
             {
@@ -1685,7 +1685,7 @@ namespace ToolAdministrator
                     if (UtilityFunctions.m_machineController.GetInsertedTool(index + 1, ref ToolNumber, ref toolInsertionType) == true
                         && ToolNumber > 0)
                     {
-                        bSomeNewToolsFound = true;
+                        bAnyToolInMachine = true;
                         ToolInformationItem newTool = new ToolInformationItem();
                         string ToolName = UtilityFunctions.m_machineController.GetToolName(ToolNumber);
                         string ToolMaterial = StringTables.MaterialName_Unknown;
@@ -1784,7 +1784,7 @@ namespace ToolAdministrator
 
             // Returns true as soon as any machine slot held a tool, not only when something new
             // was merged. The caller reads the configuration file only when this is false.
-            return bSomeNewToolsFound;
+            return bAnyToolInMachine;
         }
         /// <summary>
         /// Merges tools stored for this machine in the configuration file. A tool that matches an
@@ -2190,16 +2190,16 @@ namespace ToolAdministrator
             // white and clickable. A free but locked slot stays grey.
             for (int index = 0; index < GuiControlWPFList.Count; index++)       //< Get all free slot position
             {
-                bool isFreeSlotPosition = false;
+                bool isSlotOccupied = false;
                 for (int i = 0; i < m_toolArchive.Count; i++)
                 {
                     if (m_toolArchive.At(i).Position == index + 1)
                     {
-                        isFreeSlotPosition = true;
+                        isSlotOccupied = true;
                         break;
                     }
                 }
-                if (isFreeSlotPosition == false)
+                if (isSlotOccupied == false)
                 {
                     if (GuiControlWPFList.At(index).IsLocked == true)
                     {
@@ -2638,10 +2638,10 @@ namespace ToolAdministrator
             #endregion
             SlotSelection SlotSelection_dialog = new SlotSelection();
             // Only free, unlocked slots are offered as targets for the copy.
-            List<int> getFreePostions = getAllFreeSlotPositions();
-            for (int iIndex = 0; iIndex < getFreePostions.Count; iIndex++)
+            List<int> freePositions = getAllFreeSlotPositions();
+            for (int iIndex = 0; iIndex < freePositions.Count; iIndex++)
             {
-                SlotSelection_dialog.AddAvailableSlots(getFreePostions[iIndex]);
+                SlotSelection_dialog.AddAvailableSlots(freePositions[iIndex]);
             }
 
             if (SlotSelection_dialog.ShowDialog() == DialogResult.OK)

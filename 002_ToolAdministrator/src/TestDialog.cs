@@ -1765,10 +1765,10 @@ namespace ToolAdministrator
             // Each checkbox adds its option value or the NONE value, and the three are ORed
             // together. This works as long as NONE is 0 and each option is a separate bit.
             uint clearManualOption = (uint)(bClearManual ? UtilityFunctions.m_machineController.getAutomaticCorrectionOptionEnum(machineController.machineAutomaticCorrectionOption.AUTOMATIC_CORRECTION_OPTION_CLEAR_MANUAL) : UtilityFunctions.m_machineController.getAutomaticCorrectionOptionEnum(machineController.machineAutomaticCorrectionOption.AUTOMATIC_CORRECTION_OPTION_NONE));
-            uint bClrearFirstOption = (uint)(bClearFirst ? UtilityFunctions.m_machineController.getAutomaticCorrectionOptionEnum(machineController.machineAutomaticCorrectionOption.AUTOMATIC_CORRECTION_OPTION_CLEAR_FIRST) : UtilityFunctions.m_machineController.getAutomaticCorrectionOptionEnum(machineController.machineAutomaticCorrectionOption.AUTOMATIC_CORRECTION_OPTION_NONE));
+            uint clearFirstOption = (uint)(bClearFirst ? UtilityFunctions.m_machineController.getAutomaticCorrectionOptionEnum(machineController.machineAutomaticCorrectionOption.AUTOMATIC_CORRECTION_OPTION_CLEAR_FIRST) : UtilityFunctions.m_machineController.getAutomaticCorrectionOptionEnum(machineController.machineAutomaticCorrectionOption.AUTOMATIC_CORRECTION_OPTION_NONE));
             uint processingLogOption = (uint)(bProcessingLog ? UtilityFunctions.m_machineController.getAutomaticCorrectionOptionEnum(machineController.machineAutomaticCorrectionOption.AUTOMATIC_CORRECTION_OPTION_DETAIL_PROCESS_LOG) : UtilityFunctions.m_machineController.getAutomaticCorrectionOptionEnum(machineController.machineAutomaticCorrectionOption.AUTOMATIC_CORRECTION_OPTION_NONE));
 
-            uint option = clearManualOption | bClrearFirstOption | processingLogOption;
+            uint option = clearManualOption | clearFirstOption | processingLogOption;
 
             if (false == UtilityFunctions.m_machineController.BeginAutomaticCorrection(option))
             {

@@ -203,16 +203,16 @@ namespace ToolAdministrator
         /// </summary>
         public int GetCurrentActiveToolTipIndex()
         {
-            int position = -1;
+            int activeIndex = -1;
             for (int index = 0; index < _toolGuiControls.Count(); index++)
             {
                 if (_toolGuiControls[index].ToolTip.Active == true)
                 {
-                    position = index;
+                    activeIndex = index;
                     break;
                 }
             }
-            return position;
+            return activeIndex;
         }
     }
 }

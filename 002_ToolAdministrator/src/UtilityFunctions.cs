@@ -928,12 +928,12 @@ namespace ToolAdministrator
 
                 bool validData = false;
                 bool validID = false;
-                bool machineValid = false;            
+                bool hasProgrammedLife = false;            
                 
                 bool needToAddMaxProgrammed = false; 
                 bool needToAddUsedTime = false; 
 
-                int currentID = -1;
+                int currentToolIndex = -1;
                 int needMaxProgrammedIndex = -1;
 
                 for (int i = 0; i < lines.Count(); i++)
@@ -962,9 +962,9 @@ namespace ToolAdministrator
                                         // programmed life.
                                         if(((toolArchive.At(j).ProgrammedLife).TotalSeconds != 0))
                                         {
-                                            machineValid = true;
+                                            hasProgrammedLife = true;
                                         }
-                                        currentID = j;
+                                        currentToolIndex = j;
 
                                         // Tools linked by AddSameToolID get their other IDs
                                         // rewritten in the same file before this pass continues.
@@ -987,7 +987,7 @@ namespace ToolAdministrator
                         {
                             if ((index = strLine.IndexOf("ToolNumber=", StringComparison.OrdinalIgnoreCase)) != -1)
                             {
-                                lines[i] = "  ToolNumber=" + toolArchive.At(currentID).Position.ToString();
+                                lines[i] = "  ToolNumber=" + toolArchive.At(currentToolIndex).Position.ToString();
                             }
                         }
                         // Get Name and Material name
@@ -1010,16 +1010,16 @@ namespace ToolAdministrator
                                     // Display names are turned back into file initials. A material
                                     // not in the list gets the localized Unknown name instead of
                                     // initials.
-                                    lines[i] = "  Description=" + toolArchive.At(currentID).Name + "/" + str1 + "-" + GetMaterialsInitialsFromAlias(toolArchive.At(currentID).Material);
+                                    lines[i] = "  Description=" + toolArchive.At(currentToolIndex).Name + "/" + str1 + "-" + GetMaterialsInitialsFromAlias(toolArchive.At(currentToolIndex).Material);
                                 }
                                 else
                                 {
-                                    lines[i] = "  Description=" + toolArchive.At(currentID).Name + "/" + "NotSetted-" + GetMaterialsInitialsFromAlias(toolArchive.At(currentID).Material);
+                                    lines[i] = "  Description=" + toolArchive.At(currentToolIndex).Name + "/" + "NotSetted-" + GetMaterialsInitialsFromAlias(toolArchive.At(currentToolIndex).Material);
                                 }
 
                             }
                         }
-                        if (validData && machineValid)
+                        if (validData && hasProgrammedLife)
                         {
                             if ((index = strLine.IndexOf("MaxProgrammed", StringComparison.OrdinalIgnoreCase)) != -1)
                             {
@@ -1027,16 +1027,16 @@ namespace ToolAdministrator
 
                                 var str1 = strLine.Substring(0, strLine.IndexOf("=") + 1);
 
-                                lines[i] = str1 + toolArchive.At(currentID).ProgrammedLife.TotalHours.ToString();
+                                lines[i] = str1 + toolArchive.At(currentToolIndex).ProgrammedLife.TotalHours.ToString();
                             }
                         }
-                        if (validData && machineValid)
+                        if (validData && hasProgrammedLife)
                         {
                             if ((index = strLine.IndexOf("UsedTime", StringComparison.OrdinalIgnoreCase)) != -1)
                             {
                                 needToAddUsedTime = true;
 
-                                lines[i] = "  " + "UsedTime=" + toolArchive.At(currentID).WorkTime.TotalHours;
+                                lines[i] = "  " + "UsedTime=" + toolArchive.At(currentToolIndex).WorkTime.TotalHours;
                             }
                         }
                     }
@@ -1049,15 +1049,15 @@ namespace ToolAdministrator
                             // so a block always ends up with both.
                             if(!needToAddMaxProgrammed && needMaxProgrammedIndex != -1)
                             {
-                                lines.Insert(needMaxProgrammedIndex + 1, "  " + "MaxProgrammed=" + toolArchive.At(currentID).ProgrammedLife.TotalHours);                            
+                                lines.Insert(needMaxProgrammedIndex + 1, "  " + "MaxProgrammed=" + toolArchive.At(currentToolIndex).ProgrammedLife.TotalHours);                            
                             }
 
                             if(!needToAddUsedTime && needMaxProgrammedIndex != -1)
                             {
-                                lines.Insert(needMaxProgrammedIndex + 2, "  " + "UsedTime=" + toolArchive.At(currentID).WorkTime.TotalHours);
+                                lines.Insert(needMaxProgrammedIndex + 2, "  " + "UsedTime=" + toolArchive.At(currentToolIndex).WorkTime.TotalHours);
                             }
 
-                            currentID = -1;
+                            currentToolIndex = -1;
                             validID = false;
                             validData = false;
                             needToAddMaxProgrammed = false;
