@@ -363,11 +363,11 @@ namespace ReportGenNet
 			if (success)
 			{
 				// Found it
-				string sobj = Attributes.GetValue("$1144$");
+				string colorTargetFlag = Attributes.GetValue("$1144$");
 
 				// With $1144$ set to "1" the colour goes to the background, and black then means no
 				// colour, so found stays false.
-				if (sobj != null && sobj == "1")
+				if (colorTargetFlag != null && colorTargetFlag == "1")
 				{
 					// Note: If color is black, ignore this in target-other case
 					if (!EqualsRGB(color, Color.Black))

@@ -27,7 +27,7 @@ namespace JobManager
         /// <summary>
         /// -1 means no current job. The controller fills this in through GetCurrentJobIndex.
         /// </summary>
-        int m_ulCurrentJobIndex = -1;
+        int m_currentJobIndex = -1;
 
         private static Mutex UpdateDataMutex = new Mutex();
 
@@ -156,9 +156,9 @@ namespace JobManager
                 UInt32 jobCount = 0;
                 UInt32 jobNameMaxLength = (UInt32)m_currentMachineController.GetGenericEnum(MachineController.MachineGenericEnum.JOB_NAME_MAX_LENGTH);
 
-                m_currentMachineController.GetCurrentJobIndex(ref m_ulCurrentJobIndex);
+                m_currentMachineController.GetCurrentJobIndex(ref m_currentJobIndex);
                 if (UtilityFunctions.logToFile)
-                    UtilityFunctions.WriteLogFileSync(String.Format("MACHINE NAME: {0} - Getting current job index: {1}", m_currentMachineController._machineName, m_ulCurrentJobIndex));
+                    UtilityFunctions.WriteLogFileSync(String.Format("MACHINE NAME: {0} - Getting current job index: {1}", m_currentMachineController._machineName, m_currentJobIndex));
 
                 // machList is shared through UtilityFunctions. It is rebuilt from scratch on every
                 // tick, and DeleteJobs_button_Click reads it to know which folders to cancel.
@@ -190,7 +190,7 @@ namespace JobManager
                     // The controller reports -1 or int.MaxValue when no job is current. In either
                     // case, or while the machine is canceling, the current-job panel is reset to
                     // empty text, zero times and the no-preview picture.
-                    if (m_ulCurrentJobIndex == -1 || m_ulCurrentJobIndex == int.MaxValue || currentOperationStatus == m_currentMachineController.GetOperationStatusEnum(MachineController.MachineOperationStatusEnum.OPERATIONSTATUS_CANCELING))
+                    if (m_currentJobIndex == -1 || m_currentJobIndex == int.MaxValue || currentOperationStatus == m_currentMachineController.GetOperationStatusEnum(MachineController.MachineOperationStatusEnum.OPERATIONSTATUS_CANCELING))
                     {
                         SetText("", jobName_TextBox);
                         SetText("", jobType_Textbox);
@@ -237,7 +237,7 @@ namespace JobManager
                     UInt32 ulRemaingTime = 0;
                     // With no current job (-1), no job info is read, so machList stays empty and
                     // the grid and totals below are left untouched.
-                    if (m_ulCurrentJobIndex != -1)
+                    if (m_currentJobIndex != -1)
                     {
                         if (m_currentMachineController.GetProcessingJobInfo(i, out stJobName, ref ulEstimatedTime, ref ulRemaingTime))
                         {
@@ -254,7 +254,7 @@ namespace JobManager
                             machiningInfo.RemainingTime = ulRemaingTime;
                             machiningInfo.EstimatedTime = ulEstimatedTime;
 
-                            if (i == m_ulCurrentJobIndex)
+                            if (i == m_currentJobIndex)
                             {
                                 machiningInfo.isCurrentJob = true;
 
@@ -291,7 +291,7 @@ namespace JobManager
                             // This uses >=, so the current job is also flagged done. The display
                             // loop tests isCurrentJob first, so the current row is still drawn as
                             // current and not greyed. SetUI uses > instead.
-                            if (m_ulCurrentJobIndex >= i)
+                            if (m_currentJobIndex >= i)
                                 machiningInfo.isJobDone = true;
 
                             // find the job in the file system
@@ -397,15 +397,15 @@ namespace JobManager
                 {
                     // See how much time has elapsed while machining
                     UInt32 ulJobElapsedTime = 0;
-                    UInt32 ulRemaingTime = 0;
+                    UInt32 totalEstimatedTime = 0;
 
                     m_currentMachineController.GetJobElapsedTime(ref ulJobElapsedTime);
                     // This is the sum of the estimated times over every job in machList, not just
                     // the remaining ones. For example, jobs of 600 s and 300 s show 900 s.
-                    ulRemaingTime = UtilityFunctions.machList.GetTotalEstimatedTime();
+                    totalEstimatedTime = UtilityFunctions.machList.GetTotalEstimatedTime();
 
                     SetText(UtilityFunctions.GetTimeFromSeconds(ulJobElapsedTime), jobElapsedTime_textBox);
-                    SetText(UtilityFunctions.GetTimeFromSeconds(ulRemaingTime), jobEstimatedTime_textBox);
+                    SetText(UtilityFunctions.GetTimeFromSeconds(totalEstimatedTime), jobEstimatedTime_textBox);
                 }
             }//end of else
             }
@@ -629,9 +629,9 @@ namespace JobManager
                 UInt32 jobCount = 0;
                 UInt32 jobNameMaxLength = (UInt32)m_currentMachineController.GetGenericEnum(MachineController.MachineGenericEnum.JOB_NAME_MAX_LENGTH);
 
-                m_currentMachineController.GetCurrentJobIndex(ref m_ulCurrentJobIndex);
+                m_currentMachineController.GetCurrentJobIndex(ref m_currentJobIndex);
                 if (UtilityFunctions.logToFile)
-                    UtilityFunctions.WriteLogFileSync(String.Format("MACHINE NAME: {0} - Getting current job index: {1}", m_currentMachineController._machineName, m_ulCurrentJobIndex));
+                    UtilityFunctions.WriteLogFileSync(String.Format("MACHINE NAME: {0} - Getting current job index: {1}", m_currentMachineController._machineName, m_currentJobIndex));
 
                 UtilityFunctions.machList.Clear();
 
@@ -657,7 +657,7 @@ namespace JobManager
 
                 // Unlike the timer tick, SetUI also blanks the current-job panel when the
                 // operation has finished.
-                if (m_ulCurrentJobIndex == -1 || m_ulCurrentJobIndex == int.MaxValue || currentOperationStatus == m_currentMachineController.GetOperationStatusEnum(MachineController.MachineOperationStatusEnum.OPERATIONSTATUS_CANCELING) || currentOperationStatus == m_currentMachineController.GetOperationStatusEnum(MachineController.MachineOperationStatusEnum.OPERATIONSTATUS_FINISH))
+                if (m_currentJobIndex == -1 || m_currentJobIndex == int.MaxValue || currentOperationStatus == m_currentMachineController.GetOperationStatusEnum(MachineController.MachineOperationStatusEnum.OPERATIONSTATUS_CANCELING) || currentOperationStatus == m_currentMachineController.GetOperationStatusEnum(MachineController.MachineOperationStatusEnum.OPERATIONSTATUS_FINISH))
                 {
                     jobName_TextBox.Text = "";
                     jobType_Textbox.Text = "";
@@ -698,7 +698,7 @@ namespace JobManager
                     MachiningInformation machiningInfo = new MachiningInformation();
                     // Job info is read only when a job is current. An entry is added whether or
                     // not GetProcessingJobInfo succeeds, so a failed read adds an empty entry.
-                    if (m_ulCurrentJobIndex != -1)
+                    if (m_currentJobIndex != -1)
                     {
                         if (m_currentMachineController.GetProcessingJobInfo(i, out stJobName, ref ulEstimatedTime, ref ulRemaingTime))
                         {
@@ -718,12 +718,12 @@ namespace JobManager
                             machiningInfo.RemainingTime = ulRemaingTime;
                             machiningInfo.EstimatedTime = ulEstimatedTime;
 
-                            if (i == m_ulCurrentJobIndex)
+                            if (i == m_currentJobIndex)
                                 machiningInfo.isCurrentJob = true;
 
                             // Strictly earlier jobs count as done. The current job is handled by
                             // isCurrentJob.
-                            if (m_ulCurrentJobIndex > i)
+                            if (m_currentJobIndex > i)
                                 machiningInfo.isJobDone = true;
 
                             UInt32 ulToolNumber = 0;

@@ -201,7 +201,7 @@ namespace JobManager
             /// Starts at -1, so MoveNext must be called before Current. Reading Current at -1 or
             /// past the end throws ArgumentOutOfRangeException.
             /// </summary>
-            private int m_EnurablePosition = -1;
+            private int m_position = -1;
             public List<MachiningInformation> _machiningInformations = new List<MachiningInformation>();
             public MachiningListEnumerator(List<MachiningInformation> list)
             {
@@ -212,14 +212,14 @@ namespace JobManager
             //MoveNext method of the enumerator and Current property
             public bool MoveNext()
             {
-                m_EnurablePosition++;
-                return m_EnurablePosition < _machiningInformations.Count;
+                m_position++;
+                return m_position < _machiningInformations.Count;
             }
-            public void Reset() => m_EnurablePosition = -1;
+            public void Reset() => m_position = -1;
 
             public object Current
             {
-                get => _machiningInformations[m_EnurablePosition];
+                get => _machiningInformations[m_position];
             }
         }
         #endregion

@@ -307,7 +307,7 @@ namespace JobManager
                 {
                     bool endOfSequence = false;
                     bool timeout = false;
-                    bool fileCompleted = false;
+                    bool isForThisMachine = false;
 
                     // The timeout timer starts disabled and runs only while a job is claimed. It
                     // is stopped again when the job ends.
@@ -346,7 +346,7 @@ namespace JobManager
                                     // Scanning stops at a matching name, so an "EndOfSequence"
                                     // line that comes after it is not seen by this loop. The
                                     // three-file check below reads the whole file again for it.
-                                    fileCompleted = true;
+                                    isForThisMachine = true;
                                     break;
                                 }
                             }
@@ -366,7 +366,7 @@ namespace JobManager
                     }
                         
 
-                    if (fileCompleted)
+                    if (isForThisMachine)
                     {
                         // A job counts as complete only when the folder holds exactly three files:
                         // job data, picture, and a machining file that contains an "EndOfSequence"

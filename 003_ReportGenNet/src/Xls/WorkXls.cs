@@ -109,37 +109,37 @@ namespace ReportGenNet.Xls
 			wt.Worksheet.Copy(cells, m_worksheet, m_currentRow, m_startColumn, true, true);
 
 			// Update cells on IG sheet.
-			int row1 = 0;
+			int rowsWritten = 0;
 			for (int row = 0; row < totalRows; row++)
 			{
-				// A point body row that expands to nothing is deleted again. row1 does not
+				// A point body row that expands to nothing is deleted again. rowsWritten does not
 				// advance, so the next template row fills the same output row.
 				if (type == SubtemplateType.Body && level.Equals(SubtemplateLevel.Point))
 				{
 					if (IsRowEmptyAfterExpansion(repObj, wt, range.StartRow + row))
 					{
-						m_worksheet.DeleteRow(m_currentRow + row1);
+						m_worksheet.DeleteRow(m_currentRow + rowsWritten);
 						continue;
 					}
 				}
 
 				for (int col = 0; col < totalCols; col++)
-					FillCell(m_currentRow + row1, m_startColumn + col, repObj);
+					FillCell(m_currentRow + rowsWritten, m_startColumn + col, repObj);
 
 				// Row heights are indexed from zero here, so output row r gets its height from
 				// template row r, hence the -1.
 				if (range.StartRow + row <= wt.Worksheet.Rows.Count())
 				{
 					double rowHeight = wt.Worksheet.Rows[range.StartRow + row - 1].RowHeight;
-					m_worksheet.Rows[m_currentRow + row1 - 1].RowHeight = rowHeight;
+					m_worksheet.Rows[m_currentRow + rowsWritten - 1].RowHeight = rowHeight;
 				}
-				row1++;
+				rowsWritten++;
 			}
 
 			// The extent lasts across calls, and GenerateImage uses it to size the rendered image.
-			this.m_extentRows = Math.Max(this.m_extentRows, this.m_currentRow + row1 - 1);
+			this.m_extentRows = Math.Max(this.m_extentRows, this.m_currentRow + rowsWritten - 1);
 			this.m_extentCols = Math.Max(this.m_extentCols, this.m_startColumn + totalCols - 1);
-			this.m_currentRow += row1;
+			this.m_currentRow += rowsWritten;
 		}
 
 		public void SetColumnWidths(WorksheetTemplate wt)
@@ -249,14 +249,14 @@ namespace ReportGenNet.Xls
 					if (ReportData.EqualsRGB(cc.color, System.Drawing.Color.Black))
 						cc.color = System.Drawing.Color.FromArgb(0, 255, 0);
 
-					float tolerance = (float) (valueParseResult * 10);
+					float deflection = (float) (valueParseResult * 10);
 					double t1, t2;
 					if (m_data.FindToleranceRange(v, repObj, out t1, out t2))
 					{
 						double max_tolerance = Math.Max(Math.Abs(t1), Math.Abs(t2));
-						tolerance = (float) (valueParseResult / max_tolerance);
+						deflection = (float) (valueParseResult / max_tolerance);
 					}
-					var gauge_image = ImageUtil.CreateBitmapForDeflection(width, height, tolerance, cc.color);
+					var gauge_image = ImageUtil.CreateBitmapForDeflection(width, height, deflection, cc.color);
 
 					// The picture name holds the row and column, so each gauge on a sheet gets a
 					// different name.
