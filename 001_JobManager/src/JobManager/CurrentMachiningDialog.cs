@@ -997,8 +997,7 @@ namespace JobManager
                             foreach (MachiningInformation element in UtilityFunctions.machList)
                             {
                                 int lastSlashPosition = element.WorkingDirectory.LastIndexOf("\\");
-                                String currentTask = String.Format("{0}", element.WorkingDirectory.Substring(lastSlashPosition, element.WorkingDirectory.Length - lastSlashPosition));
-                                UtilityFunctions.cancelRequested.AddFolder(currentTask);
+                                UtilityFunctions.cancelRequested.AddFolder(element.WorkingDirectory.Substring(lastSlashPosition, element.WorkingDirectory.Length - lastSlashPosition));
                             }
                         }
                         finally
