@@ -99,7 +99,9 @@ Public Class ExcelReportTests
         Dim shapes = CObj(first.DrawingPatriarch).GetShapes()
         Assert.Equal(1, shapes.Count)
         Dim anchor As IClientAnchor = shapes(0).Anchor
-        Assert.True(anchor.Col2 > anchor.Col1 AndAlso anchor.Row2 > anchor.Row1)
+        ' Kept at the file's 5:3, it fills the width of the frame (D2:F8) and not all of its height.
+        Assert.Equal({3, 0, 6, 0}, {anchor.Col1, anchor.Dx1, anchor.Col2, anchor.Dx2})
+        Assert.InRange(anchor.Row2, 1, 7)
         Directory.Delete(folder, True)
     End Sub
 
