@@ -591,8 +591,9 @@ namespace ToolAdministrator
                 bool isArlFormat = false;
                 bool isSum3dFormat = false;
                 // Appends "_tmp" before the extension until the name is free, for example
-                // "tools.arl" becomes "tools_tmp.arl", then "tools_tmp_tmp.arl". The format flags
-                // are set from the extension here, so nothing else decides the format.
+                // "tools.arl" becomes "tools_tmp.arl", then "tools_tmp_tmp.arl". Another extension
+                // gets "_tmp" at the end and, as .xml, ends in the error branch below. The format
+                // flags are set from the extension here, so nothing else decides the format.
                 while (File.Exists(fileNameSum3d))
                 {
                     int pos = -1;
@@ -613,6 +614,10 @@ namespace ToolAdministrator
                         string newPathAndFile = fileNameSum3d.Substring(0, pos);
                         fileNameSum3d = string.Format("{0}_tmp.tmp", newPathAndFile);
 
+                    }
+                    else
+                    {
+                        fileNameSum3d += "_tmp";
                     }
                 }
 

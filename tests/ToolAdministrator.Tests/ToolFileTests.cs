@@ -1,6 +1,8 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
 using Xunit;
 
 namespace ToolAdministrator.Tests
@@ -71,6 +73,28 @@ namespace ToolAdministrator.Tests
         {
             File.WriteAllText("bad.tmp", "1\n51|17|Drill|Zirconium|10\n");
             Assert.False(UtilityFunctions.ValidateFileFromSum3D("bad.tmp"));
+        }
+
+        [Fact]
+        public void SavingUnderAnotherExtensionEndsWithAMessage()
+        {
+            // "All Files" lets the user pick any name; SaveFile then shows its error message,
+            // which the timer closes as the user would.
+            File.WriteAllText("tools.txt", ArlBlock(1, "DWX-52DC", 1, "Drill/A1-zr", 10));
+            bool saved = true;
+            Thread save = new Thread(() =>
+            {
+                System.Windows.Forms.Timer closer = new System.Windows.Forms.Timer { Interval = 100 };
+                closer.Tick += (sender, e) => { foreach (Form shown in Application.OpenForms.Cast<Form>().ToArray()) shown.Close(); };
+                closer.Start();
+                saved = UtilityFunctions.SaveFile("tools.txt", new ToolInformationList(), true);
+            }) { IsBackground = true };
+            save.SetApartmentState(ApartmentState.STA);
+            save.Start();
+
+            Assert.True(save.Join(10000), "SaveFile did not return");
+            Assert.False(saved);
+            Assert.Contains("Drill/A1-zr", File.ReadAllText("tools.txt"));
         }
 
         internal static string ArlBlock(int id, string machine, int toolNumber, string description, int life)
