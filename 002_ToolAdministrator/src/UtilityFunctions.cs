@@ -382,7 +382,8 @@ namespace ToolAdministrator
             if (!fileName.Contains(":\\"))
             { fileName = AppDomain.CurrentDomain.BaseDirectory + fileName; }
 
-            // Read file.
+            // Read file. Each file starts as 1.0, so an earlier file's version does not carry over.
+            m_FileVersion = 1.0;
             int numberOfTools = 0;
             StreamReader reader = new StreamReader(fileName, Program.encoding);
             int separatorPosition = -1;
@@ -491,7 +492,6 @@ namespace ToolAdministrator
                             separatorPosition = strLine.IndexOf("|");
 
                             // A separator after the percentage field means a 1.1 or later line.
-                            // m_FileVersion is only raised in this method, never set back to 1.0.
                             if (separatorPosition != -1)
                             {
                                 m_FileVersion = 1.1;

@@ -23,7 +23,6 @@ namespace ToolAdministrator.Tests
             File.WriteAllText(name, content);
             ToolInformationList tools = new ToolInformationList();
             machineName = "";
-            UtilityFunctions.FileVersion = 1.0;
             Assert.True(UtilityFunctions.readFileFromSUM3D(ref name, ref tools, ref machineName));
             return tools;
         }
@@ -48,6 +47,9 @@ namespace ToolAdministrator.Tests
             Assert.Equal("DWX-52DCi", machineName);
             Assert.Equal(9000, v12.WorkTime.TotalSeconds);
             Assert.Equal(2.5, v12.Diameter);
+
+            // A 1.0 file read after a 1.2 one is read as 1.0 again.
+            Assert.Equal(10, ReadTmp("v10.tmp", "1\n11|1|Drill|Zirconium|10\n", out machineName).At(0).ProgrammedLife.Hours);
         }
 
         [Fact]
