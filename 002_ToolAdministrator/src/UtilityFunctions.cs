@@ -972,10 +972,13 @@ namespace ToolAdministrator
                                         currentToolIndex = j;
 
                                         // Tools linked by AddSameToolID get their other IDs
-                                        // rewritten in the same file before this pass continues.
+                                        // rewritten in the same file, from the lines edited so
+                                        // far, and this pass goes on from the rewritten lines.
                                         if(toolArchive.At(j).GetSameToolIDCount() > 0)
                                         {
-                                            if(!ModifySameToolsByIDsInFile(toolArchive.At(j), in_filename) ) {return false;}
+                                            File.WriteAllLines(in_filename, lines.ToArray());
+                                            if(!ModifySameToolsByIDsInFile(toolArchive.At(j), toolArchive, in_filename) ) {return false;}
+                                            lines = new List<string>(File.ReadAllLines(in_filename));
                                         }
 
                                         break;
@@ -1051,13 +1054,13 @@ namespace ToolAdministrator
                         if (strLine.IndexOf("<TOOLEND>", StringComparison.OrdinalIgnoreCase) > -1)
                         {                        
                             // Missing MaxProgrammed and UsedTime lines go right after Description,
-                            // so a block always ends up with both.
-                            if(!needToAddMaxProgrammed && needMaxProgrammedIndex != -1)
+                            // so a block with a programmed life always ends up with both.
+                            if(hasProgrammedLife && !needToAddMaxProgrammed && needMaxProgrammedIndex != -1)
                             {
                                 lines.Insert(needMaxProgrammedIndex + 1, "  " + "MaxProgrammed=" + toolArchive.At(currentToolIndex).ProgrammedLife.TotalHours);                            
                             }
 
-                            if(!needToAddUsedTime && needMaxProgrammedIndex != -1)
+                            if(hasProgrammedLife && !needToAddUsedTime && needMaxProgrammedIndex != -1)
                             {
                                 lines.Insert(needMaxProgrammedIndex + 2, "  " + "UsedTime=" + toolArchive.At(currentToolIndex).WorkTime.TotalHours);
                             }
@@ -1144,14 +1147,16 @@ namespace ToolAdministrator
         }
 
         /// <summary>
-        /// Writes the shared data of toolInformation into the file once for each linked ID. Each
-        /// copy gets an empty link list, so the nested WriteFileArl does not follow links again.
+        /// Writes the shared data of toolInformation into the file once for each linked ID that
+        /// toolArchive does not hold (those are written from their own entries). Each copy gets
+        /// an empty link list, so the nested WriteFileArl does not follow links again.
         /// </summary>
-        private static bool ModifySameToolsByIDsInFile(ToolInformationItem toolInformation, string fileName)
+        private static bool ModifySameToolsByIDsInFile(ToolInformationItem toolInformation, ToolInformationList toolArchive, string fileName)
         {
             ToolInformationList toolItems = new ToolInformationList();
             for(int i = 0; i < toolInformation.GetSameToolIDCount(); i++)
             {
+                if(toolArchive.SearchToolByID(toolInformation.GetSameToolID(i)) != -1) { continue; }
                 toolItems.Add(
                     new ToolInformationItem(toolInformation.Position, toolInformation.ProgrammedLife, 
                     toolInformation.isPrimary, toolInformation.Material, toolInformation.Name,

@@ -99,6 +99,30 @@ namespace ToolAdministrator.Tests
             Assert.Contains("Drill/A1-zr", File.ReadAllText("tools.txt"));
         }
 
+        [Fact]
+        public void ArlSavedWithOneOfTwoSameToolsRewritesTheOtherAndAddsNoLifeLines()
+        {
+            string name = "same.arl";
+            File.WriteAllText(name, ArlBlock(3, "DWX-52DC", 3, "Mill/B2-zr", 0) + ArlBlock(1, "DWX-52DC", 1, "Drill/A1-zr", 10)
+                                    + ArlBlock(2, "DWX-52DC", 2, "Drill/A1-zr", 10));
+            ToolInformationList tools = new ToolInformationList();
+            Assert.True(UtilityFunctions.readFileArl(ref name, ref tools, "DWX-52DC", UtilityFunctions.aliasFunction.Zirconium));
+
+            // The selection of a file of more than 16 tools keeps one tool of each same group.
+            ToolInformationList selected = new ToolInformationList();
+            foreach (ToolInformationItem tool in tools.Cast<ToolInformationItem>().Where(t => t.ID != 2))
+            {
+                selected.Add(tool, false);
+            }
+            selected.At(selected.SearchToolByID(1)).Name = "Bur";
+            Assert.True(UtilityFunctions.WriteFileArl(name, selected));
+
+            string[] lines = File.ReadAllLines(name);
+            Assert.Equal(new[] { "Mill/B2-zr", "Bur/A1-zr", "Bur/A1-zr" }, lines.Where(l => l.Contains("Description=")).Select(l => l.Split('=')[1]));
+            // The tool without a programmed life keeps its one life line.
+            Assert.Equal(new[] { "0", "10", "10" }, lines.Where(l => l.Contains("MaxProgrammed=")).Select(l => l.Split('=')[1]));
+        }
+
         internal static string ArlBlock(int id, string machine, int toolNumber, string description, int life)
         {
             return $"<TOOLSTART>\n  ID={id}\n  Machine={machine}\n  ToolNumber={toolNumber}\n  Description={description}\n  MaxProgrammed={life}\n<TOOLEND>\n";
