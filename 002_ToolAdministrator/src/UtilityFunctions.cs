@@ -1444,7 +1444,7 @@ namespace ToolAdministrator
                         // getPercentageFromWorkTimeByGivenTool. For example, 2.5 h used of 10 h is
                         // 25% used, which is written as "75" in invariant format.
                         resource = resource.Replace("%WorkTime%", (100 - (getPercentageFromWorkTimeByGivenTool(toolArchive.At(index)))).ToString(System.Globalization.CultureInfo.InvariantCulture));
-                        resource = resource.Replace("%Diameter%", toolArchive.At(index).Diameter.ToString());
+                        resource = resource.Replace("%Diameter%", toolArchive.At(index).Diameter.ToString(System.Globalization.CultureInfo.InvariantCulture));
                         content[i] = resource;
                     }
                 }

@@ -64,7 +64,11 @@ namespace ToolAdministrator.Tests
                 tool.IsChanged = true;
             }
 
-            Assert.True(UtilityFunctions.WriteFileForSum3D(name, tools));
+            // Written the same under a culture with a decimal comma.
+            System.Globalization.CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+            try { Assert.True(UtilityFunctions.WriteFileForSum3D(name, tools)); }
+            finally { Thread.CurrentThread.CurrentCulture = culture; }
 
             Assert.Equal(new[] { "2", "41|1|DrillX|Zirconium|10|0|50|2.5", "42.7|2|MillX|Pmma|8|0|50|1" }, File.ReadAllLines(name));
             Assert.Equal(new[] { "DrillX", "MillX" }, ReadTmp(name, File.ReadAllText(name), out machineName).Cast<ToolInformationItem>().Select(t => t.Name));
