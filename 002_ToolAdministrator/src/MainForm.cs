@@ -2567,9 +2567,8 @@ namespace ToolAdministrator
                 }
 
             }
-            // The form closes only when no prompt was shown. After Yes or No on the prompt, the
-            // form stays open.
-            if (result == DialogResult.None)
+            // The form closes unless the prompt was cancelled.
+            if (result != DialogResult.Cancel)
             {
                 CloseDialog(m_needToSaveXml);
             }
