@@ -2565,6 +2565,11 @@ namespace ToolAdministrator
                     }
 
                 }
+                else if (result == DialogResult.No)
+                {
+                    // Answered once: closing does not ask again.
+                    m_bNeedToSave = false;
+                }
 
             }
             // The form closes unless the prompt was cancelled.
