@@ -152,6 +152,23 @@ namespace ReportGenNet.Tests
 		}
 
 		[Fact]
+		public void DocxValueHoldingItsOwnPlaceholderIsWrittenOnce()
+		{
+			using (var ws = new Workspace())
+			using (var generator = new ReportGenerator())
+			{
+				File.WriteAllBytes(ws["tall.png"], Workspace.Png(16, 64));
+				File.WriteAllLines(ws["data.txt"], new[] { "", "", ws["tall.png"], "$1006$", "ACME $1006$", "$1007$", "none" });
+				generator.LoadDataFromFile(ws["data.txt"]);
+				var report = System.Threading.Tasks.Task.Run(() => generator.GenerateReport(ws.DocxTemplate(), ws["out.docx"]));
+				Assert.True(report.Wait(30000), "the report did not end");
+
+				var doc = new XWPFDocument(new MemoryStream(File.ReadAllBytes(ws["out.docx"])));
+				Assert.Equal("Customer: ACME $1006$ ok", doc.Paragraphs[0].Text);
+			}
+		}
+
+		[Fact]
 		public void AddVariableAfterClearDataReplacesTheLoadedData()
 		{
 			using (var ws = new Workspace())

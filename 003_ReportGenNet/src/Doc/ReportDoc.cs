@@ -100,14 +100,15 @@ class ReportDoc : IReportFormatGenerator, IDisposable
          if (child is Paragraph)
          {
             Paragraph par = (Paragraph)child;
-            // Re-reads the paragraph text after each replacement until no placeholder remains. A
-            // value that itself contains a placeholder would be expanded again.
+            // Re-reads the paragraph text after each replacement until no placeholder remains
+            // after the last value written, so a value that holds a placeholder is not expanded.
+            int pos = 0;
             while (true)
             {
                // Does this paragraph contain any variable attributes?
                string text = par.Text;
                AttributeMap.Variable var = new AttributeMap.Variable();
-               Match m = AttributeMap.FindVariable(ref var, text);
+               Match m = AttributeMap.FindVariable(ref var, text, pos);
                if (m == null)
                   break;
 
@@ -154,6 +155,7 @@ class ReportDoc : IReportFormatGenerator, IDisposable
                if (selection != null)
                {
                   selection.GetAsOneRange().Text = value;
+                  pos = m.Index + m.Length + par.Text.Length - text.Length;
 
                   if (color.found)
                   {
