@@ -867,7 +867,7 @@ err_label:
 
 
                 If SeparatoreDecimali <> "." AndAlso (current_text <> "@99@" And current_text <> "@1200@" And current_text <> "@1203@" And current_text <> "@1204@" And current_text <> "@1205@") Then
-                    OOWriter_FormatNumericalString(valore, SeparatoreDecimali)
+                    valore = OOWriter_FormatNumericalString(valore, SeparatoreDecimali)
                 End If
 
                 dispth = current_text

@@ -153,6 +153,18 @@ Public Class OpenOfficeReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' Under a language with a decimal comma, a number's point becomes that comma.
+    <Fact>
+    Public Sub WriterWritesNumbersWithTheDecimalCommaOfTheLanguage()
+        Dim folder = NewFolder()
+        Dim template = WritePackage(Path.Combine(folder, "template.odt"), "text", "<office:text><text:p>Qty @6@</text:p></office:text>")
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.doc"), Path.Combine(folder, "none.png"), "@6@", "1.5"), "it_IT.UTF-8")
+
+        Assert.Equal({"Qty 1,5"}, Content(Path.Combine(folder, "report.odt")).Descendants(TextNs + "p").Select(Function(p) p.Value))
+        Directory.Delete(folder, True)
+    End Sub
+
     <Fact>
     Public Sub WriterFillsTextCodesAndPutsThePictures()
         Dim folder = NewFolder()

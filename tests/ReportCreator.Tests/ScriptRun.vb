@@ -22,12 +22,14 @@ Friend Module ScriptRun
         Return script
     End Function
 
-    ' Runs "mono ReportCreator.exe <script>" and returns the log lines it wrote.
-    Friend Function RunAndReadLog(ByVal script As String) As String
+    ' Runs "mono ReportCreator.exe <script>", under the given language if one is given (LANG, such
+    ' as "it_IT.UTF-8"), and returns the log lines it wrote.
+    Friend Function RunAndReadLog(ByVal script As String, Optional ByVal language As String = Nothing) As String
         Dim logFile = Path.Combine(ProgramFolder, "log_reports.txt")
         Dim before = If(File.Exists(logFile), File.ReadAllText(logFile).Length, 0)
         Dim start As New Diagnostics.ProcessStartInfo("mono", """" & Path.Combine(ProgramFolder, "ReportCreator.exe") & """ """ & script & """")
         start.UseShellExecute = False
+        If language IsNot Nothing Then start.EnvironmentVariables("LANG") = language
         Using program = Diagnostics.Process.Start(start)
             Assert.True(program.WaitForExit(60000), "ReportCreator did not end")
         End Using
