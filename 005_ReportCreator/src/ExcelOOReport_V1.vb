@@ -201,7 +201,7 @@ Err_varOOMultV1:
         Dim RigaCorrente As Short
         Dim ultimaRigaFoglioCorrente, ultimaColonnaCorrente As Integer
 
-        Dim counterIndex As Int16
+        Dim counterIndex As Integer
 
         RigaCorrente = 0
         ColonnaCorrente = 0
@@ -645,7 +645,7 @@ OOCalc_FindText_OnWorksheet_Err:
 
         Dim founded As Boolean
         Dim TextContent As String
-        Dim counterIndex As Int16
+        Dim counterIndex As Integer
 
         Dim pos1 As Short
 
@@ -758,7 +758,7 @@ OOCalc_FindText_OnAllWorksheets_Err:
     Private Sub OOCalc_From_Worksheet_To_Matrix(ByRef CurrentWorksheet As Object, ByRef WS_Matrix As Worksheet_Matrix_struct)
 
         On Error GoTo mem_err
-        Dim counterIndex As Short = 1
+        Dim counterIndex As Integer = 1
 
 
         For i As Short = 0 To WS_Matrix.rowsCounter - 1
@@ -908,7 +908,7 @@ mem_err:
     Structure Worksheet_Matrix_struct
         Dim arrayContents() As Object
         Dim rowsCounter As Short
-        Dim columnsCounter As Short
+        Dim columnsCounter As Integer
     End Structure
 
     ''' <summary>

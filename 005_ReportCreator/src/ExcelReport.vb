@@ -200,7 +200,7 @@ Module ExcelReport
     Public Structure Worksheet_Matrix_struct 'Pagina di excel espansa a matrice
         Dim arrayContents() As Object 'La matrice dei contenuti
         Dim rowsCounter As Int16 'Counter delle righe
-        Dim columnsCounter As Int16 'Counter delle colonne
+        Dim columnsCounter As Integer 'Counter delle colonne
     End Structure
 
     ''' <summary>
@@ -699,8 +699,6 @@ err_Excel_ReplaceText_OnWorksheet_Originale:
             Workbook_Matrixs.arrayMatrixs(wCounter).rowsCounter = CurrentW.UsedRange.Rows.Count
             Workbook_Matrixs.arrayMatrixs(wCounter).columnsCounter = CurrentW.UsedRange.Columns.Count
 
-            ' rowsCounter * columnsCounter is Int16 arithmetic. A used range of more than 32767
-            ' cells overflows and ends the run in the handler.
             ReDim Workbook_Matrixs.arrayMatrixs(wCounter).arrayContents(Workbook_Matrixs.arrayMatrixs(wCounter).rowsCounter * Workbook_Matrixs.arrayMatrixs(wCounter).columnsCounter)
 
             If EnableOptimizer_ByMatrix = True Then
@@ -1443,12 +1441,11 @@ err_CaricaScheda_EXCEL:
     End Function
 
     ''' <summary>
-    ''' Copies Formula text rather than values, so matrix searches see formulas as typed. The index
-    ''' is an Int16, so more than 32767 cells overflows and the handler stops the copy.
+    ''' Copies Formula text rather than values, so matrix searches see formulas as typed.
     ''' </summary>
     Private Sub Excel_From_Worksheet_To_Matrix(ByRef CurrentWorksheet As Excel.Worksheet, ByRef WS_Matrix As Worksheet_Matrix_struct)
         On Error GoTo err_Excel_From_Worksheet_To_Matrix
-        Dim index_constructor As Int16
+        Dim index_constructor As Integer
         Dim index_iteration As Int16
         Dim index_test As Int16
 
@@ -1472,7 +1469,7 @@ err_Excel_From_Worksheet_To_Matrix:
 
     Private Sub Excel_From_Matrix_To_Worksheet(ByRef CurrentWorksheet As Excel.Worksheet, ByRef WS_Matrix As Worksheet_Matrix_struct)
         On Error GoTo err_Excel_From_Matrix_To_Worksheet
-        Dim index_constructor As Int16
+        Dim index_constructor As Integer
         Dim index_iteration As Int16
         Dim index_test As Int16
 
@@ -1501,7 +1498,7 @@ err_Excel_From_Matrix_To_Worksheet:
     ''' </summary>
     Public Function Excel_FindText_IntoMatrix(ByRef WS_Matrix As Worksheet_Matrix_struct, ByVal TextToFind As String, ByRef RowFound As Int16, ByRef ColumnFound As Int16, ByVal FindWholeText As Boolean) As Boolean
         On Error GoTo err_Excel_FindText_IntoMatrix
-        Dim index_constructor As Int16
+        Dim index_constructor As Integer
         Dim index_iteration As Int16
         Dim index_test As Int16
         Dim indexFinder As Int16
@@ -1578,7 +1575,7 @@ err_Excel_FindText_IntoMatrix:
         Dim EmptyToEndCheck As Boolean
         Dim iRow As Int16
         Dim iColumn As Int16
-        Dim iCounter As Int16
+        Dim iCounter As Integer
         Dim contenutocella As String
         Dim RowFound As Int16
         Dim ColumnFound As Int16

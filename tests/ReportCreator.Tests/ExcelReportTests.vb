@@ -105,6 +105,19 @@ Public Class ExcelReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' A used range of 1100 rows by 30 columns, more cells than an Int16 counts.
+    <Fact>
+    Public Sub V1FillsASheetOfMoreThan32767Cells()
+        Dim folder = NewFolder()
+        Dim template = WriteTemplate(Path.Combine(folder, "template.xls"), False, {"Sheet1", "A1=Title @100@", "AD1100=end"})
+
+        Dim log = RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "base.xls"), Path.Combine(folder, "none.bmp"), "@100@", "ACME"))
+
+        Assert.Equal("", log)
+        Assert.Equal("Title ACME", Cell(ReadSheets(Path.Combine(folder, "base.xls")).Single(), "A1"))
+        Directory.Delete(folder, True)
+    End Sub
+
     <Fact>
     Public Sub V1WritesHtml()
         Dim folder = NewFolder()

@@ -74,6 +74,20 @@ Public Class OpenOfficeReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' A used area of 1100 rows by 30 columns, more cells than a Short counts.
+    <Fact>
+    Public Sub CalcV1FillsASheetOfMoreThan32767Cells()
+        Dim folder = NewFolder()
+        Dim rows = {"Title;@1006@"}.Concat(Enumerable.Repeat("", 1098)).Concat({New String(";"c, 29) & "end"}).ToArray()
+        Dim template = WritePackage(Path.Combine(folder, "template.ods"), "spreadsheet", "<office:spreadsheet>" & Sheet("Report", rows) & "</office:spreadsheet>")
+
+        Dim log = RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.ods"), Path.Combine(folder, "none.png"), "@1006@", "ACME"))
+
+        Assert.Equal("", log)
+        Assert.Equal("Title;ACME", SheetRows(Path.Combine(folder, "report.ods"))(1))
+        Directory.Delete(folder, True)
+    End Sub
+
     ' A cell with two codes, and a last pair that starts the next file.
     <Fact>
     Public Sub CalcV1FillsTwoCodesInACellAndTheLastPair()
