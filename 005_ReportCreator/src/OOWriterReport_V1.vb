@@ -1022,10 +1022,18 @@ err_label:
                 ExcelOOReport_V1.owindow.setvisible(False)
 
                 AddBitmapSUM_OOWriter_V1(CurrentDocument, BitmapName)
-                ' Every entry without a page suffix is re-applied to the fresh copy by plain text
-                ' replacement of its stored value.
+                ' Every entry without a page suffix is re-applied to the fresh copy, a note, text
+                ' file or picture from its file as on the first copy.
                 For i = 1 To Cnt_note
-                    TextReplace_OOWriter_V1(CurrentDocument, notemp(i), filenotemp(i), 0)
+                    If notemp(i) = cod1200 And filenotemp(i) <> "" Then
+                        NoteReplace_OOWriter_V1(CurrentDocument, notemp(i), filenotemp(i))
+                    ElseIf notemp(i) = cod1203 And filenotemp(i) <> "" Then
+                        FileReplace_OOWriter_V1(CurrentDocument, notemp(i), filenotemp(i))
+                    ElseIf notemp(i) = cod1204 And filenotemp(i) <> "" Then
+                        BitmapReplace_OO(CurrentDocument, notemp(i), filenotemp(i))
+                    Else
+                        TextReplace_OOWriter_V1(CurrentDocument, notemp(i), filenotemp(i), 0)
+                    End If
                 Next
 
                 ' The next document's page 1 holds data page DiffMax + 1, so later page numbers

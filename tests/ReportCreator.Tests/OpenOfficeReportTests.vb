@@ -167,6 +167,25 @@ Public Class OpenOfficeReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' The next file gets the note and the text file's content again, not their paths.
+    <Fact>
+    Public Sub WriterPutsTheNoteAndTheTextFileInTheNextFileToo()
+        Dim folder = NewFolder()
+        Dim template = WritePackage(Path.Combine(folder, "template.odt"), "text", "<office:text><text:p>Item @5@/1@</text:p><text:p>Note: @1200@</text:p><text:p>Text: @1203@</text:p></office:text>")
+        Dim note = Path.Combine(folder, "note.rtf")
+        File.WriteAllText(note, "{\rtf1\ansi Handle with care\par}")
+        Dim text = Path.Combine(folder, "text.txt")
+        File.WriteAllText(text, "Keep dry")
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.doc"), Path.Combine(folder, "none.png"), "@1200@", note, "@1203@", text, "@5@/1@", "Bolt", "@5@/2@", "Nut"))
+
+        For Each report In {"report.odt", "report2.odt"}
+            Dim paragraphs = Content(Path.Combine(folder, report)).Descendants(TextNs + "p").Select(Function(p) p.Value).ToArray()
+            Assert.Equal({"Note: Handle with care", "Text: Keep dry"}, paragraphs.Skip(1).Select(Function(p) p.Trim()))
+        Next
+        Directory.Delete(folder, True)
+    End Sub
+
     ' Under a language with a decimal comma, a number's point becomes that comma.
     <Fact>
     Public Sub WriterWritesNumbersWithTheDecimalCommaOfTheLanguage()
