@@ -1327,8 +1327,15 @@ Err_Message:
                 CurrentDocument = objWD.Documents.Open(NomeDelPrototipo, System.Reflection.Missing.Value, True)
 
                 AddBitmapSUM_OOWriter_V1(CurrentDocument, OLDRiga)
+                ' A note or picture code is put in from its file again, as on the first group.
                 For i1 = 1 To countPage
-                    TextReplace(CurrentDocument, vectCodiceEseguitaA(i1), vectdescCodiceEseguitaA(i1), 0)
+                    If (vectCodiceEseguitaA(i1) = cod1200 Or vectCodiceEseguitaA(i1) = cod1203) And Not vectdescCodiceEseguitaA(i1) = "" Then
+                        NoteReplace(CurrentDocument, vectCodiceEseguitaA(i1), vectdescCodiceEseguitaA(i1))
+                    ElseIf vectCodiceEseguitaA(i1) = cod1204 And Not vectdescCodiceEseguitaA(i1) = "" Then
+                        BitmapReplace_WORD(CurrentDocument, vectCodiceEseguitaA(i1), vectdescCodiceEseguitaA(i1))
+                    Else
+                        TextReplace(CurrentDocument, vectCodiceEseguitaA(i1), vectdescCodiceEseguitaA(i1), 0)
+                    End If
                 Next
 
                 ' Incrmentazione della lunghezza della pagina.

@@ -227,7 +227,13 @@ errore:
 				rtfData.LoadFile(NomeDelPrototipo)
 				Call AddPicture_RTF(bitmap)
 				For i = 1 To N_Codici
-					Call TextReplace_RTF(codicearray(i), valorearray(i))
+					If (codicearray(i) = "@1200@" Or codicearray(i) = "@1203@") And valorearray(i) <> "" Then
+						Call NoteReplace_RTF(codicearray(i), valorearray(i))
+					ElseIf codicearray(i) = "@1204@" And valorearray(i) <> "" Then 
+						Call BitmapReplace_RTF(codicearray(i), valorearray(i))
+					Else
+						Call TextReplace_RTF(codicearray(i), valorearray(i))
+					End If
 				Next i
 				' Later sheets number occurrences from 1 by subtracting the slots already used.
 				EndOccur = EndOccur + PrimoDoppioni

@@ -53,4 +53,21 @@ Public Class RtfReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' The next file gets the note again, not its path.
+    <Fact>
+    Public Sub PutsTheNoteInTheNextFileToo()
+        Dim folder = NewFolder()
+        Dim template = Path.Combine(folder, "template.rtf")
+        File.WriteAllText(template, "{\rtf1\ansi\deff0{\fonttbl{\f0 Arial;}}" & vbLf & "\pard Item @5@/1@\par" & vbLf & "Note @1200@\par" & vbLf & "}")
+        Dim note = Path.Combine(folder, "note.rtf")
+        File.WriteAllText(note, "{\rtf1\ansi Handle with care\par}")
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.doc"), Path.Combine(folder, "none.bmp"), "@1200@", note, "@5@/1@", "Bolt", "@5@/2@", "Nut"))
+
+        For Each report In {"report1.doc", "report2.doc"}
+            Assert.Contains("Handle with care", File.ReadAllText(Path.Combine(folder, report)))
+        Next
+        Directory.Delete(folder, True)
+    End Sub
+
 End Class

@@ -96,6 +96,20 @@ Public Class WordReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' The next file gets the note again, not its path.
+    <Fact>
+    Public Sub PutsTheNoteInTheNextFileToo()
+        Dim folder = NewFolder()
+        Dim template = WriteTemplate(folder, {200}, "Item @5@/1@", "Note @1200@")
+        Dim note = Path.Combine(folder, "note.rtf")
+        File.WriteAllText(note, "{\rtf1\ansi Handle with care\par}")
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.doc"), WritePicture(folder), "@1200@", note, "@5@/1@", "Bolt", "@5@/2@", "Nut"))
+
+        Assert.StartsWith("Note Handle with care", Read(Path.Combine(folder, "report2.doc")).Paragraphs(1).Text)
+        Directory.Delete(folder, True)
+    End Sub
+
     ' One paragraph a line, "|" starting a new run, then one paragraph for each placeholder picture,
     ' 100 points wide and as tall as given.
     Private Shared Function WriteTemplate(ByVal folder As String, ByVal heights() As Integer, ByVal ParamArray lines() As String) As String
