@@ -474,11 +474,13 @@ mem_err:
             ColumnPosition = oImage.Position.x
             RowPosition = oImage.Position.y
 
-            ' Fills m_Width and m_Height in pixels; for an unrecognised type both stay 0.
+            ' Fills m_Width and m_Height in pixels; for an unrecognised type both stay 0, and the
+            ' picture then takes the frame's size.
             varOOReadImageInfoV1(NameFile)
 
             largezza = m_Width
             altezza = m_Height
+            If largezza = 0 Or altezza = 0 Then largezza = targetwidth : altezza = targetheigth
 
             Select Case 2 '0-options for the image width, 1-height, 2-the larger of those two
 

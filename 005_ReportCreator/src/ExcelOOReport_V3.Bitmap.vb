@@ -98,8 +98,10 @@ Partial Module ExcelOOReport_V3
 
             Call varOOReadImageInfo(NameFile)
 
+            ' A picture whose size cannot be read takes the placeholder's size.
             PageWidth = m_Width
             PageHeight = m_Height
+            If PageWidth = 0 Or PageHeight = 0 Then PageWidth = varMyWidth : PageHeight = varMyHeight
             ArchType = 2
             Select Case ArchType
 

@@ -10,6 +10,7 @@ Public Class OpenOfficeReportTests
     Private Shared ReadOnly XlinkNs As XNamespace = "http://www.w3.org/1999/xlink"
     Private Shared ReadOnly StyleNs As XNamespace = "urn:oasis:names:tc:opendocument:xmlns:style:1.0"
     Private Shared ReadOnly FoNs As XNamespace = "urn:oasis:names:tc:opendocument:xmlns:xsl-fo-compatible:1.0"
+    Private Shared ReadOnly SvgNs As XNamespace = "urn:oasis:names:tc:opendocument:xmlns:svg-compatible:1.0"
 
     ' An OpenDocument package: its mimetype and a content.xml with body inside office:body.
     Private Shared Function WritePackage(ByVal path As String, ByVal kind As String, ByVal body As String) As String
@@ -99,6 +100,30 @@ Public Class OpenOfficeReportTests
                                   "@1102@/1@", "Bolt", "@1102@/2@", "Nut", "@1102@/3@", "Gear"))
 
         Assert.Equal({"[Report]", "Title;ACME / Plant 3", "Item;Gear", "Item"}, SheetRows(Path.Combine(folder, "report2.ods")))
+        Directory.Delete(folder, True)
+    End Sub
+
+    ' A picture whose size the program cannot read from its header (TIFF) fills the 4 x 6 cm frame, on
+    ' a V1 and on a V3 template.
+    <Fact>
+    Public Sub CalcPutsAnUnreadPictureInTheFrame()
+        Dim folder = NewFolder()
+        Dim frame = "<table:shapes><draw:frame svg:x=""1cm"" svg:y=""1cm"" svg:width=""4cm"" svg:height=""6cm""><draw:image xlink:href=""""/></draw:frame></table:shapes>"
+        For Each sheets In {Sheet("Report", "Title;@1006@"), Sheet("Report", "$1220$;Title;$1006$", "$1221$", "", "$1222$") & Sheet("$ITEM$", "$1232$;$99$/1$")}
+            Dim template = WritePackage(Path.Combine(folder, "template.ods"), "spreadsheet", "<office:spreadsheet>" & sheets.Replace("""Report"">", """Report"">" & frame) & "</office:spreadsheet>")
+            Dim picture = Path.Combine(folder, "picture.tif")
+            Using bitmap As New Drawing.Bitmap(200, 120)
+                bitmap.Save(picture, Drawing.Imaging.ImageFormat.Tiff)
+            End Using
+
+            Dim log = RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.ods"), picture, "@1006@", "ACME", "@1121@", "ITEM", "@1120@", "G1", "@99@", "Bolt"))
+
+            Assert.Equal("", log)
+            Dim report = Content(Directory.GetFiles(folder, "report*.ods").Single())
+            Dim placed = report.Descendants(DrawNs + "frame").Single()
+            Assert.Equal({"40mm", "60mm"}, {placed.Attribute(SvgNs + "width").Value, placed.Attribute(SvgNs + "height").Value})
+            Array.ForEach(Directory.GetFiles(folder, "report*.ods"), AddressOf File.Delete)
+        Next
         Directory.Delete(folder, True)
     End Sub
 
