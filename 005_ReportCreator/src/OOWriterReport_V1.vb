@@ -646,6 +646,8 @@ err_label:
 
         If OkToRun = True Then
             sDocURL = CaricaFileEdAggiorna_OOWriter_V1(MasterObjServiceManager, CurrentDocument, IndiceDelFileDaCaricare, NomeDelPrototipo, NomeDellaPrimaScheda, BitmapName)
+            ' An error in the fill gives back no name: nothing is printed or opened after it.
+            If sDocURL = "" Then OkToRun = False
         End If
 
         FileClose(IndiceDelFileDaCaricare)

@@ -211,6 +211,19 @@ Public Class OpenOfficeReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' A colour that is not a number ends the fill with its error, and nothing is opened after it.
+    <Fact>
+    Public Sub WriterStopsAfterAnErrorInTheFill()
+        Dim folder = NewFolder()
+        Dim template = WritePackage(Path.Combine(folder, "template.odt"), "text", "<office:text><text:p>Item @5@/1@</text:p></office:text>")
+
+        Dim log = RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.doc"), Path.Combine(folder, "none.png"), "@1124@/1@", "red", "@5@/1@", "Bolt"))
+
+        Assert.Contains("[CaricaFileEdAggiorna_OOWriter_V1]", log)
+        Assert.DoesNotContain("[CaricaScheda_OOWriter]", log)
+        Directory.Delete(folder, True)
+    End Sub
+
     ' Under a language with a decimal comma, a number's point becomes that comma.
     <Fact>
     Public Sub WriterWritesNumbersWithTheDecimalCommaOfTheLanguage()
