@@ -243,13 +243,14 @@ errore:
 			End If
 		Loop 
 		
+        NomeDellaPrimaScheda = NomeDellaScheda
+        Return True
 errore: 
         CaricaFileEdAggiorna_RTF = False
         On Error GoTo 0
 		
-        ' Passes back the name of the last sheet.
+        ' Passes back the name of the last sheet, on success above as well.
         NomeDellaPrimaScheda = NomeDellaScheda
-        CaricaFileEdAggiorna_RTF = True
 	End Function
 	Public Sub TextReplace_RTF(ByVal textOld As String, ByVal textNew As String)
 		Dim temp, i As Short
