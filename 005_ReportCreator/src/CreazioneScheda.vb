@@ -1293,11 +1293,11 @@ Err_Message:
                         System.Windows.Forms.Application.DoEvents()
 
                         ' The active printer is switched to PDFCreator only around PrintOut and
-                        ' restored afterwards. The document printed is CurrentDocument; the second
-                        ' Word instance is used for the printer switch.
+                        ' restored afterwards. The copy printed is the one opened in the second
+                        ' Word instance, whose printer is switched.
                         oldPrinter = wordPDF.ActivePrinter
                         wordPDF.ActivePrinter = "PDFCreator"
-                        CurrentDocument.PrintOut()
+                        WDOpen.PrintOut()
                         wordPDF.ActivePrinter = oldPrinter
                         WDOpen.Close()
 
@@ -1374,7 +1374,7 @@ Err_Message:
 
                     oldPrinter = wordPDF.ActivePrinter
                     wordPDF.ActivePrinter = "PDFCreator"
-                    CurrentDocument.PrintOut()
+                    WDOpen.PrintOut()
                     wordPDF.ActivePrinter = oldPrinter
                     WDOpen.Close()
 
