@@ -891,6 +891,7 @@ mem_err:
                 ' Uses the module-level dispatcher created in OOCalc_CaricaFileEdAggiorna_V1. Wait
                 ' True and Asynchron False ask for printing to finish before the call returns.
                 dispatcher.executeDispatch(docFrame, ".uno:Print", "", 0, OBJPrintPMF)
+                document.close(True)
 
             End If
 

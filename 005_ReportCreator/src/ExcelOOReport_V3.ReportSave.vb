@@ -250,13 +250,15 @@ Err_Handler:
                 printOptions(3).Value = False
 
                 dispatcher.executeDispatch(obj2DocFrame, ".uno:Print", "", 0, printOptions)
+                obj2Doc.close(True)
 
             End If
         End If
 
         ' object destructing:
         property2(0) = Nothing
-        ' Only references are dropped here. The error path skips these lines.
+        ' The printed copy was closed above; only references are dropped here. The error path
+        ' skips these lines.
         obj2Doc = Nothing
         obj2DocController = Nothing
         obj2DocFrame = Nothing

@@ -547,6 +547,7 @@ err_label:
                 aPrintOpts2(3).Value = False
 
                 oStarBasic.executeDispatch(oFrame, ".uno:Print", "", 0, aPrintOpts2)
+                oDoc.close(True)
             End If
 
         Else
