@@ -751,7 +751,7 @@ Partial Module ExcelOOReport_V3
                             varOODeletePicture(curWorkbook, newPageName)
                         Else
                             If blnOOBitmapInsertPoint = True Then
-                                varOOInsertBitmap(curWorkbook, curWorkbook.Sheets(newPageName), bs, r, cm, ae, readedLine)
+                                varOOInsertBitmap(curWorkbook, curWorkbook.Sheets(newPageName), rowOOBitmapInsertPoint, colOOBitmapInsertPoint, widthOOBitmapInsert, heightOOBitmapInsert, readedLine)
                             Else
                                 varOOAddBitmapSUM(MasterObjServiceManager, curWorkbook, readedLine)
                             End If

@@ -160,6 +160,26 @@ Public Class OpenOfficeReportTests
         Directory.Delete(folder, True)
     End Sub
 
+    ' With $1226$ each page gets the picture again, at the $1229$ cell (D1): a third item starts page 2.
+    <Fact>
+    Public Sub CalcV3PutsThePictureAtItsInsertPointOnTheNextPage()
+        Dim folder = NewFolder()
+        Dim template = WritePackage(Path.Combine(folder, "template.ods"), "spreadsheet", "<office:spreadsheet>" &
+                                    Sheet("Report", "$1220$;$1226$;Title;$1229$", "$1221$", "", "$1222$") & Sheet("$ITEM$", "$1232$;$99$/1$") & "</office:spreadsheet>")
+        Dim picture = Path.Combine(folder, "picture.png")
+        Using bitmap As New Drawing.Bitmap(40, 20)
+            bitmap.Save(picture, Drawing.Imaging.ImageFormat.Png)
+        End Using
+
+        RunAndReadLog(WriteScript(folder, template, Path.Combine(folder, "report.ods"), picture, "@1121@", "ITEM", "@1120@", "G1", "@99@", "Bolt",
+                                  "@1121@", "ITEM", "@1120@", "G2", "@99@", "Nut", "@1121@", "ITEM", "@1120@", "G3", "@99@", "Gear"))
+
+        Dim placed = Content(Path.Combine(folder, "report2.ods")).Descendants(DrawNs + "frame").Single()
+        ' Three default columns of 22.58 mm to the left of D.
+        Assert.Equal({"67.74mm", "0mm"}, {placed.Attribute(SvgNs + "x").Value, placed.Attribute(SvgNs + "y").Value})
+        Directory.Delete(folder, True)
+    End Sub
+
     ' A script of items only (no page-level code), the first in a colour given as RGB(r,g,b), the last
     ' with no codes.
     <Fact>
