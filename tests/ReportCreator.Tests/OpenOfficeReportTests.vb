@@ -226,7 +226,7 @@ Public Class OpenOfficeReportTests
 
         For Each report In {"report.odt", "report2.odt"}
             Dim paragraphs = Content(Path.Combine(folder, report)).Descendants(TextNs + "p").Select(Function(p) p.Value).ToArray()
-            Assert.Equal({"Note: Handle with care", "Text: Keep dry"}, paragraphs.Skip(1).Select(Function(p) p.Trim()))
+            Assert.Equal({"Note: Handle with care", "Text: Keep dry"}, paragraphs.Skip(1))
         Next
         Directory.Delete(folder, True)
     End Sub
